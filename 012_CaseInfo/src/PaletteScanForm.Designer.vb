@@ -1,0 +1,57 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class PaletteScanForm
+    Inherits System.Windows.Forms.Form
+
+    'フォームがコンポーネントの一覧をクリーンアップするために dispose をオーバーライドします。
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Windows フォーム デザイナで必要です。
+    Private components As System.ComponentModel.IContainer
+
+    'メモ: 以下のプロシージャは Windows フォーム デザイナで必要です。
+    'Windows フォーム デザイナを使用して変更できます。  
+    'コード エディタを使って変更しないでください。
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(PaletteScanForm))
+        Me.wfName = New System.Windows.Forms.Label
+        Me.WarpBox2 = New System.Windows.Forms.PictureBox
+        Me.SuspendLayout()
+        '
+        'wfName
+        '
+        Me.wfName.Font = New System.Drawing.Font("Tahoma", 22.0!, System.Drawing.FontStyle.Regular)
+        Me.wfName.Location = New System.Drawing.Point(0, 253)
+        Me.wfName.Name = "wfName"
+        Me.wfName.Size = New System.Drawing.Size(475, 38)
+        '
+        'WarpBox2
+        '
+        Me.WarpBox2.Image = CType(resources.GetObject("WarpBox2.Image"), System.Drawing.Image)
+        Me.WarpBox2.Location = New System.Drawing.Point(0, 0)
+        Me.WarpBox2.Name = "WarpBox2"
+        Me.WarpBox2.Size = New System.Drawing.Size(475, 96)
+        Me.WarpBox2.SizeMode = System.Windows.Forms.PictureBoxSizeMode.CenterImage
+        '
+        'PaletteScanForm
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi
+        Me.AutoScroll = True
+        Me.BackColor = System.Drawing.Color.White
+        Me.ClientSize = New System.Drawing.Size(478, 615)
+        Me.Controls.Add(Me.wfName)
+        Me.Controls.Add(Me.WarpBox2)
+        Me.Name = "PaletteScanForm"
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents wfName As System.Windows.Forms.Label
+    Friend WithEvents WarpBox2 As System.Windows.Forms.PictureBox
+End Class

@@ -1,0 +1,81 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class StatusForm
+    Inherits System.Windows.Forms.Form
+
+    'フォームがコンポーネントの一覧をクリーンアップするために dispose をオーバーライドします。
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Windows フォーム デザイナで必要です。
+    Private components As System.ComponentModel.IContainer
+
+    'メモ: 以下のプロシージャは Windows フォーム デザイナで必要です。
+    'Windows フォーム デザイナを使用して変更できます。  
+    'コード エディタを使って変更しないでください。
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(StatusForm))
+        Me.wfSection = New System.Windows.Forms.Label
+        Me.wfName = New System.Windows.Forms.Label
+        Me.WarpBox1 = New System.Windows.Forms.PictureBox
+        Me.wfTitle = New System.Windows.Forms.Label
+        Me.SuspendLayout()
+        '
+        'wfSection
+        '
+        Me.wfSection.BackColor = System.Drawing.Color.White
+        Me.wfSection.Font = New System.Drawing.Font("Tahoma", 22.0!, System.Drawing.FontStyle.Regular)
+        Me.wfSection.Location = New System.Drawing.Point(0, 63)
+        Me.wfSection.Name = "wfSection"
+        Me.wfSection.Size = New System.Drawing.Size(475, 38)
+        '
+        'wfName
+        '
+        Me.wfName.BackColor = System.Drawing.Color.White
+        Me.wfName.Font = New System.Drawing.Font("Tahoma", 22.0!, System.Drawing.FontStyle.Regular)
+        Me.wfName.Location = New System.Drawing.Point(0, 303)
+        Me.wfName.Name = "wfName"
+        Me.wfName.Size = New System.Drawing.Size(475, 38)
+        '
+        'WarpBox1
+        '
+        Me.WarpBox1.BackColor = System.Drawing.Color.White
+        Me.WarpBox1.Image = CType(resources.GetObject("WarpBox1.Image"), System.Drawing.Image)
+        Me.WarpBox1.Location = New System.Drawing.Point(0, 273)
+        Me.WarpBox1.Name = "WarpBox1"
+        Me.WarpBox1.Size = New System.Drawing.Size(475, 27)
+        Me.WarpBox1.SizeMode = System.Windows.Forms.PictureBoxSizeMode.CenterImage
+        '
+        'wfTitle
+        '
+        Me.wfTitle.BackColor = System.Drawing.Color.White
+        Me.wfTitle.Font = New System.Drawing.Font("Tahoma", 22.0!, System.Drawing.FontStyle.Regular)
+        Me.wfTitle.Location = New System.Drawing.Point(0, 24)
+        Me.wfTitle.Name = "wfTitle"
+        Me.wfTitle.Size = New System.Drawing.Size(475, 38)
+        '
+        'StatusForm
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi
+        Me.AutoScroll = True
+        Me.BackColor = System.Drawing.Color.White
+        Me.ClientSize = New System.Drawing.Size(478, 615)
+        Me.Controls.Add(Me.wfTitle)
+        Me.Controls.Add(Me.wfSection)
+        Me.Controls.Add(Me.wfName)
+        Me.Controls.Add(Me.WarpBox1)
+        Me.Name = "StatusForm"
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents wfSection As System.Windows.Forms.Label
+    Friend WithEvents wfName As System.Windows.Forms.Label
+    Friend WithEvents WarpBox1 As System.Windows.Forms.PictureBox
+    Friend WithEvents wfTitle As System.Windows.Forms.Label
+End Class
