@@ -181,7 +181,7 @@ Public Class StartupForm
 
             intRtn = -1
 
-            gstrctKDHT.strHdNo = structTbl.term_dev
+            gstrctKDHT.strHdNo = Command().Trim()
 
             strCon = ""
             strCon = "HTNumber = '" & Replace(gstrctKDHT.strHdNo, "'", "''") & "'"

@@ -226,12 +226,12 @@ Public Class ScanStatusForm
                 Dim returnValue As String = Nothing
 
                 If mydic.TryGetValue("Bhk", returnValue) Then
-                    gstrctP2000.strBhk = RTrim(returnValue)
+                    gstrctP4000.strBhk = RTrim(returnValue)
                 End If
                 If mydic.TryGetValue("CenterCode", returnValue) Then
-                    gstrctP2000.strCenterCode = RTrim(returnValue)
+                    gstrctP4000.strCenterCode = RTrim(returnValue)
                 End If
-                gstrctP2000.strLctnStart = tmpLctn
+                gstrctP4000.strLctnStart = tmpLctn
             ElseIf tmpStr.Count = 0 Then
                 mint4010status = M4010_STATUS.NOTEXIST
                 blnRet = 0
