@@ -10,7 +10,7 @@ Namespace BTClientLib
 
         Private Shared mstrConn As String
         Private Shared ReadOnly mobjKeys As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
-        Private Shared ReadOnly mobjBlank As New Regex("\b\w+\s*=\s*' +'", RegexOptions.Compiled)
+        Private Shared ReadOnly mobjBlank As New Regex("\b\w+\s*=\s*' *'(?!')", RegexOptions.Compiled)
         Private Shared ReadOnly mobjWhere As New Regex("\bwhere\b", RegexOptions.IgnoreCase Or RegexOptions.Compiled)
 
         Public Sub New(ByVal server As String, ByVal port As Integer, ByVal database As String)

@@ -22,9 +22,9 @@ namespace BtLib
 		unsafe int DDFClose()
 		{
 			int status = 0;
-			status |= Module.BTRCALL( (short)(_BTRIEVE.B_CLOSE), m_Pb4File, 0, 0, 0, 0, 0 );
-			status |= Module.BTRCALL( (short)(_BTRIEVE.B_CLOSE), m_Pb4Field, 0, 0, 0, 0, 0 );
-			int temp = Module.BTRCALL( (short)(_BTRIEVE.B_CLOSE), m_Pb4Index, 0, 0, 0, 0, 0 );
+			status |= Module.BTRCALL( (short)(_BTRIEVE.B_CLOSE), m_Pb4File, null, null, null, 0, 0 );
+			status |= Module.BTRCALL( (short)(_BTRIEVE.B_CLOSE), m_Pb4Field, null, null, null, 0, 0 );
+			int temp = Module.BTRCALL( (short)(_BTRIEVE.B_CLOSE), m_Pb4Index, null, null, null, 0, 0 );
 			// Status 3 on the index file is ignored, as that file may never have been opened.
 			if( temp == 3 )
 				temp = 0;	// if file is not opened, it doesn't mean error condition.
@@ -53,7 +53,7 @@ namespace BtLib
 		unsafe private void ConvertToAnsi( ushort * szW, sbyte * achA )
 		{
 			// The output is capped at 4 bytes.
-			Module.WideCharToMultiByte( 0, 0, szW, -1, achA, 4, 0, 0 );
+			Module.WideCharToMultiByte( 0, 0, szW, -1, achA, 4, null, null );
 		}
 		/// <summary>
 		/// Cuts the string at its first space within nMax bytes, dropping everything after it.

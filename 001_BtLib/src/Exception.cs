@@ -52,5 +52,14 @@ namespace BtLib
 		/// </summary>
 		public int BtrieveStatus { get { return m_iBtrieveStatus; } }
 
+		public Exception()
+		{
+		}
+
+		public Exception( Exception.Errors errorCode ) : base( errorCode.ToString() )
+		{
+			m_iErrorCode = errorCode;
+		}
+
 	}
 }

@@ -30,6 +30,20 @@ namespace BtLib
 		}
 
 		/// <summary>
+		/// Passes an operation with the caller's buffers straight to the engine.
+		/// </summary>
+		public static unsafe short BtrCall( Operation op, byte[] posBlock, byte[] dataBuffer, ref short dataLength, byte[] keyBuffer, short keyLength, short keyNumber )
+		{
+			fixed( byte * pPos = posBlock, pData = dataBuffer, pKey = keyBuffer )
+			{
+				ushort len = (ushort)dataLength;
+				short status = (short)Module.BTRCALL( (short)op, pPos, pData, &len, pKey, (byte)keyLength, (sbyte)keyNumber );
+				dataLength = (short)len;
+				return status;
+			}
+		}
+
+		/// <summary>
 		/// Replaces zero bytes with spaces from offsetFrom through offsetTo inclusive.
 		/// </summary>
 		public static unsafe void FixString( IntPtr ptr, short offsetFrom, short offsetTo )

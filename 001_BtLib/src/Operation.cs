@@ -40,6 +40,10 @@ public enum Operation
     GetPrevious = 7,
     GetNext = 6,
     GetEqual = 5,
+    /// <summary>
+    /// GetEqual under the name some callers use.
+    /// </summary>
+    Equal = 5,
     Delete = 4,
     Insert = 2,
     Open = 0,

@@ -63,7 +63,7 @@ namespace BtLib
 			short status=0;
 			// Deletes the record at the current position of this table's client; no key or buffer
 			// is passed.
-			status= (short)Module.BTRCALL( (short)(_BTRIEVE.B_DELETE), m_pTable->nClientID, 0, 0, 0, 0, 0 );
+			status= (short)Module.BTRCALL( (short)(_BTRIEVE.B_DELETE), m_pTable->nClientID, null, null, null, 0, 0 );
 			return status;
 		}
 

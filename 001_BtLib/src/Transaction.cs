@@ -30,7 +30,7 @@ public class Transaction
     {
         // No range check here, so an invalid stored bias is still added to 19 and sent to the
         // engine.
-        var result = (short)Module.BTRCALL((short)((int)(m_lock + 19)), null, null, 0, null, 0, 0);
+        var result = (short)Module.BTRCALL((short)((int)(m_lock + 19)), null, null, null, null, 0, 0);
         return result;
     }
 
@@ -43,7 +43,7 @@ public class Transaction
             case LockBias.SingleNoWait:
             case LockBias.MultiNoWait:
             case LockBias.NoLock:
-                var result = (short)Module.BTRCALL((short)((int)(@lock + 19)), null, null, 0, null, 0, 0);
+                var result = (short)Module.BTRCALL((short)((int)(@lock + 19)), null, null, null, null, 0, 0);
                 return result;
             default:
                 // Any bias outside the enum values raises an exception instead of returning an
@@ -55,7 +55,7 @@ public class Transaction
     public static unsafe short BeginConCurrent()
     {
         // Uses the shared bias plus 1019, so NoLock sends 1019.
-        var result = (short)Module.BTRCALL((short)((int)(m_lock + 1019)), null, null, 0, null, 0, 0);
+        var result = (short)Module.BTRCALL((short)((int)(m_lock + 1019)), null, null, null, null, 0, 0);
         return result;
     }
 
@@ -70,7 +70,7 @@ public class Transaction
             case LockBias.NoLock:
             // 500 is accepted only for concurrent transactions and has no enum name.
             case (LockBias)500:
-                var result = (short)Module.BTRCALL((short)((int)(@lock + 1019)), null, null, 0, null, 0, 0);
+                var result = (short)Module.BTRCALL((short)((int)(@lock + 1019)), null, null, null, null, 0, 0);
                 return result;
             default:
                 throw new Exception(Exception.Errors.OutOfMemroy);
@@ -79,13 +79,13 @@ public class Transaction
 
     public static unsafe short End()
     {
-        var result = (short)Module.BTRCALL((short)20, null, null, 0, null, 0, 0);
+        var result = (short)Module.BTRCALL((short)20, null, null, null, null, 0, 0);
         return result;
     }
 
     public static unsafe short Abort()
     {
-        var result = (short)Module.BTRCALL((short)21, null, null, 0, null, 0, 0);
+        var result = (short)Module.BTRCALL((short)21, null, null, null, null, 0, 0);
         return result;
     }
 

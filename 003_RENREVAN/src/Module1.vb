@@ -54,9 +54,8 @@ Module Module1
             sr = New StreamReader(strPFile)
             strBagData = sr.ReadToEnd
             ' The file is one comma-separated record: field 0 is the address, field 1 the port,
-            ' field 2 the database name. The whole text is split, so a line break at the end of
-            ' the file becomes part of the database name.
-            Words = strBagData.Split(","c)
+            ' field 2 the database name.
+            Words = strBagData.Trim().Split(","c)
             For Each Word As String In Words
                 If i = 0 Then
                     'ip

@@ -587,6 +587,7 @@ Module modPublicCALNOREX
             Dim strQty As String = ""
             i = 0
             If tmpStr.Count = 0 Then
+                fDemotePackCJ = -2
                 Exit Try
             End If
             Do
@@ -916,6 +917,7 @@ Module modPublicCALNOREX
                         (strSerial = RTrim(strSerialNo) Or _
                         (bUpdOK = False And strSerial = "999999") And ("5" = RTrim(strPickFlag))) Then
                         If "7" = RTrim(strPickFlag) And Not (strSerial = "999999") Then
+                            fProcData4SRetry2 = -3
                             Exit Try
                         End If
 
@@ -938,8 +940,8 @@ Module modPublicCALNOREX
                             .strPartNoDisp = Mid(strDispDmy, 1, 12)
 
                             strItemCodeDisp = RTrim(Mid(strItemInCode, 1, 10))
-                            .strCL = Mid(strItemCodeDisp, 11, 2)
-                            .strZ = Mid(strItemCodeDisp, 13, 1)
+                            .strCL = Mid(strItemInCode, 11, 2)
+                            .strZ = Mid(strItemInCode, 13, 1)
                             .strSerial = RTrim(strSerialNo)
                         End With
                         inx = inx + 1

@@ -83,7 +83,7 @@ Module modPublicHT
         fCheckCode = False
 
         '検査対象が存在しない
-        If Len(pstrBarCode) = 0 Then
+        If Len(pstrBarCode) < 2 Then
             Exit Function
         End If
 
@@ -260,7 +260,7 @@ Module modPublicHT
             wWhere = wKeyword(0) & " = '" & Replace(wValue(0), "'", "''") & "'"
 
             'SQLコマンド作成
-            s = "UPDATE VANPJ SET " & _
+            s = "UPDATE HTCTRL SET " & _
                                 "ExeName='" & Space(8) & "' , " & _
                                 "SearchKey='" & Space(30) & "' " & _
                 "WHERE " & wWhere

@@ -173,7 +173,7 @@ Public Class frm3000
 
         Try
 
-			gstrctKDHT.strHdNo = lstr3000.term_dev
+			gstrctKDHT.strHdNo = Split(Command().Trim())(0)
 
 			'KEYNONE
 			Dim sWhere As String = ""

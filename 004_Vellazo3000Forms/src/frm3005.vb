@@ -110,6 +110,8 @@ Public Class frm3005
                     Call fFnc_WrpMsg("E", G_CONST_MID_E3E10, "ND", 1)    		'「入力された担当者は存在しません。」
 
 				Case M3005_STATUS.DONE
+					RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+					btScanLib.Disable()
 					gintStatus = 2
 					'次の3007-1へ
 					Me.Close()
@@ -141,7 +143,7 @@ Public Class frm3005
 	Private Function fProcInput(ByVal pstrInput As String) As Integer
 
 		Dim sWhere As String
-		Dim emCode As String
+		Dim emCode As String = Mid(pstrInput, 2)
         Dim strUpd(0) As String
 		Dim strWhere(0) As String
 

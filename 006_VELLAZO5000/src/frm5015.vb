@@ -197,7 +197,7 @@ exitFunction:
                 '残数量が０の場合、確認メッセージを表示する
                 If gstrctS5000.lngCntnumber = 0 Then
                     intTmp = fFnc_WrpMsg("E", G_CONST_MID_E5E25, "ND", 2)
-                    If intTmp = "WKY_ENT" Then
+                    If intTmp = Keys.Return Then
                         ' No missing parts either: the location is written as empty, with qty
                         ' 000000, AkiKB 0 and blank item codes.
                         If gstrctS5000.lngMCntnumber = 0 Then
@@ -215,7 +215,7 @@ exitFunction:
                         intTmp = fFnc_WrpMsg("E", G_CONST_MID_E5E30, "ND", 2)
 
                         ' Declining the second prompt leaves the location open and writes nothing.
-                        If intTmp <> "WKY_ENT" Then
+                        If intTmp <> Keys.Return Then
                             mint5015status = M5015_STATUS.DONE
                             fProcInput = 0
                             Exit Function
@@ -544,7 +544,7 @@ exitFunction:
     End Function
 
     ''' <summary>
-    ''' Returns 1 only when a PACKCP row changed. AkiKbn "1" writes the item codes from gstrctS5000;
+    ''' Returns 1 only when a LOCATION row changed. AkiKbn "1" writes the item codes from gstrctS5000;
     ''' "0" blanks them with 30 spaces.
     ''' </summary>
     Private Function fUpdLocationQty(ByVal pstrQty As String, Optional ByVal pstrAkiKbn As String = "1") As Integer
@@ -572,9 +572,9 @@ exitFunction:
             strWhere = strWhere & " and " & PackCPCol(3) & " = '" & fSqlStr(PackCPVal(3)) & "'"
 
             If pstrAkiKbn = "1" Then
-                strSQL = "UPDATE PACKCP SET Qty='" & fSqlStr(pstrQty) & "' , AkiKB='1' , ItemID='" & fSqlStr(gstrctS5000.strItemId) & "' , ItemCode='" & fSqlStr(gstrctS5000.strItemCode) & "' , DispItemCode='" & fSqlStr(fDispItemChg(DispItemChg.ToLorvitra, gstrctS5000.strItemCode)) & "' WHERE " & strWhere
+                strSQL = "UPDATE LOCATION SET Qty='" & fSqlStr(pstrQty) & "' , AkiKB='1' , ItemID='" & fSqlStr(gstrctS5000.strItemId) & "' , ItemCode='" & fSqlStr(gstrctS5000.strItemCode) & "' , DispItemCode='" & fSqlStr(fDispItemChg(DispItemChg.ToLorvitra, gstrctS5000.strItemCode)) & "' WHERE " & strWhere
             ElseIf pstrAkiKbn = "0" Then
-                strSQL = "UPDATE PACKCP SET Qty='" & fSqlStr(pstrQty) & "' , AkiKB='0' , ItemCode='" & Space(30) & "' , DispItemCode='" & Space(30) & "' WHERE " & strWhere
+                strSQL = "UPDATE LOCATION SET Qty='" & fSqlStr(pstrQty) & "' , AkiKB='0' , ItemCode='" & Space(30) & "' , DispItemCode='" & Space(30) & "' WHERE " & strWhere
             End If
 
             affected_rows = dbClient.Execute(strSQL)

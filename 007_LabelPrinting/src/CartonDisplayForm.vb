@@ -45,7 +45,7 @@ Public Class CartonDisplayForm
         Dim intPackNum As Integer
 
         '処理分岐
-        If (strKey = "Return") Then
+        If (strKey = Keys.Return.ToString()) Then
             ' EnterKeyの場合
 
             ret = fDemotePackCJ(intPackNum)

@@ -36,9 +36,9 @@ Public Class CartonLabelForm
     Private Sub frm5026_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Dim strKey As String
         strKey = e.KeyCode.ToString
-        ' Keys are matched by name, so Enter arrives as "Return"; F1 and F2 do nothing.
+        ' Keys are matched by name, so Enter arrives as the name of Keys.Return; F1 and F2 do nothing.
         Select Case strKey
-            Case "Return"
+            Case Keys.Return.ToString()
                 Me.Close()
             Case "F1"
             Case "F2"

@@ -52,13 +52,13 @@ Public Class CartonLabelForm2
     End Sub
     Private Sub frm5E50_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Dim intRtn As Integer
-        ' Keys are matched by enum name; Enter and Return share one value, so its name is
-        ' "Return".
+        ' Keys are matched by enum name; Enter and Return share one value, whose name the
+        ' runtime picks, so it is compared with Keys.Return.ToString().
         Select Case e.KeyCode.ToString
             Case "F1" 'Level UP
                 gintStatus = 4
                 Me.Close()
-            Case "Return" '登録
+            Case Keys.Return.ToString() '登録
                 intRtn = fNotPack()
                 ' fNotPack returns -1 on a database failure; the status stays unchanged and the
                 ' form stays open so Enter can be retried.

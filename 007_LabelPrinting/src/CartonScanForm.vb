@@ -23,6 +23,7 @@ Public Class CartonScanForm
     Public tmpStr_PKCP1 As List(Of Dictionary(Of String, String))
     Public mint5010status As Integer
     Private mstrCartonType As String
+    Private mintRow As Integer              ' the row of tmpStr_PKCP1 being reserved
 
     Private Sub frm5010_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Select Case e.KeyCode.ToString
@@ -251,7 +252,8 @@ Public Class CartonScanForm
                     intCount = 0
                     If tmpStr.Count > 0 Then
                         Do
-                            dic = tmpStr.Item(intCount)
+                            dic = tmpStr_PKCP1.Item(intCount)
+                            mintRow = intCount
                             Dim vAns As String = Nothing
 
                             If dic.TryGetValue("ItemGr", vAns) Then
@@ -365,7 +367,7 @@ Public Class CartonScanForm
                             Else
                                 Exit Do
                             End If
-                        Loop While tmpStr.Count <> intCount
+                        Loop While tmpStr_PKCP1.Count <> intCount
                     End If
 
 
@@ -541,7 +543,7 @@ OK_EXIT:
     ' *************************************************************
     Function fSearchStock2(ByVal pstrKey As String, _
         Optional ByVal pstrItemID As String = "C") As Integer
-        ' Builds the plan key from the first row of tmpStr, reserves stock through fResetStock2,
+        ' Builds the plan key from the plan row mintRow, reserves stock through fResetStock2,
         ' then writes the location back. Returns 0 on success, including when no stock was found
         ' (-2). Returns -1 when fResetStock2 or SetPackPlanLocation fails.
         Dim intRet As Integer
@@ -563,7 +565,7 @@ OK_EXIT:
         Dim strPartID As String = ""
 
         If tmpStr_PKCP1.Count > 0 Then
-            dic = tmpStr.Item(0)
+            dic = tmpStr_PKCP1.Item(mintRow)
             Dim vAns As String = Nothing
             ' * 存在する
             If dic.TryGetValue("PicsType", vAns) Then
@@ -707,7 +709,7 @@ OK_EXIT:
 
 
             If tmpStr_PKCP1.Count > 0 Then
-                dic = tmpStr.Item(0)
+                dic = tmpStr_PKCP1.Item(mintRow)
                 vAns = Nothing
                 ' * 存在する
                 If dic.TryGetValue("StockLctn", vAns) Then
@@ -927,7 +929,12 @@ OK_EXIT:
 
 
                         ' Moving the row from status 3 to 5 is the reservation. Neither this
-                        ' search nor fSearchStock3 will return it again.
+                        ' search nor fSearchStock3 will return it again. The key now holds the
+                        ' found row's date, time and serial, so only that row is reserved.
+                        skey3 = sKey(0) & " = '" & fSqlText(sOpe(0)) & "'"
+                        For iCount = 1 To 12
+                            skey3 = skey3 & " and " & sKey(iCount) & " = '" & fSqlText(sOpe(iCount)) & "'"
+                        Next
                         strSQL = "UPDATE STOCK SET ZaikoStatus='5' WHERE " & skey3
                         affected_rows = dbClient.Execute(strSQL)
                         If affected_rows = 0 Then
@@ -981,7 +988,7 @@ OK_EXIT:
 
             '存在する
             If tmpStr_PKCP1.Count > 0 Then
-                dic = tmpStr.Item(0)
+                dic = tmpStr_PKCP1.Item(mintRow)
                 sAns = Nothing
 
                 If dic.TryGetValue("ItemCode", sAns) Then
@@ -1015,7 +1022,7 @@ OK_EXIT:
 
                     ' PickFlag 1 is what the second pass in fProcInput looks for. PickFlag 0 rows
                     ' are the ones the first pass reserves stock for.
-                    affected_rows = dbClient.Execute("UPDATE SECTION SET PickFlag='1' , StockLctn='" & fSqlText(pstrLocation) & _
+                    affected_rows = dbClient.Execute("UPDATE PACKCP SET PickFlag='1' , StockLctn='" & fSqlText(pstrLocation) & _
                         "' , PlanSerial='" & fSqlText(pstrSerial) & "' , ItemMCode='" & fSqlText(pstrCaseType) & "' WHERE " & skey3)
 
 
@@ -1028,7 +1035,7 @@ OK_EXIT:
 
                 ' The display key joins the carton number (characters 21-25 of ItemCode), the
                 ' location ("?????" when there is no stock) and ItemInCode. CInt throws on a blank
-                ' or non-numeric BunkatuJ after the SECTION update has already been made, and the
+                ' or non-numeric BunkatuJ after the PACKCP update has already been made, and the
                 ' catch then returns -1.
                 gstrctPPDisp.fSetQty(gstrctPPDisp.strCrtnNo & pstrLocation & sOpe(1), CInt(RTrim(strBunkatuJ)), 0)
                 gstrctPPDisp.fSetPkg(gstrctPPDisp.strCrtnNo & pstrLocation & sOpe(1), 1, 0)

@@ -52,7 +52,7 @@ Public Class MainForm
 
         Select Case tmpKeyCode
 
-            Case Is = "Return"
+            Case Is = Keys.Return.ToString()
                 ' Only a result of 0 counts as success; any other value shows the warning and
                 ' returns without setting gintStatus or closing, so the screen stays open.
                 Dim intRet As Integer = CInt(fPicsAllCancel())

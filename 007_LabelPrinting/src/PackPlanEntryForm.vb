@@ -64,7 +64,7 @@ Public Class PackPlanEntryForm
             '----------
             '   Enter button
             '----------
-            Case "Return"
+            Case Keys.Return.ToString()
                 ' A result of -1 shows the DB error box and -2 returns silently. In both cases the
                 ' index is not advanced and the operator stays on this screen.
                 intRet = fInvalidatePKCP()

@@ -120,7 +120,7 @@ Public Class PackageDisplayForm
         ' Keys are matched by their enum name, so each case label must match a Keys name exactly.
         Select Case e.KeyCode.ToString()
 
-            Case "Return"
+            Case Keys.Return.ToString()
                 ' The index is reset to 0 before every lookup that Enter starts.
                 gstrctCALNOREX.intIndex = 0
                 If fSearchPackCP(2) = -1 Then      'Get the data from DB 

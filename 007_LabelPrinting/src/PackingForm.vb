@@ -1182,7 +1182,7 @@ Public Class PackingForm
     Private Sub PackingForm_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
 
         Select Case e.KeyCode.ToString()
-            Case "Return"
+            Case Keys.Return.ToString()
                 '//何もしない
 
 
@@ -1191,11 +1191,11 @@ Public Class PackingForm
 
             Case "F2"
                 '//完了ボタン
-                If Not fFnc_WrpMsg("E", G_CONST_MID_E2E50, "ND", 2) = "Return" Then
+                If Not fFnc_WrpMsg("E", G_CONST_MID_E2E50, "ND", 2) = Keys.Return Then
                     Exit Sub
                 End If
 
-                ' Runs only after the confirmation returned "Return". fItemNotPack has to return
+                ' Runs only after the confirmation returned Keys.Return (Enter). fItemNotPack has to return
                 ' 0, otherwise the key does nothing more.
                 If fItemNotPack(gstrctPPDispPart.strItemInCode) = 0 Then
                     '//1枚目の出庫ロケーションの引き当てを行う

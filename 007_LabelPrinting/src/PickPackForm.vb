@@ -190,7 +190,7 @@ Public Class PickPackForm
         key = e.KeyCode.ToString
 
         Select Case key
-            Case "Return"
+            Case Keys.Return.ToString()
                 intRet = fZeroPicked()
                 If intRet <> 0 Then
                     MessageBox.Show("    Push 1", "DB Error", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)

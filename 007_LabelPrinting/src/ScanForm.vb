@@ -75,6 +75,7 @@ Public Class ScanForm
 
             '' エラーメッセージを表示
             fFnc_WrpMsg("E", G_CONST_MID_E5E05, MODULE_NAME_ND, 1)
+            Exit Sub
 
         End If
 
@@ -251,14 +252,13 @@ Public Class ScanForm
                 End If
 
                 strKey(0) = "HTNumber"
-                ' strHdNo is the terminal number that StartupForm stores, and it is placed in the
-                ' WHERE clause without quotes.
+                ' strHdNo is the terminal number that StartupForm stores.
                 strValue(0) = gstrctKDHT.strHdNo
 
 
                 ''マスタ更新処理
 
-                affected_rows = dbClient.Execute("UPDATE HTCTRL SET EmplCode='" & Replace(gstrctKDHT.strUserNo, "'", "''") & "' WHERE " & strKey(0) & "=" & strValue(0))
+                affected_rows = dbClient.Execute("UPDATE HTCTRL SET EmplCode='" & Replace(gstrctKDHT.strUserNo, "'", "''") & "' WHERE " & strKey(0) & "='" & Replace(strValue(0), "'", "''") & "'")
 
 
                 lngRes = 0

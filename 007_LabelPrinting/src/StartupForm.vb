@@ -33,7 +33,7 @@ Public Class StartupForm
             Dim intRes As Integer
 
             ' 端末Noを保持
-            gstrctKDHT.strHdNo = structStart.term_dev
+            gstrctKDHT.strHdNo = Command().Trim()
 
             ' 初期設定
             ' --------------------------------------------------------------------------
@@ -224,7 +224,7 @@ Public Class StartupForm
  ) Handles Me.KeyDown
         ' Enter goes on to G_STATUS_CALL, F2 ends the application, and F1 does nothing.
         Select Case e.KeyCode.ToString
-            Case "Return"
+            Case Keys.Return.ToString()
 
                 gintStatus = G_STATUS_CALL
                 Me.Close()

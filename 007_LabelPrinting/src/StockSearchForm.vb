@@ -42,7 +42,7 @@ Public Class StockSearchForm
         Select Case e.KeyCode.ToString
             ' fSearchStock results: -1 shows a DB error and stays open, -2 exits with gintStatus
             ' 12, and any other value exits with gintStatus 4.
-            Case "Return"
+            Case Keys.Return.ToString()
 
                 intReturn = fSearchStock()
 

@@ -396,10 +396,10 @@ Module modPublic
         Try
             'パラメータに固定長でスペースを追加
             intSpaceCount = 12 - Len(pstrPGName)
-            strPGName = Microsoft.VisualBasic.Left(pstrPGName & Space(intSpaceCount), 12)
+            strPGName = Microsoft.VisualBasic.Left(pstrPGName & Space(12), 12)
 
             intSpaceCount = 30 - Len(pstrSubName)
-            strSubName = Microsoft.VisualBasic.Left(pstrSubName & Space(intSpaceCount), 30)
+            strSubName = Microsoft.VisualBasic.Left(pstrSubName & Space(30), 30)
 
             '日付、時刻データ取得
             strTime = fgetDefaultTime(":")
@@ -539,7 +539,7 @@ Module modPublic
 
         On Error Resume Next
         'アプリケーションのパス取得
-        Return Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
+        Return Path.GetDirectoryName(New Uri(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase).LocalPath)
 
     End Function
 

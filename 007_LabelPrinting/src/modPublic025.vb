@@ -325,8 +325,8 @@ Module modPublic025
                 strBunkatuJ = ""
                 intCntKey = 0
 
-                ' An empty result for the current carton returns -1 at once, without trying
-                ' further cartons or the group-wide search.
+                ' An empty result for the current carton goes on to the next carton or the
+                ' group-wide search, as a row of another carton does.
                 If tmpStr.Count > 0 Then
                     Do While Not bFound
                         recData = tmpStr(intCntKey)
@@ -399,9 +399,6 @@ Module modPublic025
                             Exit Do
                         End If
                     Loop
-                Else
-                    fSearchPackCP = -1
-                    Exit Function
                 End If
 
                 If bFound Then
@@ -993,7 +990,7 @@ Module modPublic025
                 ' loops must all be raised together.
                 tmpSQL = "INSERT INTO PACKCJ ("
                 For intCntKey = 0 To 53
-                    tmpSQL = tmpSQL & strSqlFields(intCntKey) & ","
+                    tmpSQL = tmpSQL & strSqlFields(intCntKey) & If(intCntKey <> 53, ",", "")
                 Next
                 tmpSQL = tmpSQL & " ) " & "VALUES" & " ("
                 For intCntKey = 0 To 53
@@ -1826,7 +1823,7 @@ Exit_ErrEnd:
             Dim strPlanSerial As String = ""
 
             If tmpStrCP.Count > 0 Then
-                recData = tmpStr(0)
+                recData = tmpStrCP(0)
 
                 '変数の初期化
                 Dim strValue As String = Nothing
@@ -1837,7 +1834,7 @@ Exit_ErrEnd:
                 If recData.TryGetValue("ItemInCode", strValue) Then
                     strItemInCode = RTrim(strValue)
                 End If
-                If recData.TryGetValue("sPlanSerial", strValue) Then
+                If recData.TryGetValue("PlanSerial", strValue) Then
                     strPlanSerial = RTrim(strValue)
                 End If
 
@@ -2606,9 +2603,7 @@ Exit_ErrEnd:
 
                         End If
                     Else
-                        ' 0 is returned only when a row of another group or item code is met. An
-                        ' empty result, or one made only of this carton's rows with no "D", leaves
-                        ' -1.
+                        ' A row of another group or item code ends the carton's rows.
                         fCheckDelivery = 0
                         Exit Function
                     End If
@@ -2616,6 +2611,8 @@ Exit_ErrEnd:
                     intCntKey = intCntKey + 1
                 Loop While tmpStr.Count <> intCntKey
             End If
+            ' The carton's rows (the only ones the key look-up returns) hold no "D".
+            fCheckDelivery = 0
         Catch ex As Exception
             fCheckDelivery = -1
             Call sErrLog(gAppName, "fCheckDelivery", ex.ToString)

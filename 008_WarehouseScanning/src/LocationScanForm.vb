@@ -15,8 +15,7 @@ Public Class LocationScanForm
     ''' <remarks></remarks>
     Enum M1015_STATUS As Integer
         ''' <summary>
-        ''' The status is not reset between scans, so each rejection path must set it before
-        ''' returning.
+        ''' Set by fProcInput on every scan; INIT after an accepted item.
         ''' </summary>
         INIT = 0
         NOTCODE
@@ -108,6 +107,7 @@ Public Class LocationScanForm
             Select Case mint1015status
 
                 Case M1015_STATUS.INIT
+                    sDisp1015()
 
                 Case M1015_STATUS.NOTCODE
                     Call sBeepSound(modPublicHT.BEEP_TYPE.A, modPublicHT.BEEP_SELECTION.NG)
@@ -320,6 +320,7 @@ Public Class LocationScanForm
             gstrctS1000.strSerialNo = wstrSerialNo
 
             fProcInput = 0                             '処理は正常終了
+            mint1015status = M1015_STATUS.INIT
 
             'スキャンバーコードを記録する
             gstrctS1000.strScanCode(gstrctS1000.lngCntItem) = pstrInput

@@ -77,7 +77,7 @@ Public Class ScanInputForm
             fFnc_WrpMsg("E", _
                            G_CONST_MID_E1E05, _
                            "ND", 1)
-
+            Exit Sub
         End If
 
         Dim rtn As Integer = fProcInput(result)

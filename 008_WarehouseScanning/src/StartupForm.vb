@@ -172,9 +172,9 @@ Public Class StartupForm
         Dim vv(0) As String
         fGetCountry = -1
         Try
-            ' The terminal number comes from term_dev of the startup structure. It is the HTCTRL
+            ' The terminal number (term_dev) comes from the command line. It is the HTCTRL
             ' key for every later query and update in this form.
-            gstrctKDHT.strHdNo = wstrctStartup.term_dev
+            gstrctKDHT.strHdNo = Command().Trim()
 
             querycond = ""
             querycond = "HTNumber = '" & fSqlText(gstrctKDHT.strHdNo) & "'"

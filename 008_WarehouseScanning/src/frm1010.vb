@@ -122,6 +122,7 @@ Partial Public Class frm1010
             '               合っているとき
             Select Case mint1010status
                 Case M1010_STATUS.INIT
+                    sDisp1010()
                 Case M1010_STATUS.SHUTDOWN
                     '２）シャットダウン操作の場合
                     '   １）他のステータスを終了
@@ -242,9 +243,8 @@ Partial Public Class frm1010
                 Return 0
 
             ElseIf pstrInput.StartsWith("OP") Then
-                ' This branch never sets mint1010status, and with a zero rack total it writes
-                ' nothing. The OnScan handler then acts on whatever status the previous scan
-                ' left.
+                ' With a zero rack total this branch writes nothing.
+                mint1010status = M1010_STATUS.INIT
                 If gstrctS1000.lngCntRack <> 0 Then
                     If pstrInput <> "OP999999999999" Then
                         ' Scanned text after "OP" becomes part of a file name, so the resolved
@@ -296,13 +296,13 @@ Partial Public Class frm1010
 
     Private Function fIsInFolder(ByVal pstrBase As String, ByVal pstrPath As String) As Boolean
         Try
-            Dim strBase As String = System.IO.Path.GetFullPath(pstrBase)
+            Dim strBase As String = System.IO.Path.GetFullPath(pstrBase.Replace("\", System.IO.Path.DirectorySeparatorChar))
             ' The trailing separator keeps a sibling folder such as "FTP2" from passing the
             ' prefix test against "FTP".
             If Not strBase.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()) Then
                 strBase = strBase + System.IO.Path.DirectorySeparatorChar
             End If
-            Dim strFull As String = System.IO.Path.GetFullPath(pstrPath)
+            Dim strFull As String = System.IO.Path.GetFullPath(pstrPath.Replace("\", System.IO.Path.DirectorySeparatorChar))
             Return strFull.StartsWith(strBase, StringComparison.OrdinalIgnoreCase)
         Catch ex As Exception
             ' Any path the framework cannot resolve counts as outside the folder, so the scan

@@ -492,8 +492,7 @@ Public Class frmPMMV2010
             item1 = ""
             item2 = ""
 
-            If Me.tmpStr_wstrTblKey.Count > 0 Then
-                dic = tmpStr(0)
+            For Each dic In Me.tmpStr_wstrTblKey
                 Dim val As String = Nothing
                 If dic.TryGetValue("ItemId", val) Then
                     item = val
@@ -509,7 +508,6 @@ Public Class frmPMMV2010
                 structHTSUb.ItemCode = item1.ToString.PadRight(30)
                 strStat = item2.ToString.PadRight(2)
 
-            End If
 
             ' This is a string comparison, so the padding to two characters matters. A stored "50"
             ' or "5 " counts as above "30", but "30" does not. Rows above "30" are treated as
@@ -523,11 +521,12 @@ Public Class frmPMMV2010
 
             End If
 
-            ' Grows SUB_ITEM to ITEM_COUNT + 1 elements and appends at index ITEM_COUNT. Only the
-            ' first row of the query result is added per scan.
+            ' Grows SUB_ITEM to ITEM_COUNT + 1 elements and appends at index ITEM_COUNT, for each row of
+            ' the move.
             ReDim Preserve gstructHtData.SUB_ITEM(gstructHtData.ITEM_COUNT)
             gstructHtData.SUB_ITEM(gstructHtData.ITEM_COUNT) = structHTSUb
             gstructHtData.ITEM_COUNT += 1
+            Next
 
             Return True
 

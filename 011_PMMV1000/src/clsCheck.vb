@@ -75,7 +75,8 @@ Public Class clsCheck
 
         blnGetData = False
         fGetCountry = False
-        strHdNo = M_ST.term_dev
+        strHdNo = Command().Trim()
+        clsPublicHT.PPHT_STR.strHdNo = strHdNo
 
         Dim blnCommit As Boolean = False
 
@@ -215,7 +216,7 @@ Public Class clsCheck
 
                 ' The result of fParamShow is zero-padded to three characters, so "7" becomes
                 ' "007". PadLeft does not truncate longer results.
-                strCountry = clsPublic.fParamShow(strCountry_value.ToString(), clsPublic.SHOW_PARAM.Num, 0, 0).PadLeft(3, "0")
+                strCountry = gclsPub.fParamShow(strCountry_value.ToString(), clsPublic.SHOW_PARAM.Num, 0, 0).PadLeft(3, "0")
                 Dim strUser As String
                 strUser = strWorkEmplCode_value.ToString()
                 ' These fields are copied whenever a row exists, before the country is examined.

@@ -133,7 +133,13 @@ Public Class clsGetSeq
     '  備考：
     '========================================================
     Private Function wfExistMoveSeq(ByRef pExist As Boolean, ByRef GetSeq As Integer) As Boolean
-
+        Dim strKey() As String, strKeyValue() As String
+        Call wsSearchKey(strKey, strKeyValue)
+        tmpStr = dbClient.Query("SELECT * FROM MOVESEQ WHERE " & wfPairs(strKey, strKeyValue, " and "))
+        ' The number taken is the stored sequence + 1, or 1 for the first move of the group that day.
+        pExist = tmpStr.Count > 0
+        GetSeq = If(pExist, CInt(tmpStr(0)("Seq")) + 1, 1)
+        Return True
     End Function
 
     '=========== [主要処理] ================================
@@ -142,7 +148,20 @@ Public Class clsGetSeq
     '  備考：
     '========================================================
     Private Function wfSetMoveSeq(ByVal pExist As Boolean, ByVal GetSeq As Integer) As Boolean
+        Dim strKey() As String, strKeyValue() As String, strWhere() As String, strWhereVal() As String
+        Call wsSetKey(strKey, strKeyValue, GetSeq)
+        Call wsSearchKey(strWhere, strWhereVal)
+        If pExist Then
+            affected_rows = dbClient.Execute("UPDATE MOVESEQ SET " & wfPairs(strKey, strKeyValue, " , ") & " WHERE " & wfPairs(strWhere, strWhereVal, " and "))
+        Else
+            affected_rows = dbClient.Execute("INSERT INTO MOVESEQ (" & String.Join(",", strKey) & ") VALUES ('" & String.Join("','", strKeyValue.Select(Function(v) Replace(v, "'", "''"))) & "')")
+        End If
+        Return affected_rows > 0
+    End Function
 
+    ' col='value' terms joined by pstrSep, quotes doubled.
+    Private Function wfPairs(ByVal pstrKey() As String, ByVal pstrKeyValue() As String, ByVal pstrSep As String) As String
+        Return String.Join(pstrSep, pstrKey.Select(Function(k, i) k & "='" & Replace(pstrKeyValue(i), "'", "''") & "'"))
     End Function
 
     '=========== [主要処理] ================================

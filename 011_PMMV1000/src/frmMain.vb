@@ -18,7 +18,7 @@ Public Class frmMain
         gstrFuncName = "frm_Load"
 
         Try
-            If fGetCountry() = False Then
+            If gclsCheck.fGetCountry() = False Then
                 MessageBox.Show("    Push 1", "DB Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
                 ' gintStatus is set before Close in every branch, so it already holds the outcome
                 ' when the form closes.

@@ -8,7 +8,7 @@ Imports SmartDeviceProject2.MainModule
 Imports BtScan2
 
 ''' <summary>
-''' Employee sign-in screen. A scanned card is checked, looked up in HTTITLE, and recorded against
+''' Employee sign-in screen. A scanned card is checked, looked up in PICSUSER, and recorded against
 ''' this terminal's HTCTRL row. mintStatus then decides whether the form closes or waits for another
 ''' scan.
 ''' </summary>
@@ -214,6 +214,8 @@ Public Class frmPMMV1005
                 ' MOVE_FROM tells the caller to open the next screen after this form closes.
                 Case M_STATUS.DONE
                     '次画面へ
+                    RemoveHandler btScanLib.OnScan, AddressOf Me.btScanLib_OnScan
+                    btScanLib.Disable()
                     gintStatus = G_ENUM_STATUS.MOVE_FROM
                     Me.Close()
             End Select
@@ -469,9 +471,9 @@ Public Class frmPMMV1005
             strWK = ""
             strWK = strKeyCol(0) & " = '" & Replace(strKeyVal(0), "'", "''") & "'" & " and " & _
             strKeyCol(1) & " = '" & Replace(strKeyVal(1), "'", "''") & "'"
-            ' HTTITLE is matched on both EmplCode and System. The values are fixed-width and
+            ' PICSUSER is matched on both EmplCode and System. The values are fixed-width and
             ' space-padded.
-            tmpStr = dbClient.Query("SELECT * FROM HTTITLE WHERE " & strWK)
+            tmpStr = dbClient.Query("SELECT * FROM PICSUSER WHERE " & strWK)
 
             userinfo = New Dictionary(Of String, String)
             If tmpStr.Count > 0 Then

@@ -75,7 +75,6 @@ Public Class frmPMMV1010
             wsDisp()
             wsMain()
 
-            Me.Close()
         Catch ex As Exception
             gintStatus = G_ENUM_STATUS.QUIT
             clsPublic.sErrLog(clsPublic.gAppName, gstrFuncName, ex.ToString)

@@ -691,7 +691,7 @@ Public Class frmPMMV1015
             If IsNumeric(mstructItem.Qty) = Nothing Then
                 mstructItem.Qty = "0"
             End If
-            mstructItem.Qty = fParamShow(mstructItem.Qty, SHOW_PARAM.Num, 0, 0)         '数量
+            mstructItem.Qty = gclsPub.fParamShow(mstructItem.Qty, SHOW_PARAM.Num, 0, 0)         '数量
 
             ' Bhk comes from the session data and is used both in the plan lookup key and in the
             ' record.
@@ -1052,7 +1052,7 @@ Public Class frmPMMV1015
                 Dim tmp_map_val As String = Nothing
                 ' tmp_map_get stays "" when the column is missing, so the comparison below still
                 ' runs, against a padded blank.
-                If tmp_map.TryGetValue(strKey(0), tmp_map_val) = True Then
+                If tmp_map.TryGetValue(strKey(1), tmp_map_val) = True Then
                     tmp_map_get = tmp_map_val
                 End If
 
@@ -1663,11 +1663,11 @@ Public Class frmPMMV1015
             wsSetKeyMoveJ(strKey, strKeyValue, pIndex, MoveNo)                  'Key会えた値をセット(Index指定)
 
             'Insert文の生成
-            strInsertQuery = "INSERT INTO PACKCP ("
+            strInsertQuery = "INSERT INTO MOVEJ ("
             ' The bound 38 must match ReDim(38) in wsSetKeyMoveJ: 39 column names and 39 values in
             ' the same index order.
             For i As Integer = 0 To 38
-                strInsertQuery = strInsertQuery + strKey(i) & ","
+                strInsertQuery = strInsertQuery + strKey(i) & If(i < 38, ",", "")
             Next
             strInsertQuery = strInsertQuery + " ) VALUES ("
 

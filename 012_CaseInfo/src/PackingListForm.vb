@@ -50,9 +50,6 @@ Public Class PackingListForm
             '予期せぬエラーが発生した時の処理
             sErrLog(gAppName, "PackingListForm_Load", ex.ToString())
 
-        Finally
-            ' Runs on every path, including success, so the form always closes once Load ends.
-            Me.Close()
         End Try
     End Sub
 

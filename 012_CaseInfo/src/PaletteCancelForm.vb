@@ -139,7 +139,7 @@ Public Class PaletteCancelForm
                     If RTrim(wkStrValues(1)) = RTrim(strItemGr) Then
                         ' The delete result in j is overwritten later, so only the plan reset
                         ' decides the return value.
-                        j = fDeletePackAP("DEL01")
+                        j = fDeletePackAP(fRowKey(oneRecord))
                     Else
                         Exit Do
                     End If
@@ -183,7 +183,7 @@ Public Class PaletteCancelForm
 
 
                     If RTrim(wkStrValues(1)) = RTrim(strItemGr2) Then
-                        j = fDeletePackAJ("DEL02")
+                        j = fDeletePackAJ(fRowKey(oneRecord))
                     Else
 
                         Exit Do
@@ -223,7 +223,7 @@ Public Class PaletteCancelForm
         strKey = e.KeyCode.ToString
 
         Select Case strKey
-            Case "Return"
+            Case Keys.Return.ToString()
                 If fCancelPallete() = 1 Then
                     intRtn = 0
                     ' A quantity failure leaves the form open with gintStatus unchanged. A

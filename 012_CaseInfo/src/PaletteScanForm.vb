@@ -482,7 +482,7 @@ Public Class PaletteScanForm
                                     strCriteria = strCriteria & " and " & strField(5) & " = '" & fSqlText(strValue(5)) & "'"
                                     strCriteria = strCriteria & " and " & strField(6) & " = '" & fSqlText(strValue(6)) & "'"
 
-                                    affected_rows = dbClient.Execute("UPDATE SECTION SET CarryOutSectionId='" & _
+                                    affected_rows = dbClient.Execute("UPDATE PACKAP SET CarryOutSectionId='" & _
                                                 fSqlText(gstrctKDPL.strSectionID) & "' , CarryOutSection='" & fSqlText(gstrctKDPL.strSection) & "'" & " WHERE " & _
                                                 strCriteria)
                                     ' If the update changes nothing, the function fails at once.

@@ -70,7 +70,7 @@ Public Class PalletStatusForm
         Dim msg As String = ""
 
         Select Case e.KeyCode.ToString()
-            Case "Return"
+            Case Keys.Return.ToString()
                 gstrctPLDispHead.initialize()
                 gstrctPLDispData.initialize()
 

@@ -181,9 +181,8 @@ Public Class ScanForm
 
                 strKeyName(0) = "HTNumber"
                 strTableData(0) = modConstKDPL.gstrctKDHT.strHdNo
-                ' HTNumber is compared unquoted, so strHdNo goes into the SQL as written. DONE is
-                ' set whatever the affected row count.
-                affected_rows = dbClient.Execute("UPDATE HTCTRL SET EmplCode='" & Replace(modConstKDPL.gstrctKDHT.strUserNo, "'", "''") & "' WHERE " & strKeyName(0) & "=" & strTableData(0))
+                ' DONE is set whatever the affected row count.
+                affected_rows = dbClient.Execute("UPDATE HTCTRL SET EmplCode='" & Replace(modConstKDPL.gstrctKDHT.strUserNo, "'", "''") & "' WHERE " & strKeyName(0) & "='" & Replace(strTableData(0), "'", "''") & "'")
                 lngRtn = 0
                 mint1005status = M1005_STATUS.DONE
             ElseIf tmpStr.Count = 0 Then

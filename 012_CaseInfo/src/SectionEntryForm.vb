@@ -45,8 +45,6 @@ Public Class SectionEntryForm
 
             If intErr <> 0 Then Err.Raise(-2147221503, gAppName, "WarpError")
 
-            '終了処理
-            Me.Close()
 
         Catch ex As Exception
             '予期せぬエラー
@@ -314,9 +312,8 @@ Public Class SectionEntryForm
 
                         strWhereColumn(0) = "HTNumber"
                         strWhereValue(0) = gstrctKDHT.strHdNo
-                        ' strHdNo is placed without quotes, so it must be numeric text. The
-                        ' section values are quoted, with single quotes doubled.
-                        affected_rows = dbClient.Execute("UPDATE HTCTRL SET SectionID='" + Replace(gstrctKDHT.strSectionID, "'", "''") + "' , Section='" + Replace(gstrctKDHT.strSection, "'", "''") + "' WHERE " + strWhereColumn(0) + "=" + strWhereValue(0))
+                        ' Values are quoted, with single quotes doubled.
+                        affected_rows = dbClient.Execute("UPDATE HTCTRL SET SectionID='" + Replace(gstrctKDHT.strSectionID, "'", "''") + "' , Section='" + Replace(gstrctKDHT.strSection, "'", "''") + "' WHERE " + strWhereColumn(0) + "='" + Replace(strWhereValue(0), "'", "''") + "'")
                         fProcInput = 0
 
                         mint1010status = M1010_STATUS.DONE

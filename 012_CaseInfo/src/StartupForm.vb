@@ -75,7 +75,7 @@ Public Class StartupForm
             End If
 
 
-            gstrctKDHT.strHdNo = uMWA_STARTUP.term_dev
+            gstrctKDHT.strHdNo = Command().Trim()
 
             'Get Country Data
             lngRtn = fGetCountry()
@@ -173,7 +173,7 @@ Public Class StartupForm
         strKey = e.KeyCode.ToString
 
         ' Return skips ahead to the next screen (status 1), and F2 quits.
-        If "Return" = strKey Then
+        If Keys.Return.ToString() = strKey Then
             modConstKDPL.gintStatus = 1
             Me.Close()
         ElseIf "F1" = strKey Then

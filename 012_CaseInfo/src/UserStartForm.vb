@@ -59,7 +59,7 @@ Public Class UserStartForm
         Dim intRet As Integer
         Dim entkey As String = e.KeyCode.ToString
         Select Case entkey
-            Case "Return"
+            Case Keys.Return.ToString()
                 ' Only a return of -1 counts as failure. The form then stays open so Enter can be
                 ' retried. Any other value moves on with status 11.
                 intRet = fSetPlan("P", "", 0)

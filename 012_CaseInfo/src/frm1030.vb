@@ -454,6 +454,7 @@ CLEAR_HT:
         Dim strUpdValue(8) As String        'テーブル更新内容
         Dim strInput As String               '追加対応QC001INPUTデータ
         Dim tmpScan As Integer
+        Dim strUpdKey As String = ""          '更新するPackAPのキー
 
 
         fProcInput = -1
@@ -554,7 +555,7 @@ CLEAR_HT:
             'デフォルトパレットから来た場合、SP一致以外の条件で梱包済データを取得する
             If pstrInput.StartsWith("C") Then
                 ' A C label decoded with carton "00000" is looked up by fSearchPackAPEx instead of
-                ' by the case key. 1 goes on to the next-data search, 9 is NOTFOUND and -1 is a DB
+                ' by the case key. 1 goes on to the next-data search, 0 is NOTFOUND and -1 is a DB
                 ' error.
                 If gstrctPLDispData.strCartonNo = "00000" Then
                     'パレット検索（キーデータ：ケース見出し以外で検索）
@@ -568,7 +569,7 @@ CLEAR_HT:
                         '次データ検索
                         fProcInput = fSearchNextData()
 
-                    ElseIf intSubFlag = 9 Then
+                    ElseIf intSubFlag = 0 Then
                         '非該当処理
                         mint1030status = M1030_STATUS.NOTFOUND
                         fProcInput = 0
@@ -663,11 +664,11 @@ CLEAR_HT:
             struUpdName(8) = "TempSerial" : strUpdValue(8) = Space(6)
 
 
-            tmpErr = fOpenPackAP("PACKAPKEY02", "UPD_KEY01", struUpdName, strUpdValue, tmpScan)     '20110301
+            tmpErr = fOpenPackAP("PACKAPKEY02", strUpdKey, struUpdName, strUpdValue, tmpScan)     '20110301
 
             If tmpErr = 1 Then
 
-                tmpErr = fUpdProc("UPD_KEY01", tmpScan)     '20110307 Append 20110425
+                tmpErr = fUpdProc(strUpdKey, tmpScan)     '20110307 Append 20110425
 
                 If tmpErr = 1 Then  'SUCCESS
 
@@ -787,7 +788,7 @@ FIN:
 
     ''' <summary>
     ''' Finds recorded B rows for the current case and carton and updates each one through fUpdProc2
-    ''' with KEY_PACKAP2.
+    ''' with that row's key.
     ''' </summary>
     Private Function fSearchSubSPM(ByVal pstrctPLData As KDPL_DISP_DATA _
                                       , Optional ByVal pstrKeyFlag As Integer = 0) As Integer
@@ -867,7 +868,7 @@ FIN:
 
                             ' A -1 here ends the loop, but if an earlier row already succeeded the
                             ' result stays 1.
-                            intRtn = fUpdProc2(KEY_PACKAP2, pstrKeyFlag, 0)      '20110307
+                            intRtn = fUpdProc2(fRowKey(records), pstrKeyFlag, 0)      '20110307
                             If intRtn = -1 Then
                                 Exit Try
                             Else
@@ -963,7 +964,7 @@ FIN:
         strbuf = e.KeyCode.ToString
 
         Select Case strbuf
-            Case "Return"
+            Case Keys.Return.ToString()
                 'HDNo検索
                 intRtn = fSearchKey(gstrctKDHT.strHdNo, gstrctKDPL.strSearchKey)
                 If intRtn <> 0 Then  'DBｴﾗｰ

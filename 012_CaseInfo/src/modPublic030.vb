@@ -150,7 +150,7 @@ Module modPublic030
     Private Function fMakePackAJ(ByVal pstrKey As String, Optional ByVal pintPartFlag As Integer = 0, Optional ByVal pintBatchFlag As Integer = 0) As Integer
         Dim i As Integer                            '   カウンタ
         Dim strSql As String                        'sql文
-        Dim strFields(57) As String                 'フィールド名
+        Dim strFields() As String = {"HandyNo", "PicsType", "Cstmid", "CstmCode", "TrSectionId", "TrSection", "Flag", "WKSumDate", "ProductDate", "Shift", "Line", "PackNo", "PaletteID", "ItemGr", "ItemID", "ItemCode", "ItemMCode", "ItemCodeDisp", "ItemInID", "ItemInCode", "ItemInCodeDisp", "PackQtyP", "PackQtyJ", "CaseQty", "CenterCode", "Bhk", "SortLctn1", "SortLctn2", "SortLctn3", "DisplayLctn", "PairLctn", "StockLctn", "PlanSerial", "SerialNo", "TempSerial", "ScanDate", "ScanTime", "UserNo", "StartDate", "StartTime", "EndDate", "EndTime", "PartID", "HosoYou", "HosoTan", "HosoZai", "Inz", "SetDaisu", "PalLctn", "OffDate", "OffTime", "S6030", "PartName", "BunkatuJ", "CartonType", "CarryOutSectionId", "CarryOutSection", "Filler"}                 'フィールド名
         Dim strValue(57) As String                  '値
         Dim strScanDate As String                   '日付
         Dim strScanTime As String                   '時刻
@@ -225,8 +225,8 @@ Module modPublic030
             strScanTime = fgetDefaultTime("")
             strUserNo = gstrctKDHT.strUserNo
 
-            ' Only the first PACKAP row whose Flag equals the key is copied.
-            tmpStr = dbClient.Query("SELECT * FROM PACKAP WHERE Flag='" & fSqlValue(pstrKey) & "'")
+            ' Only the first PACKAP row that the key condition selects is copied.
+            tmpStr = dbClient.Query("SELECT * FROM PACKAP WHERE " & pstrKey)
 
             strHandyNo = ""
             strPicsType = ""
@@ -442,28 +442,28 @@ Module modPublic030
                     strOffDate = RTrim(fieldvalue)
                 End If
                 If rsPackAP.TryGetValue(strFields(50), fieldvalue) Then
-                    strEndDate = RTrim(fieldvalue)
+                    strOffTime = RTrim(fieldvalue)
                 End If
                 If rsPackAP.TryGetValue(strFields(51), fieldvalue) Then
-                    strEndTime = RTrim(fieldvalue)
+                    strS6030 = RTrim(fieldvalue)
                 End If
                 If rsPackAP.TryGetValue(strFields(52), fieldvalue) Then
-                    strPartID = RTrim(fieldvalue)
+                    strPartName = RTrim(fieldvalue)
                 End If
                 If rsPackAP.TryGetValue(strFields(53), fieldvalue) Then
-                    strHosoYou = RTrim(fieldvalue)
+                    strBunkatuJ = RTrim(fieldvalue)
                 End If
                 If rsPackAP.TryGetValue(strFields(54), fieldvalue) Then
-                    strHosoTan = RTrim(fieldvalue)
+                    strCartonType = RTrim(fieldvalue)
                 End If
                 If rsPackAP.TryGetValue(strFields(55), fieldvalue) Then
-                    strHosoZai = RTrim(fieldvalue)
+                    strCarryOutSectionId = RTrim(fieldvalue)
                 End If
                 If rsPackAP.TryGetValue(strFields(56), fieldvalue) Then
-                    strInz = RTrim(fieldvalue)
+                    strCarryOutSection = RTrim(fieldvalue)
                 End If
                 If rsPackAP.TryGetValue(strFields(57), fieldvalue) Then
-                    strSetDaisu = RTrim(fieldvalue)
+                    strFiller = RTrim(fieldvalue)
                 End If
 
 
@@ -614,7 +614,7 @@ Module modPublic030
                 For i = 0 To 57
                     strSql = strSql & strFields(i) & ","
                 Next i
-                strSql = strSql & " ) VALUES ("
+                strSql = strSql.TrimEnd(","c) & " ) VALUES ("
                 ' Every value is quoted with its quotes doubled. The last one gets no trailing
                 ' comma.
                 For i = 0 To 57
@@ -702,6 +702,7 @@ Module modPublic030
                 ' five key values.
                 If pintFlag = -1 Then
                     rsPackAP = tmpStr(intCount)
+                    pstrKey = fRowKey(rsPackAP)
 
                     Dim fieldvalue As String = Nothing
                     If rsPackAP.TryGetValue(Keys(0), fieldvalue) Then
@@ -747,6 +748,7 @@ Module modPublic030
                     ' at least one row, so tmpStr(0) exists.
                     Do
                         rsPackAP = tmpStr(intCount)
+                        pstrKey = fRowKey(rsPackAP)
 
                         Dim fieldvalue As String = Nothing
                         If rsPackAP.TryGetValue(Keys(0), fieldvalue) Then
@@ -966,7 +968,7 @@ Module modPublic030
             strSql = strSql & " and " & strSelect(6) & " = '" & fSqlValue(strWhere(6)) & "'"
             strSql = strSql & " and " & strSelect(7) & " = '" & fSqlValue(strWhere(7)) & "'"
 
-            tmpStr = dbClient.Query("SELECT * FROM PACKAP WHERE " & strSql)
+            Dim lstAP As List(Of Dictionary(Of String, String)) = dbClient.Query("SELECT * FROM PACKAP WHERE " & strSql)
 
             rsPackAP = New Dictionary(Of String, String)
 
@@ -977,9 +979,9 @@ Module modPublic030
             strItemCode = ""
 
             intCount = 0
-            If tmpStr.Count > 0 Then
+            If lstAP.Count > 0 Then
                 Do
-                    rsPackAP = tmpStr(intCount)
+                    rsPackAP = lstAP(intCount)
 
                     Dim fieldvalue As String = Nothing
                     If rsPackAP.TryGetValue(strSelect(0), fieldvalue) Then
@@ -1002,10 +1004,9 @@ Module modPublic030
                     ' three blank keys are left to the query.
                     If RTrim(strWhere(0)) = RTrim(strFlag) AndAlso RTrim(strWhere(1)) = RTrim(strPaletteID) AndAlso RTrim(strWhere(2)) = RTrim(strItemGr) AndAlso RTrim(strWhere(3)) = RTrim(strItemID) AndAlso RTrim(strWhere(4)) = RTrim(strItemCode) Then
 
-                        ' The fixed string is passed as the key. fMakePackAJ selects PACKAP rows
-                        ' whose Flag equals it, not the row just matched here. Batch flag 1 makes
-                        ' SerialNo come from TempSerial.
-                        Dim strKey As String = "KEY_PACKAP1"
+                        ' The key of the row just matched is passed on. Batch flag 1 makes SerialNo
+                        ' come from TempSerial.
+                        Dim strKey As String = fRowKey(rsPackAP)
 
                         ' fUpdProc2 returns only 1 or -1. A failure stops the loop at once, and
                         ' rows already processed stay moved.
@@ -1020,7 +1021,7 @@ Module modPublic030
                     ' row was handled.
                     intCount = intCount + 1
 
-                Loop Until tmpStr.Count = intCount
+                Loop Until lstAP.Count = intCount
             End If
 
         Catch ex As Exception
@@ -1040,6 +1041,15 @@ Module modPublic030
                 End If
             End If
         End Try
+    End Function
+    ''' <summary>
+    ''' The key 0 condition of one PACKAP/PACKAJ row, e.g. "PaletteID = 'A' and ItemGr = '...' and ...".
+    ''' </summary>
+    Function fRowKey(ByVal prow As Dictionary(Of String, String)) As String
+        fRowKey = "PaletteID = '" & fSqlValue(prow("PaletteID")) & "'"
+        For Each strField As String In New String() {"ItemGr", "ItemID", "ItemCode", "ItemInID", "ItemInCode", "TempSerial"}
+            fRowKey = fRowKey & " and " & strField & " = '" & fSqlValue(prow(strField)) & "'"
+        Next
     End Function
     'SQL文字列リテラル用に引用符を二重化する
     Private Function fSqlValue(ByVal pstrValue As String) As String

@@ -86,7 +86,7 @@ Module modPublicKDPL
                 gstrctKDHT.strHdNo.PadLeft(8) & _
                 gstrctAlratraCase.AlratraCaseNo & _
                 gstrctAlratraCase.Line & _
-                gstrctAlratraCase.PackSeq.PadLeft(6) & _
+                (gstrctAlratraCase.PackSeq & "").PadLeft(6) & _
                 lstr_TmpStr2.PadRight(18)
 
             ' create folder name
@@ -169,7 +169,7 @@ Module modPublicKDPL
     '
     'Overview       : Delete record from PackAP table
     '
-    'Argument       : ByVal pstrKey    (IN) Flag Value for deletion
+    'Argument       : ByVal pstrKey    (IN) Key condition of the rows to delete
     '
     'Return value   :  0 : Success
     '                 -1 : Error         <Error Code>
@@ -179,8 +179,8 @@ Module modPublicKDPL
         Dim lint_retValue As Integer = -1
 
         Try
-            ' Removes every row with this Flag. Finding no rows still returns 0.
-            affected_rows = dbClient.Execute("DELETE FROM PACKAP WHERE Flag='" & fSqlText(pstrKey) & "'")
+            ' Removes every row the key selects. Finding no rows still returns 0.
+            affected_rows = dbClient.Execute("DELETE FROM PACKAP WHERE " & pstrKey)
 
             lint_retValue = 0
 
@@ -196,7 +196,7 @@ Module modPublicKDPL
     '
     'Overview       : Delete record from PackAJ table
     '
-    'Argument       : ByVal pstrKey    (IN) Flag Value for deletion 
+    'Argument       : ByVal pstrKey    (IN) Key condition of the rows to delete
     '
     'Return value   :  0 : Success
     '                 -1 : Error         <Error Code>
@@ -206,8 +206,8 @@ Module modPublicKDPL
         Dim lint_retValue As Integer = -1
 
         Try
-            ' Removes every row with this Flag. Finding no rows still returns 0.
-            affected_rows = dbClient.Execute("DELETE FROM PACKAJ WHERE Flag='" & fSqlText(pstrKey) & "'")
+            ' Removes every row the key selects. Finding no rows still returns 0.
+            affected_rows = dbClient.Execute("DELETE FROM PACKAJ WHERE " & pstrKey)
 
             lint_retValue = 0
 
@@ -582,17 +582,17 @@ Module modPublicKDPL
 
     ' Name : fSearchPackAJ
     '
-    ' Overview : Searching records in HTCTRL that match the given keys
+    ' Overview : Searching records in PACKAJ that match the given keys
     '
     ' Return value : 1 - Found
     '                0 - Not found
     '               -1 - Error End
     '
     ''' <summary>
-    ''' Searches HTCTRL for a record that matches the given keys
+    ''' Searches PACKAJ for a record that matches the given keys
     ''' </summary>
-    ''' <param name="pstrKey">ByVal pstrKey() As String -ht.ctrl member names</param>
-    ''' <param name="pstrKeyValue">ByVal pstrKeyValue() As String -ht.ctrl member values</param>
+    ''' <param name="pstrKey">ByVal pstrKey() As String -PACKAJ column names</param>
+    ''' <param name="pstrKeyValue">ByVal pstrKeyValue() As String -PACKAJ column values</param>
     ''' <param name="pintFlag">Optional ByVal pintFlag As Integer = 2 -case number info</param>
     ''' <param name="pstrSerial">Optional ByVal pstrSerial As String = "" -This is the serial number that is being searched for.</param>
     Public Function fSearchPackAJ(ByVal pstrKey() As String, _
@@ -639,7 +639,7 @@ Module modPublicKDPL
                 End If
             Next
 
-            tmpStr = dbClient.Query("SELECT * FROM HTCTRL WHERE " & lstr_Where)
+            tmpStr = dbClient.Query("SELECT * FROM PACKAJ WHERE " & lstr_Where)
 
             packajrow = New Dictionary(Of String, String)
             lstr_PaletteID = ""
@@ -652,7 +652,7 @@ Module modPublicKDPL
             lstr_TempSerial = ""
             lintCount = 0
 
-            ' An empty result leaves the return value at -1, the same as an error, not 0.
+            fSearchPackAJ = 0
             If tmpStr.Count > 0 Then
 
                 ' With pintFlag -1 all six values must match. A match with a blank seventh value
@@ -666,12 +666,12 @@ Module modPublicKDPL
                         packajrow = tmpStr(lintCount)
 
                         tmp = Nothing
-                        If packajrow.TryGetValue("pstrKey(0)", tmp) Then lstr_PaletteID = tmp
-                        If packajrow.TryGetValue("pstrKey(1)", tmp) Then lstr_ItemGr = tmp
-                        If packajrow.TryGetValue("pstrKey(2)", tmp) Then lstr_ItemID = tmp
-                        If packajrow.TryGetValue("pstrKey(3)", tmp) Then lstr_ItemCode = tmp
-                        If packajrow.TryGetValue("pstrKey(4)", tmp) Then lstr_ItemInID = tmp
-                        If packajrow.TryGetValue("pstrKey(5)", tmp) Then lstr_ItemInCode = tmp
+                        If packajrow.TryGetValue(pstrKey(0), tmp) Then lstr_PaletteID = tmp
+                        If packajrow.TryGetValue(pstrKey(1), tmp) Then lstr_ItemGr = tmp
+                        If packajrow.TryGetValue(pstrKey(2), tmp) Then lstr_ItemID = tmp
+                        If packajrow.TryGetValue(pstrKey(3), tmp) Then lstr_ItemCode = tmp
+                        If packajrow.TryGetValue(pstrKey(4), tmp) Then lstr_ItemInID = tmp
+                        If packajrow.TryGetValue(pstrKey(5), tmp) Then lstr_ItemInCode = tmp
 
                         If RTrim(pstrKeyValue(0)) = RTrim(lstr_PaletteID) AndAlso _
                             RTrim(pstrKeyValue(1)) = RTrim(lstr_ItemGr) AndAlso _
@@ -715,13 +715,13 @@ Module modPublicKDPL
 
                         tmp = Nothing
 
-                        If packajrow.TryGetValue("pstrKey(0)", tmp) Then lstr_PaletteID = tmp
-                        If packajrow.TryGetValue("pstrKey(1)", tmp) Then lstr_ItemGr = tmp
-                        If packajrow.TryGetValue("pstrKey(2)", tmp) Then lstr_ItemID = tmp
-                        If packajrow.TryGetValue("pstrKey(3)", tmp) Then lstr_ItemCode = tmp
-                        If packajrow.TryGetValue("pstrKey(4)", tmp) Then lstr_ItemInID = tmp
-                        If packajrow.TryGetValue("pstrKey(5)", tmp) Then lstr_ItemInCode = tmp
-                        If packajrow.TryGetValue("pstrKey(6)", tmp) Then lstr_TempSerial = tmp
+                        If packajrow.TryGetValue(pstrKey(0), tmp) Then lstr_PaletteID = tmp
+                        If packajrow.TryGetValue(pstrKey(1), tmp) Then lstr_ItemGr = tmp
+                        If packajrow.TryGetValue(pstrKey(2), tmp) Then lstr_ItemID = tmp
+                        If packajrow.TryGetValue(pstrKey(3), tmp) Then lstr_ItemCode = tmp
+                        If packajrow.TryGetValue(pstrKey(4), tmp) Then lstr_ItemInID = tmp
+                        If packajrow.TryGetValue(pstrKey(5), tmp) Then lstr_ItemInCode = tmp
+                        If packajrow.TryGetValue(pstrKey(6), tmp) Then lstr_TempSerial = tmp
 
                         If RTrim(pstrKeyValue(0)) = RTrim(lstr_PaletteID) AndAlso _
                             RTrim(pstrKeyValue(1)) = RTrim(lstr_ItemGr) AndAlso _
@@ -732,7 +732,7 @@ Module modPublicKDPL
                             ' picks the rule. "C" needs ItemInID equal to the fifth value. "B"
                             ' needs ItemInCode equal to the sixth value. Any other code ends the
                             ' search with 0. A "C" or "B" row that is not accepted moves on to the
-                            ' next row, and running out of rows leaves the result at -1.
+                            ' next row, and running out of rows leaves the result at 0.
                             Select Case RTrim(lstr_ItemInCode)
 
                                 Case "C"

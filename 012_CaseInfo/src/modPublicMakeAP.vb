@@ -422,7 +422,7 @@ Module modPublicMakeAP
             strQuery = strQuery & " and " & strKeyAllSPM(12) & " = '" & strKeyAllValueSPM(12) & "'"
             strQuery = strQuery & " and " & strKeyAllSPM(13) & " = '" & strKeyAllValueSPM(13) & "'"
 
-            tmpStr = dbClient.Query("SELECT * FROM SPM WHERE " & strQuery)
+            Dim lstSPM As List(Of Dictionary(Of String, String)) = dbClient.Query("SELECT * FROM SPM WHERE " & strQuery)
 
             Dim workDictSPM As New Dictionary(Of String, String)
             Dim ValueSPM As String
@@ -464,10 +464,10 @@ Module modPublicMakeAP
 
 
             intSPMCnt = 0
-            If tmpStr.Count > 0 Then
+            If lstSPM.Count > 0 Then
                 While 1 = 1
 
-                    workDictSPM = tmpStr.Item(intSPMCnt)
+                    workDictSPM = lstSPM.Item(intSPMCnt)
 
                     If workDictSPM.TryGetValue(strKeyAllSPM(0), ValueSPM) Then
                         dbYYYYMMDD = RTrim(ValueSPM)
@@ -578,10 +578,10 @@ Module modPublicMakeAP
                             strQuery = strQuery & " and " & strKeySPM(5) & " = '" & strKeyAllValueSPM(5) & "'"
                             strQuery = strQuery & " and " & strKeySPM(6) & " = '" & strKeyAllValueSPM(6) & "'"
                             strQuery = strQuery & " and " & strKeySPM(7) & " = '" & strKeyAllValueSPM(7) & "'"
-                            strQuery = strQuery & " and " & strKeySPM(8) & " = '" & strKeyAllValueSPM(8) & "'"
-                            strQuery = strQuery & " and " & strKeySPM(9) & " = '" & strKeyAllValueSPM(9) & "'"
-                            strQuery = strQuery & " and " & strKeySPM(10) & " = '" & strKeyAllValueSPM(10) & "'"
-                            strQuery = strQuery & " and " & strKeySPM(11) & " = '" & strKeyAllValueSPM(11) & "'"
+                            strQuery = strQuery & " and " & strKeySPM(8) & " = '" & strKeyValueSPM(8) & "'"
+                            strQuery = strQuery & " and " & strKeySPM(9) & " = '" & strKeyValueSPM(9) & "'"
+                            strQuery = strQuery & " and " & strKeySPM(10) & " = '" & strKeyValueSPM(10) & "'"
+                            strQuery = strQuery & " and " & strKeySPM(11) & " = '" & strKeyValueSPM(11) & "'"
 
                             tmpStr = dbClient.Query("SELECT * FROM SUBSPM WHERE " & strQuery)
 
@@ -619,64 +619,64 @@ Module modPublicMakeAP
 
                                 workDictSPMS = tmpStr.Item(0)
 
-                                If workDictSPM.TryGetValue("YYYYMMDD", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("YYYYMMDD", ValueSPMS) Then
                                     subYYYYMMDD = RTrim(ValueSPMS)                                   'SUBSPM取得処理
                                 End If
-                                If workDictSPM.TryGetValue("Msc", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("Msc", ValueSPMS) Then
                                     subMsc = RTrim(ValueSPMS)
                                 End If
-                                If workDictSPM.TryGetValue("Pnt", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("Pnt", ValueSPMS) Then
                                     subPnt = RTrim(ValueSPMS)
                                 End If
-                                If workDictSPM.TryGetValue("Trm", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("Trm", ValueSPMS) Then
                                     subTrm = RTrim(ValueSPMS)
                                 End If
-                                If workDictSPM.TryGetValue("Gr", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("Gr", ValueSPMS) Then
                                     subGr = RTrim(ValueSPMS)
                                 End If
-                                If workDictSPM.TryGetValue("CartonFrom", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("CartonFrom", ValueSPMS) Then
                                     subCartonFrom = RTrim(ValueSPMS)
                                 End If
-                                If workDictSPM.TryGetValue("PartNo", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("PartNo", ValueSPMS) Then
                                     subPartNo = RTrim(ValueSPMS)
                                 End If
-                                If workDictSPM.TryGetValue("PartCL", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("PartCL", ValueSPMS) Then
                                     subPartCL = RTrim(ValueSPMS)
                                 End If
-                                If workDictSPM.TryGetValue("PartZnc", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("PartZnc", ValueSPMS) Then
                                     subPartZnc = RTrim(ValueSPMS)
                                 End If
-                                If workDictSPM.TryGetValue("CenterCode", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("CenterCode", ValueSPMS) Then
                                     subCenterCode = RTrim(ValueSPMS)
                                 End If
-                                If workDictSPM.TryGetValue("Inz", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("Inz", ValueSPMS) Then
                                     subInz = RTrim(ValueSPMS)
                                 End If
-                                If workDictSPM.TryGetValue("SetDaisu", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("SetDaisu", ValueSPMS) Then
                                     subSetDaisu = RTrim(ValueSPMS)
                                 End If
-                                If workDictSPM.TryGetValue("CartonTume", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("CartonTume", ValueSPMS) Then
                                     subCartonTume = RTrim(ValueSPMS)
                                 End If
-                                If workDictSPM.TryGetValue("CartonType", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("CartonType", ValueSPMS) Then
                                     subCartonType = RTrim(ValueSPMS)
                                 End If
-                                If workDictSPM.TryGetValue("HosoYou", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("HosoYou", ValueSPMS) Then
                                     subHosoYou = RTrim(ValueSPMS)
                                 End If
-                                If workDictSPM.TryGetValue("HosoTan", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("HosoTan", ValueSPMS) Then
                                     subHosoTan = RTrim(ValueSPMS)
                                 End If
-                                If workDictSPM.TryGetValue("HosoZai", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("HosoZai", ValueSPMS) Then
                                     subHosoZai = RTrim(ValueSPMS)
                                 End If
-                                If workDictSPM.TryGetValue("PartID", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("PartID", ValueSPMS) Then
                                     subPartID = RTrim(ValueSPMS)
                                 End If
-                                If workDictSPM.TryGetValue("PartName", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("PartName", ValueSPMS) Then
                                     subPartName = RTrim(ValueSPMS)
                                 End If
-                                If workDictSPM.TryGetValue("Location", ValueSPMS) Then
+                                If workDictSPMS.TryGetValue("Location", ValueSPMS) Then
                                     subLocation = RTrim(ValueSPMS)
                                 End If
 
@@ -809,7 +809,7 @@ Module modPublicMakeAP
                                RTrim(strKeyAllValueSPM(6)) = RTrim(dbTrm) And _
                                RTrim(strKeyAllValueSPM(7)) = RTrim(dbGr) Then
 
-                                For intSPMCnt = LngCartonFrom To LngCartonTo
+                                For lngCarton As Long = LngCartonFrom To LngCartonTo
 
                                     ReDim Preserve pstrctPACKAP(intPackAPCnt)
                                     pstrctPACKAP(intPackAPCnt).initialize()
@@ -821,7 +821,7 @@ Module modPublicMakeAP
                                         .Msc = gstrctAlratraCase.Msc
                                         .PNT = gstrctAlratraCase.Pnt
                                         .Trm = gstrctAlratraCase.Trm
-                                        .CartonNo = CStr(intSPMCnt).PadLeft(5, "0")
+                                        .CartonNo = CStr(lngCarton).PadLeft(5, "0")
                                         .Bhk = RTrim(dbBhk)
                                         .CenterCode = RTrim(dbCenterCode)
                                         .CartonType = RTrim(dbCartonType)
@@ -869,43 +869,13 @@ Module modPublicMakeAP
 
                             End If
 
-                            strKeyAllValueSPM(8) = strCtnFrom
-                            strKeyAllValueSPM(9) = strCtnTo
-                            strKeyAllValueSPM(10) = "zzzzzzzzzz"
-                            strKeyAllValueSPM(11) = Space(2)
-                            strKeyAllValueSPM(12) = Space(2)
-                            strKeyAllValueSPM(13) = Space(1)
-
-                            strQuery = ""
-                            strQuery = strKeyAllSPM(0) & " = '" & strKeyAllValueSPM(0) & "'"            'SPMの検索
-                            strQuery = strQuery & " and " & strKeyAllSPM(1) & " = '" & strKeyAllValueSPM(1) & "'"
-                            strQuery = strQuery & " and " & strKeyAllSPM(2) & " = '" & strKeyAllValueSPM(2) & "'"
-                            strQuery = strQuery & " and " & strKeyAllSPM(3) & " = '" & strKeyAllValueSPM(3) & "'"
-                            strQuery = strQuery & " and " & strKeyAllSPM(4) & " = '" & strKeyAllValueSPM(4) & "'"
-                            strQuery = strQuery & " and " & strKeyAllSPM(5) & " = '" & strKeyAllValueSPM(5) & "'"
-                            strQuery = strQuery & " and " & strKeyAllSPM(6) & " = '" & strKeyAllValueSPM(6) & "'"
-                            strQuery = strQuery & " and " & strKeyAllSPM(7) & " = '" & strKeyAllValueSPM(7) & "'"
-                            strQuery = strQuery & " and " & strKeyAllSPM(8) & " = '" & strKeyAllValueSPM(8) & "'"
-                            strQuery = strQuery & " and " & strKeyAllSPM(9) & " = '" & strKeyAllValueSPM(9) & "'"
-                            strQuery = strQuery & " and " & strKeyAllSPM(10) & " = '" & strKeyAllValueSPM(10) & "'"
-                            strQuery = strQuery & " and " & strKeyAllSPM(11) & " = '" & strKeyAllValueSPM(11) & "'"
-                            strQuery = strQuery & " and " & strKeyAllSPM(12) & " = '" & strKeyAllValueSPM(12) & "'"
-                            strQuery = strQuery & " and " & strKeyAllSPM(13) & " = '" & strKeyAllValueSPM(13) & "'"
-
-                            tmpStr = dbClient.Query("SELECT * FROM SPM WHERE " & strQuery)
-
-                            If tmpStr.Count > 0 Then
-                            Else
-                                Exit Function
-                            End If
-
                         End If                   'キーが変わった時
                     Else     'キーが変わった時
                         Exit While
                     End If
 
                     intSPMCnt = intSPMCnt + 1
-                    If tmpStr.Count = intSPMCnt Then
+                    If lstSPM.Count = intSPMCnt Then
                         Exit While
                     End If
 
@@ -977,7 +947,7 @@ Module modPublicMakeAP
 
         strKeyValue(0) = gstrctKDHT.strPackType : strKeyValue(1) = gstrctKDHT.strCstmid : strKeyValue(2) = gstrctKDHT.strCstmCode : strKeyValue(3) = gstrctKDPL.strCenterCode : strKeyValue(4) = gstrctAlratraCase.YYYYMMDDS
         strKeyValue(5) = gstrctAlratraCase.Line : strKeyValue(6) = strKor : strKeyValue(7) = strARP
-        strKeyValue(8) = "00000" : strKeyValue(9) = pstrctPackPlan(0).ItemID : strKeyValue(10) = pstrctPackPlan(0).SPM_ItemInCode : strKeyValue(11) = Space(6) : strKeyValue(12) = Space(6)
+        strKeyValue(8) = "00000" : strKeyValue(9) = Space(1) : strKeyValue(10) = Space(30) : strKeyValue(11) = Space(6) : strKeyValue(12) = Space(6)
 
         strRecord = ""
         strRecord = strKey(0) & " = '" & strKeyValue(0) & "'"
@@ -1111,47 +1081,47 @@ Module modPublicMakeAP
                           RTrim(strKeyValue(7)) = RTrim(dbCaseNo) And
                           RTrim(strKeyValue(8)) = RTrim(dbCartonNo) Then
 
-                        If RTrim(pstrctPackPlan(intrec).ItemID) = RTrim(dbItemID) And
-                              RTrim(pstrctPackPlan(intrec).SPM_ItemInCode) = RTrim(dbItemCode) Then
-                            If RTrim(pstrctPackPlan(intrec).SPM_PartID) = RTrim(dbPartID) Then
+                        If RTrim(pstrctPackPlan(intPackPlanCnt).ItemID) = RTrim(dbItemID) And
+                              RTrim(pstrctPackPlan(intPackPlanCnt).SPM_ItemInCode) = RTrim(dbItemCode) Then
+                            If RTrim(pstrctPackPlan(intPackPlanCnt).SPM_PartID) = RTrim(dbPartID) Then
 
                                 ReDim Preserve pstrctPackAP(intPackAPCnt)
                                 pstrctPackAP(intPackAPCnt).initialize()
                                 pstrctPackAP(intPackAPCnt).PicsType = RTrim(dbPicsType)
                                 pstrctPackAP(intPackAPCnt).Cstmid = RTrim(dbCstmId)
                                 pstrctPackAP(intPackAPCnt).CstmCode = RTrim(dbCstmCode)
-                                pstrctPackAP(intPackAPCnt).SectionID = pstrctPackPlan(intrec).SectionID
-                                pstrctPackAP(intPackAPCnt).SectionCode = pstrctPackPlan(intrec).SectionCode
+                                pstrctPackAP(intPackAPCnt).SectionID = pstrctPackPlan(intPackPlanCnt).SectionID
+                                pstrctPackAP(intPackAPCnt).SectionCode = pstrctPackPlan(intPackPlanCnt).SectionCode
                                 pstrctPackAP(intPackAPCnt).Msc = RTrim(dbMsc)
                                 pstrctPackAP(intPackAPCnt).PNT = RTrim(dbPnt)
                                 pstrctPackAP(intPackAPCnt).Trm = RTrim(dbTrm)
 
-                                If pstrctPackPlan(intrec).SPM_ItemInID = "B" Then
-                                    pstrctPackAP(intPackAPCnt).CartonNo = pstrctPackPlan(intrec).CartonNo
+                                If pstrctPackPlan(intPackPlanCnt).SPM_ItemInID = "B" Then
+                                    pstrctPackAP(intPackAPCnt).CartonNo = pstrctPackPlan(intPackPlanCnt).CartonNo
                                 Else
                                     pstrctPackAP(intPackAPCnt).CartonNo = RTrim(dbCartonNo)
                                 End If
-                                pstrctPackAP(intPackAPCnt).ItemInID = pstrctPackPlan(intrec).SPM_ItemInID
+                                pstrctPackAP(intPackAPCnt).ItemInID = pstrctPackPlan(intPackPlanCnt).SPM_ItemInID
 
                                 pstrctPackAP(intPackAPCnt).Bhk = RTrim(dbCartonFrom)
                                 pstrctPackAP(intPackAPCnt).CenterCode = RTrim(dbCenterCode)
-                                pstrctPackAP(intPackAPCnt).CaseQty = pstrctPackPlan(intrec).SPM_CaseQty
+                                pstrctPackAP(intPackAPCnt).CaseQty = pstrctPackPlan(intPackPlanCnt).SPM_CaseQty
                                 pstrctPackAP(intPackAPCnt).Serial = CStr(intSerial).PadLeft(6, "0")
                                 pstrctPackAP(intPackAPCnt).TempSerial = CStr(intSerial).PadLeft(6, "0")
                                 pstrctPackAP(intPackAPCnt).ItemInCode = RTrim(dbCItemCode)
                                 pstrctPackAP(intPackAPCnt).ItemInCodeDisp = RTrim(dbD01)
 
-                                pstrctPackAP(intPackAPCnt).PackQtyP = pstrctPackPlan(intrec).SPM_PackQtyP
-                                pstrctPackAP(intPackAPCnt).CartonType = pstrctPackPlan(intrec).SPM_CartonType
-                                pstrctPackAP(intPackAPCnt).PartName = pstrctPackPlan(intrec).SPM_PartName
-                                pstrctPackAP(intPackAPCnt).HosoYou = pstrctPackPlan(intrec).SPM_HosoYou
-                                pstrctPackAP(intPackAPCnt).HosoTan = pstrctPackPlan(intrec).SPM_HosoTan
-                                pstrctPackAP(intPackAPCnt).HosoZai = pstrctPackPlan(intrec).SPM_HosoZai
-                                pstrctPackAP(intPackAPCnt).Inz = pstrctPackPlan(intrec).SPM_Inz
-                                pstrctPackAP(intPackAPCnt).SetDaisu = pstrctPackPlan(intrec).SPM_SetDaisu
-                                pstrctPackAP(intPackAPCnt).PartName = pstrctPackPlan(intrec).SPM_PartName
+                                pstrctPackAP(intPackAPCnt).PackQtyP = pstrctPackPlan(intPackPlanCnt).SPM_PackQtyP
+                                pstrctPackAP(intPackAPCnt).CartonType = pstrctPackPlan(intPackPlanCnt).SPM_CartonType
+                                pstrctPackAP(intPackAPCnt).PartName = pstrctPackPlan(intPackPlanCnt).SPM_PartName
+                                pstrctPackAP(intPackAPCnt).HosoYou = pstrctPackPlan(intPackPlanCnt).SPM_HosoYou
+                                pstrctPackAP(intPackAPCnt).HosoTan = pstrctPackPlan(intPackPlanCnt).SPM_HosoTan
+                                pstrctPackAP(intPackAPCnt).HosoZai = pstrctPackPlan(intPackPlanCnt).SPM_HosoZai
+                                pstrctPackAP(intPackAPCnt).Inz = pstrctPackPlan(intPackPlanCnt).SPM_Inz
+                                pstrctPackAP(intPackAPCnt).SetDaisu = pstrctPackPlan(intPackPlanCnt).SPM_SetDaisu
+                                pstrctPackAP(intPackAPCnt).PartName = pstrctPackPlan(intPackPlanCnt).SPM_PartName
                                 pstrctPackAP(intPackAPCnt).BunkatuJ = RTrim(dbBunkatuJ).PadLeft(5, "0")
-                                pstrctPackAP(intPackAPCnt).PartID = pstrctPackPlan(intrec).SPM_PartID
+                                pstrctPackAP(intPackAPCnt).PartID = pstrctPackPlan(intPackPlanCnt).SPM_PartID
 
                                 strDelPlanChk = RTrim(dbBunkatuJ).PadLeft(5, "0")
                                 If IsNumeric(strDelPlanChk) Then
@@ -1182,7 +1152,7 @@ Module modPublicMakeAP
                     End If
                 End While
 
-                If tmpLng <> pstrctPackPlan(intrec).Tume Then
+                If tmpLng <> pstrctPackPlan(intPackPlanCnt).Tume Then
                     wfSearchPackPlan = -2
                     Exit Function
                 Else
@@ -1361,7 +1331,7 @@ Module modPublicMakeAP
                 strKeyValue(57) = Space(98)
 
 
-                strQuery = "INSERT INTO PACKAJ ("
+                strQuery = "INSERT INTO PACKAP ("
                 For intKeyId = 0 To 57
                     If intKeyId <> 57 Then
                         strQuery = strQuery & strKey(intKeyId) & ","
@@ -1534,7 +1504,7 @@ Module modPublicMakeAP
 
                     End While
                 Else
-                    Exit Function
+                    fSearchPackAP = 0
                 End If
 
             Else

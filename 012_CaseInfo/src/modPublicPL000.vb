@@ -288,7 +288,7 @@ Module modPublicPL000
             tmpStr = dbClient.Query("SELECT * FROM PICSUSER WHERE " & strCond)
             Dim singleEntry As Dictionary(Of String, String) = New Dictionary(Of String, String)
             Dim val As String = ""
-            ' Only 0 means the name was stored. A missing user and an error both return -1 and
+            ' Only 0 means the name was stored. A missing user returns -2 and an error -1; both
             ' leave strUserName unchanged.
             If tmpStr.Count > 0 Then
                 singleEntry = tmpStr.Item(0)
@@ -299,6 +299,7 @@ Module modPublicPL000
                 strEmplName = val
                 gstrctKDHT.strUserName = strEmplName
             Else
+                intRet = -2
                 Exit Try
             End If
             intRet = 0

@@ -47,11 +47,10 @@ Public Class CartonLabelForm
         wfName.Text = gstrctKDHT.strUserName
     End Sub
     Private Sub frm2026_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
-        ' Keys are matched by enum name, so "Return" is Enter; F1, F2 and all other keys leave
-        ' the form open.
+        ' Enter closes the form; F1, F2 and all other keys leave it open.
         Select Case e.KeyCode.ToString
 
-            Case "Return" '戻る
+            Case Keys.Return.ToString() '戻る
                 Me.Close()
             Case "F1"
             Case "F2"

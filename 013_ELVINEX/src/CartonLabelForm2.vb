@@ -52,7 +52,7 @@ Public Class CartonLabelForm2
         Dim EvtArg As [Enum]
         EvtArg = e.KeyCode
         Select Case EvtArg.ToString
-            Case "Return"
+            Case Keys.Return.ToString()
                 intRetCod = fDemotePackCJ(intNumOfPkg)
                 If intRetCod = -1 Then
                     MessageBox.Show("    Push 1", "DB Error", _

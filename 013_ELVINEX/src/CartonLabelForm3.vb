@@ -62,9 +62,8 @@ Public Class CartonLabelForm3
     Private Sub frm2E50_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
 
         Dim intErr As Integer
-        ' Keys are matched by enum name, so Enter arrives as "Return".
         Select Case e.KeyCode.ToString()
-            Case "Return"
+            Case Keys.Return.ToString()
 
                 'UPDATE
                 intErr = CInt(fNotPack())

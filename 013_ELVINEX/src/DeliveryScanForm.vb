@@ -1324,10 +1324,10 @@ Label_EXIT_1:
             Case "F2"
 
                 ' -ELVINEX-025 保留
-                If fFnc_WrpMsg("E", G_CONST_MID_E2E50, "ND", 2) = "ENT" Then
+                If fFnc_WrpMsg("E", G_CONST_MID_E2E50, "ND", 2) = Keys.Return Then
 
 
-                    ' Hold proceeds only on "ENT" from the message, and only when fItemNotPack
+                    ' Hold proceeds only on Enter at the message, and only when fItemNotPack
                     ' returns 0.
                     If fItemNotPack(gstrctPPDispPart.strItemInCode) = 0 Then
 

@@ -225,7 +225,7 @@ Public Class PackLabelScanForm
                         ' Mid from position 3 gives the 12 characters after "OP".
                         Dim strIpAdd As String = Mid(pstrInput, 2 + 1)
                         If fEditIPAddress(strIpAdd) = 0 Then
-                            Dim strFPath As String = fgetAppPath() + "FTP"
+                            Dim strFPath As String = fgetAppPath() + "\FTP"
                             intRtn = fMakeFolder(strFPath, 0)
 
                             ' The file is named FTP\ + the 12 characters + strHdNo + ".DAT" under

@@ -13,7 +13,7 @@ Public Class ReturnConfirmForm
 
 
     ''' <summary>
-    ''' A load failure sets gintStatus 18 and closes the form.
+    ''' A load failure sets gintStatus 24 and closes the form.
     ''' </summary>
     Private Sub frm2E95_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Screen.PrimaryScreen.Bounds.Width = 240 Then
@@ -31,7 +31,7 @@ Public Class ReturnConfirmForm
 
         Catch ex As Exception
 
-            gintStatus = 18
+            gintStatus = 24
 
             Call modPublic.sErrLog(modConst.gAppName, cFuncName, ex.ToString)
 
@@ -53,7 +53,7 @@ Public Class ReturnConfirmForm
 
         Dim strKey As String = e.KeyCode.ToString()
         Select Case strKey
-            Case "Return"
+            Case Keys.Return.ToString()
 
                 ' The UI thread is blocked for 5 seconds, so the form takes no input before it
                 ' closes with status 4.

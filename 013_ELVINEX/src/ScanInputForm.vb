@@ -184,7 +184,7 @@ Public Class ScanInputForm
                         'IPアドレスの妥当性をチェックする
                         If fEditIPAddress(Mid(pstrInput, 3)) = 0 Then
 
-                            strDat = fgetAppPath() & "FTP"
+                            strDat = fgetAppPath() & "\FTP"
 
                             'データ作成先にフォルダーの作成
                             intRes = fMakeFolder(strDat, 0)

@@ -48,7 +48,7 @@ Public Class StockSearchForm
         Dim intReturn As Integer
 
         Select Case strKEY
-            Case "Return"
+            Case Keys.Return.ToString()
 
                 ' On -1 the screen stays open for another try. On -2 it closes with status 15, and
                 ' on any other value it closes with status 7.

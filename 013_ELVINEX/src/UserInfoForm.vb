@@ -41,8 +41,7 @@ Public Class UserInfoForm
 
         Catch ex As Exception
 
-            ' A load failure gives 18, which differs from the 24 set by F2.
-            gintStatus = 18
+            gintStatus = 24
 
             Call modPublic.sErrLog(modConst.gAppName, cFuncName, ex.ToString)
 

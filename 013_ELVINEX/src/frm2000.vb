@@ -40,7 +40,7 @@ Public Class frm2000
         Dim mWa As New MWA_STARTUP
         Dim intResult As Integer
         Try
-            gstrctKDHT.strHdNo = mWa.term_dev                      '端末№ を格納
+            gstrctKDHT.strHdNo = Command().Trim()                  '端末№ を格納
 
             ' Any nonzero result means the database settings cannot be used, so the app goes
             ' straight to the exit route 24.
@@ -93,6 +93,7 @@ gettitle:
 
                 ' In Visual Basic, comparing Nothing with "" is true, so a Nothing key also skips
                 ' recovery.
+                gstrctCALNOREX.strSearchKey = gstrctKDPL.strSearchKey
                 If gstrctCALNOREX.strSearchKey <> "" Then
 
                     intResult = fMakeRecovery()
@@ -211,7 +212,7 @@ gettitle:
         mstrKey = e.KeyCode.ToString
 
         Select Case mstrKey
-            Case "Return"           'ＯＣ 1                     CALNOREX-1000 へ
+            Case Keys.Return.ToString()           'ＯＣ 1                     CALNOREX-1000 へ
                 gintStatus = 1
                 Me.Close()
             Case "F1"                'F1                     なし

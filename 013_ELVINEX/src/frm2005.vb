@@ -208,7 +208,7 @@ Public Class frm2005
                         ' The row count is not checked, so an update that matches no HTCTRL row
                         ' still ends as DONE.
                         affected_rows = dbClient.Execute("UPDATE HTCTRL SET EmplCode='" & Replace(gstrctKDHT.strUserNo, "'", "''") & "' WHERE " & _
-                                                              strFields(0) & "=" & strValues(0))
+                                                              strFields(0) & "='" & Replace(strValues(0), "'", "''") & "'")
                         fProcInput = gGINT_NOMAL
                         mint2005status = M2005_STATUS.DONE
                         Return gGINT_NOMAL

@@ -156,7 +156,7 @@ Public Class frm2015
 
         Select Case e.KeyCode.ToString
 
-            Case "Return"
+            Case Keys.Return.ToString()
 
                 Dim lngRtn As Integer
 
@@ -215,6 +215,8 @@ Public Class frm2015
                 ' Reset the scan count so the next pack starts from zero.
                 gstrctPPDisp.intNumOfScanned = 0
 
+                RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                btScanLib.Disable()
                 gintStatus = KD_PP0000_STS.KD_CONTINUE6 'KD_PP2014
                 Me.Close()
 

@@ -83,10 +83,9 @@ Public Class frm2020
     Private Sub frm2020_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Dim intRtn As Integer
 
-        ' Keys are matched by enum name, so "Return" must match what ToString gives for Enter.
         Select Case e.KeyCode.ToString
 
-            Case "Return"
+            Case Keys.Return.ToString()
                 gstrctCALNOREX.intIndex = 0
 
                 intRtn = fSearchPackCP(0)

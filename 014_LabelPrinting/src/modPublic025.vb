@@ -1787,6 +1787,11 @@ Module modPublic025
         End Try
     End Function
 
+    ''' <summary>PackingScanForm's name for the next-part search: -2 none left, 0 found.</summary>
+    Public Function fSrchPackCP4Selvelin(Optional ByVal pintDirection As Integer = 0) As Integer
+        Return fSrchPackCP4Ohmono(pintDirection)
+    End Function
+
     Public Function fSrchPackCP4Ohmono(Optional ByVal pintDirection As Integer = 0) As Integer
         Dim intCount As Integer
         Dim blFound As Boolean

@@ -89,7 +89,7 @@ uint16_t *SysAllocStringLen(const uint16_t *s, unsigned n)
  * character is above the name-ending ones. */
 int _ismbblead(unsigned c) { (void)c; return 0; }
 
-void *cxx_new(unsigned n) __asm__("\"??2@YAPAXI@Z\"");
+/* C++ new and delete; their decorated names hold '@', which ELF takes for a version, so
+ * BtLib.dll.config maps those names to these. */
 void *cxx_new(unsigned n) { return malloc(n); }
-void cxx_delete(void *p) __asm__("\"??3@YAXPAX@Z\"");
 void cxx_delete(void *p) { free(p); }

@@ -293,7 +293,7 @@ Public Class MainForm
 		Try
 
 
-			gstrctKDHT.strHdNo = stSts.term_dev
+			gstrctKDHT.strHdNo = Command().Trim()
 
 			'HTCTRL Find
 			strWhere = ""

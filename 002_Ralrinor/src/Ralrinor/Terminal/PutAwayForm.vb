@@ -17,8 +17,6 @@ Public Class PutAwayForm
 
             sMain()
 
-            Me.Close()
-
         Catch ex As Exception
             ' Any error sets status 5, the same value as F2, so the caller treats a failure like
             ' an end.

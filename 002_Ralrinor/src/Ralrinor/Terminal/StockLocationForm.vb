@@ -77,9 +77,6 @@ Public Class StockLocationForm
             'Main module
             Call sMain()
 
-            'Close the form
-            Me.Close()
-
         Catch ex As Exception
             'Setting error end status
             gintStatus = 5
@@ -139,8 +136,6 @@ Public Class StockLocationForm
                 Case M4015_STATUS.SECOND
                 Case M4015_STATUS.NOTEXIST                    '&H04A101@VB6.0.022
                 Case M4015_STATUS.DONE                    '&H04A101@VB6.0.022
-                    RemoveHandler barcodeScanner.OnScan, (AddressOf btScanLib_OnScan)    '[V1]
-                    barcodeScanner.Disable()                      '[V1]
                     sUpdateScreen(strBarcd)
 
             End Select
@@ -490,9 +485,9 @@ Public Class StockLocationForm
                        keyFld(7) & " = '" & fSqlText(keyData(7)) & "'"
 
             affected_rows = dbClient.Execute("UPDATE STOCK SET Location='" & fSqlText(gstrctP4000.strLctnStart) & _
-                                            "' ZaikoStatus='3' StockDate='" & fgetDefaultDate("") & _
-                                            "' StockTime='" & Mid(fgetDefaultTime(""), 1, 4) & _
-                                            "' StockEmp='" & fSqlText(gstrctKDHT.strUserNo) & _
+                                            "', ZaikoStatus='3', StockDate='" & fgetDefaultDate("") & _
+                                            "', StockTime='" & Mid(fgetDefaultTime(""), 1, 4) & _
+                                            "', StockEmp='" & fSqlText(gstrctKDHT.strUserNo) & _
                                             "' WHERE " & strWhere)
 
             ' Zero affected rows counts as failure. The -1 then stops the update loop in

@@ -479,8 +479,13 @@ Public Class frmWrpMsg
         ' that ToString returns.
         Select Case CType(e.KeyCode, System.Windows.Forms.Keys).ToString
 
-            ' Enter leaves the form open.
-            Case "Return"   'Enter
+            ' Enter confirms a two-button message (pSelection 2) with the return code Keys.Return, and
+            ' leaves a one-button message open.
+            Case Keys.Return.ToString()   'Enter
+                If mintSelection = 2 Then
+                    mintRtnCode = Keys.Return
+                    Me.Close()
+                End If
 
             ' F1 and F2 close the form in the same way.
             Case "F1"
