@@ -1,7 +1,7 @@
 ' Stand-in for WarpControl, the handheld's screen, keypad and buzzer SDK (WarpFrame, WarpField, WarpBox, WarpHWBcr,
-' WarpCtrl): plain WinForms controls with the members 009_CommonMove sets. WarpFrame.Input waits for a key on the
-' form that holds the frame: Enter gives 2005 (ENT), F1 gives 2007 (the Q1 key), any other key 9999. The buzzer and
-' the barcode reader settings do nothing.
+' WarpCtrl): plain WinForms controls with the members 009_CommonMove sets. WarpFrame.Open shows the frame in a
+' window of its own; Input waits for a key there: Enter gives 2005 (ENT), F1 gives 2007 (the Q1 key), any other key
+' 9999. The buzzer and the barcode reader settings do nothing.
 Namespace WarpControl
 
     Public Enum FontSizes
@@ -31,27 +31,29 @@ Namespace WarpControl
         Public Shadows BackColor As Integer
         Public UseMacro As Boolean
         Public UseMacroFileName As String
+        Private mfrmScreen As Form
         Private mintKey As Short
 
+        ' The frame takes the screen: it moves into a window of its own, which takes the keys.
         Public Function Open() As Integer
-            FindForm().Show()
+            mfrmScreen = New Form With {.ClientSize = Size, .KeyPreview = True}
+            AddHandler mfrmScreen.KeyDown, AddressOf OnKey
+            mfrmScreen.Controls.Add(Me)
+            mfrmScreen.Show()
             Return 0
         End Function
 
         Public Function Close() As Integer
+            mfrmScreen.Dispose()
             Return 0
         End Function
 
         Public Function Input(ByVal field As WarpField) As Short
-            Dim f As Form = FindForm()
             mintKey = 0
-            f.KeyPreview = True
-            AddHandler f.KeyDown, AddressOf OnKey
-            While mintKey = 0 AndAlso Not f.IsDisposed
+            While mintKey = 0 AndAlso Not mfrmScreen.IsDisposed
                 Application.DoEvents()
                 Threading.Thread.Sleep(20)
             End While
-            RemoveHandler f.KeyDown, AddressOf OnKey
             Return mintKey
         End Function
 

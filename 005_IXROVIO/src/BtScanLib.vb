@@ -8,6 +8,7 @@ Imports Bt.ScanLib.Utility
 ''' subscribers as text.
 ''' </summary>
 Public Class BtScanLib
+    Inherits Microsoft.WindowsCE.Forms.MessageWindow
     Private Shared logger As LogWriter = LogWriter.getInstance()
     Private Shared btScanLib As BtScanLib = Nothing
     Public Property Debug() As Boolean
@@ -67,7 +68,7 @@ Public Class BtScanLib
     ''' <summary>
     ''' Only message 848 with a WParam of zero triggers a read; any other WParam is ignored.
     ''' </summary>
-    Protected Sub WndProc(ByRef msg As Microsoft.WindowsCE.Forms.Message)
+    Protected Overrides Sub WndProc(ByRef msg As Microsoft.WindowsCE.Forms.Message)
         Select Case msg.Msg
             Case 848
                 If CType(msg.WParam, IntPtr).ToInt32 = 0 Then

@@ -39,24 +39,22 @@ Module MainModule
                 Select Case gintStatus
                     Case Status.Initiate
                         'Initiate process
-                        _startupForm.Show()
+                        _startupForm.ShowDialog()
                     Case Status.ActivationScan
 
                         Dim f2005 As New frm2005
-                        f2005.Show()
+                        f2005.ShowDialog()
                         f2005.Dispose()
                     Case Status.LoginScan
                         Dim f2010 As New frm2010
-                        f2010.Show()
+                        f2010.ShowDialog()
                         f2010.Dispose()
                     Case Status.LoginCheck
                         Dim f2015 As New frm2015
-                        f2015.Show()
+                        f2015.ShowDialog()
                         f2015.Dispose()
                     Case Status.Registration
-                        Dim f2020 As New frm2020
-                        f2020.Show()
-                        f2020.Dispose()
+                        ' No screen of this program sets Registration, and frm2020 is not part of it.
 
                     Case Status.FinCurrentPrg
                         Exit While

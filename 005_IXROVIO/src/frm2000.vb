@@ -96,6 +96,8 @@ Public Class frm2000
             sErrLog(gAppName, "frm2000_Load", ex.ToString)
             Exit Sub
 
+        Finally
+            Me.Close()
         End Try
 
     End Sub
@@ -129,7 +131,7 @@ Public Class frm2000
         fGetCountry = -1                                                        '関数戻り値
 
         Try
-            gstrctKDHT.strHdNo = mstrctMwaStartup.term_dev
+            gstrctKDHT.strHdNo = Command().Trim()
 
             BtLib.Transaction.Begin()
 

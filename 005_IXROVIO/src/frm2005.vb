@@ -60,8 +60,6 @@ Public Class frm2005
                 Err.Raise(-2147221503, gAppName, "WarpError") '強制エラー
             End If
 
-            Me.Close()
-
         Catch ex As Exception
             gintStatus = 5
             sErrLog(gAppName, "frm2005_Load", ex.ToString)
@@ -81,6 +79,10 @@ Public Class frm2005
             scanLib.Debug = False
             scanLib.Enable()
         End If
+    End Sub
+
+    Private Sub frm2005_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        If scanHandler Then RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
     End Sub
 
     Private Sub btScanLib_OnScan(ByVal result As String)
@@ -123,6 +125,7 @@ Public Class frm2005
                 Case M2005_STATUS.DONE
                     gintStatus = 2
             End Select
+            If gintStatus <> 1 Then Me.Close()
         Else
             'DB ERROR FRMへ
             MessageBox.Show("Push 1        to return", "DB Error", _
@@ -242,6 +245,7 @@ Public Class frm2005
             Case "F2"
                 ' F2 ends the program from the login screen.
                 gintStatus = 5
+                Me.Close()
         End Select
     End Sub
 

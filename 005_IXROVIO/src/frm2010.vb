@@ -82,6 +82,10 @@ Public Class frm2010
         End If
     End Sub
 
+    Private Sub frm2010_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        If scanHandler Then RemoveHandler objBtScanLib.OnScan, AddressOf btScanLib_OnScan
+    End Sub
+
     Private Sub btScanLib_OnScan(ByVal result As String)
         Dim strResult As String = result
         Dim intRtn As Integer = 0
@@ -116,6 +120,7 @@ Public Class frm2010
                     Case M2010_STATUS.DONE
                         gintStatus = 3
                 End Select
+                If gintStatus <> 2 Then Me.Close()
             Else
                 ' A nonzero result from fProcInput means a database lookup failure or an
                 ' exception.

@@ -64,6 +64,10 @@ Public Class frm2015
 
     End Sub
 
+    Private Sub frm2015_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        If scanHandler Then RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+    End Sub
+
 #Region "HandHeld"
     Private Sub btScanLib_OnScan(ByVal result As String)
 
@@ -90,6 +94,7 @@ Public Class frm2015
                     Case 0 'M2015_STATUS.INIT
                     Case 2 'M2015_STATUS.CANCEL
                         gintStatus = 2
+                        Me.Close()
                         Return
                     Case 4 'M2015_STATUS.NA
                         sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
@@ -110,6 +115,7 @@ Public Class frm2015
                     ' rescanned with nothing counted.
                     Case 9 'M2015_STATUS.LOCMATCHED
                         gintStatus = 2
+                        Me.Close()
                         Return
                     Case 10 'M2015_STATUS.LOCUNMATCHED
                         sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
@@ -382,7 +388,7 @@ Public Class frm2015
             ' update key matches that record.
             intRet = gclsDB.fOpenRecord("PACKPLAN", "PACKPLANKEY07", "PACK1", bufPackKey, bufPackData, 9)
             If intRet = 0 Then
-                With gclsDB.Item("PACK1")
+                With gclsDB.Records("PACK1")
                     If (RTrim(bufPackData(0)) = RTrim(CStr(.Item("PicsType"))) And _
                         RTrim(bufPackData(1)) = RTrim(CStr(.Item("Cstmid"))) And _
                         RTrim(bufPackData(2)) = RTrim(CStr(.Item("CstmCode"))) And _
@@ -473,7 +479,7 @@ Public Class frm2015
             ' differ.
             intRet = gclsDB.fOpenRecord("STOCK", "STOCKKEY00", "STOCK1", bufStockKey, bufStockData, 9)
             If intRet = 0 Then
-                With gclsDB.Item("STOCK1")
+                With gclsDB.Records("STOCK1")
                     ' Fields are compared after trailing spaces are trimmed. Any difference from
                     ' the scanned label is reported as not in stock (-2).
                     If RTrim(gstrctKDHT.strPackType) = RTrim(CStr(.Item("PicsType"))) And _
@@ -580,7 +586,7 @@ Public Class frm2015
             intRet = gclsDB.fOpenRecord("STOCK", "STOCKKEY01", "STOCK2", _
                                         bufStockKey2, bufStockData2, 9)
             If intRet = 0 Then
-                With gclsDB.Item("STOCK2")
+                With gclsDB.Records("STOCK2")
                     Do
                         If RTrim(gstrctKDHT.strPackType) = RTrim(CStr(.Item("PicsType"))) And _
                             RTrim(gstrctKDHT.strCstmid) = RTrim(CStr(.Item("Cstmid"))) And _
@@ -624,7 +630,7 @@ GoSerial:
                 intRet = gclsDB.fOpenRecord("STOCK", "STOCKKEY01", "STOCK2", _
                                             bufStockKey2, bufStockData2, 9)
                 If intRet = 0 Then
-                    With gclsDB.Item("STOCK2")
+                    With gclsDB.Records("STOCK2")
                         Do
                             If RTrim(gstrctKDHT.strPackType) = RTrim(CStr(.Item("PicsType"))) And _
                                 RTrim(gstrctKDHT.strCstmid) = RTrim(CStr(.Item("Cstmid"))) And _

@@ -49,7 +49,7 @@ Module modPublicHT
 		With mytypWrpMsg
 			.pImgFile = FileName
 			.pSelection = wintSelect
-			.sMsgBox()
+			.ShowMessageBox()
 			
 			fFnc_WrpMsg = .pRtnCode
 			
@@ -277,7 +277,7 @@ Module modPublicHT
             fstrDivision = strConect
 
         Catch ex As Exception
-            sErrLog(modConst.gAppName, "fstrDivision", ex.ToString())
+            sErrLog(gAppName, "fstrDivision", ex.ToString())
 
         End Try
 

@@ -178,7 +178,7 @@ Public Class frmPMMV2010
     Private Function wfBarcodeMain(ByVal result As String) As Boolean
 
         gstrFuncName = "wfBarcodeMain"
-        Dim strInput As String = ""
+        Dim strInput As String = result
 
         Try
 
@@ -550,6 +550,7 @@ Public Class frmPMMV2010
             ' matching the padding in wsSetKeyMoveJ.
             gstructHtData.MoveEDate = Date.Today.ToString("yyyyMMdd")
             gstructHtData.MoveETime = Now.ToString("HHmmss")
+            gstructHtData.MoveEEmp = gstructHtData.Employer
 
             'サブキー作成～設定
             For intCount = 0 To gstructHtData.ITEM_COUNT - 1

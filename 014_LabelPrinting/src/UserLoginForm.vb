@@ -192,9 +192,7 @@ Public Class UserLoginForm
                 Dim condition_value(0) As String
                 condition_name(0) = "HTNumber"
                 condition_value(0) = gstrctKDHT.strHdNo
-                ' HTNumber is concatenated without quotes, so strHdNo must be text the database
-                ' accepts as a bare value.
-                affected_rows = dbClient.Execute("UPDATE HTCTRL SET EmplCode='" & Replace(gstrctKDHT.strUserNo, "'", "''") & "' WHERE " & condition_name(0) & "=" & condition_value(0))
+                affected_rows = dbClient.Execute("UPDATE HTCTRL SET EmplCode='" & Replace(gstrctKDHT.strUserNo, "'", "''") & "' WHERE " & condition_name(0) & "='" & Replace(condition_value(0), "'", "''") & "'")
 
                 fProcInput = 0
                 mint7005status = M7005_STATUS.DONE
