@@ -19,12 +19,13 @@ Namespace BTClientLib
                 .UserID = "terminal", .CharacterSet = "utf8mb4", .AllowUserVariables = True}.ConnectionString
         End Sub
 
-        ''' <summary>Runs a SELECT; one case-insensitive dictionary per row, in key order.</summary>
-        Public Shared Function Query(ByVal sql As String) As List(Of Dictionary(Of String, String))
+        ''' <summary>Runs a SELECT (values, if any, as @p0, @p1 ...); one case-insensitive dictionary per row, in key order.</summary>
+        Public Shared Function Query(ByVal sql As String, ParamArray values() As Object) As List(Of Dictionary(Of String, String))
             Dim result As New List(Of Dictionary(Of String, String))
             Using con As New MySqlConnection(mstrConn)
                 con.Open()
                 Using cmd As New MySqlCommand(KeyOrder(con, OpenBlankKeys(sql)), con)
+                    AddValues(cmd, values)
                     Using rd = cmd.ExecuteReader()
                         While rd.Read()
                             Dim row As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
@@ -39,15 +40,22 @@ Namespace BTClientLib
             Return result
         End Function
 
-        ''' <summary>Runs an INSERT, UPDATE or DELETE; returns the rows it matched.</summary>
-        Public Shared Function Execute(ByVal sql As String) As Integer
+        ''' <summary>Runs an INSERT, UPDATE or DELETE (values, if any, as @p0, @p1 ...); returns the rows it matched.</summary>
+        Public Shared Function Execute(ByVal sql As String, ParamArray values() As Object) As Integer
             Using con As New MySqlConnection(mstrConn)
                 con.Open()
                 Using cmd As New MySqlCommand(OpenBlankKeys(sql), con)
+                    AddValues(cmd, values)
                     Return cmd.ExecuteNonQuery()
                 End Using
             End Using
         End Function
+
+        Private Shared Sub AddValues(ByVal cmd As MySqlCommand, ByVal values() As Object)
+            For i As Integer = 0 To values.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, values(i))
+            Next
+        End Sub
 
         ' A term "field = '   '" after WHERE becomes "1=1", so that field is not part of the key looked up.
         Private Shared Function OpenBlankKeys(ByVal sql As String) As String

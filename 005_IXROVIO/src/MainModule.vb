@@ -36,7 +36,7 @@ Module MainModule
             ' The loop leaves only when gintStatus is FinCurrentPrg; any other value runs its case
             ' again.
             While (True)
-                Select Case gintStatus
+                Console.Error.WriteLine("DBG status " & gintStatus) : Select Case gintStatus
                     Case Status.Initiate
                         'Initiate process
                         _startupForm.ShowDialog()

@@ -82,10 +82,11 @@ Public Class frm2005
     End Sub
 
     Private Sub frm2005_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
-        If scanHandler Then RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+        If scanHandler Then RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan : scanLib.Disable()
     End Sub
 
     Private Sub btScanLib_OnScan(ByVal result As String)
+        Console.Error.WriteLine("DBG scan " & Me.Name & " " & result)
         Dim wCode As String, ret As Integer
         wCode = result
 

@@ -83,10 +83,11 @@ Public Class frm2010
     End Sub
 
     Private Sub frm2010_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
-        If scanHandler Then RemoveHandler objBtScanLib.OnScan, AddressOf btScanLib_OnScan
+        If scanHandler Then RemoveHandler objBtScanLib.OnScan, AddressOf btScanLib_OnScan : objBtScanLib.Disable()
     End Sub
 
     Private Sub btScanLib_OnScan(ByVal result As String)
+        Console.Error.WriteLine("DBG scan " & Me.Name & " " & result)
         Dim strResult As String = result
         Dim intRtn As Integer = 0
         Try

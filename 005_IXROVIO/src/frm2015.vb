@@ -65,11 +65,12 @@ Public Class frm2015
     End Sub
 
     Private Sub frm2015_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
-        If scanHandler Then RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+        If scanHandler Then RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan : scanLib.Disable()
     End Sub
 
 #Region "HandHeld"
     Private Sub btScanLib_OnScan(ByVal result As String)
+        Console.Error.WriteLine("DBG scan " & Me.Name & " " & result)
 
         Dim strReadData As String = result
         Dim intRet As Integer = 0
@@ -433,6 +434,7 @@ Public Class frm2015
                 End With
             ElseIf intRet = 9 Then
                 fUpdatePP = -2
+                gclsDB.fCloseRecord("PACK1")
                 Exit Function
             Else
                 gclsDB.fCloseRecord("PACK1")

@@ -174,7 +174,7 @@ Public Class LabelPrintForm
 
                     If intRet = 0 Then
 
-                        strOutputPath = fgetAppPath() + "FTP"
+                        strOutputPath = fgetAppPath() + "\FTP"
                         intRet = fMakeFolder(strOutputPath, 0)
 
                         ' The file name uses the undotted digits plus strHdNo, e.g. "192168001010"

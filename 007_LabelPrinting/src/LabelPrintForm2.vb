@@ -199,7 +199,7 @@ Public Class LabelPrintForm2
                     If fEditIPAddress(Mid(pstrInput, 3)) = 0 Then
 
                         strPath = fgetAppPath() _
-                                & "FTP"
+                                & "\FTP"
 
                         intFolderRet = fMakeFolder(strPath, 0)
                         ' Mid from position 3 drops "OP", leaving 12 characters. For example,

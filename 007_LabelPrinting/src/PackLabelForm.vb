@@ -308,13 +308,13 @@ Public Class PackLabelForm
                     If fEditIPAddress(Mid(pstrInput, 3)) = 0 Then 'IPアドレスが登録されていればファイルを作成する
 
                         'PDF用にフォルダーを作成する
-                        strFilePath = fgetAppPath() & "FTP"
+                        strFilePath = fgetAppPath() & "\FTP"
 
                         'フォルダーが無ければ作成する
                         intCnt = fMakeFolder(strFilePath, 0)
 
                         ' For example, with Mid = "123456789012" and strHdNo = "07", the path is
-                        ' fgetAppPath() & "FTP\12345678901207.DAT".
+                        ' fgetAppPath() & "\FTP\12345678901207.DAT".
                         strFilePath = strFilePath & "\" & Mid(pstrInput, 3) & gstrctKDHT.strHdNo & ".DAT"
 
                         ' On this return and on the print failure below, mint5060status keeps the

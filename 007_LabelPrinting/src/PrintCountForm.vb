@@ -118,7 +118,7 @@ Public Class PrintCountForm
                     ' never written back. Only the return value is used, as a check that the 12
                     ' characters after "OP" are numeric.
                     If fEditIPAddress(Mid(pstrInput, 3)) = 0 Then
-                        strExportPath = fgetAppPath() & "FTP"
+                        strExportPath = fgetAppPath() & "\FTP"
                         tmpInt2 = fMakeFolder(strExportPath, 0)
                         ' For example, "OP192168001010" writes to FTP\192168001010 followed by the
                         ' terminal number and ".DAT".

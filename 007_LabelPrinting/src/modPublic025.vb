@@ -1875,7 +1875,7 @@ Exit_ErrEnd:
             If intZeroFlg = 3 Then
             Else
                 '在庫データの更新
-                tmpInt = CType(fUpdateStock("UPD_KEY03", pstrKey2, intZeroFlg), Integer)
+                tmpInt = CType(fUpdateStock("KEY03", pstrKey2, intZeroFlg), Integer)
             End If
 
             'ロケーションデータの使用済み数量の更新処理
@@ -1883,7 +1883,7 @@ Exit_ErrEnd:
             Else
                 ' Modes 1 and 3 record zero quantity, so location quantities change only in the
                 ' other modes. Each call moves exactly one unit.
-                tmpInt = fUpdateLocation("UPD_KEY03", pstrKey2, 1)
+                tmpInt = fUpdateLocation("KEY03", pstrKey2, 1)
             End If
             ' The results of the stock and location updates are not tested. fUpdProc returns 0
             ' once the pack-result table has been reopened.

@@ -82,10 +82,10 @@ fEditIPAddress_err:
 
         Try
 
-            ' The path is created as a file, and only when nothing exists there yet. An existing
-            ' file counts as success.
-            If Not System.IO.File.Exists(pstrFolder) Then
-                System.IO.File.Create(pstrFolder)
+            ' The folder is created only when it does not exist yet. An existing folder counts as
+            ' success.
+            If Not System.IO.Directory.Exists(pstrFolder) Then
+                System.IO.Directory.CreateDirectory(pstrFolder)
             End If
 
             fMakeFolder = gFNC_NORMAL

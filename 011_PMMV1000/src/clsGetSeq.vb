@@ -135,7 +135,7 @@ Public Class clsGetSeq
     Private Function wfExistMoveSeq(ByRef pExist As Boolean, ByRef GetSeq As Integer) As Boolean
         Dim strKey() As String, strKeyValue() As String
         Call wsSearchKey(strKey, strKeyValue)
-        tmpStr = dbClient.Query("SELECT * FROM MOVESEQ WHERE " & wfPairs(strKey, strKeyValue, " and "))
+        tmpStr = dbClient.Query("SELECT * FROM MOVESEQ WHERE " & wfPairs(strKey, " and "), strKeyValue)
         ' The number taken is the stored sequence + 1, or 1 for the first move of the group that day.
         pExist = tmpStr.Count > 0
         GetSeq = If(pExist, CInt(tmpStr(0)("Seq")) + 1, 1)
@@ -152,16 +152,16 @@ Public Class clsGetSeq
         Call wsSetKey(strKey, strKeyValue, GetSeq)
         Call wsSearchKey(strWhere, strWhereVal)
         If pExist Then
-            affected_rows = dbClient.Execute("UPDATE MOVESEQ SET " & wfPairs(strKey, strKeyValue, " , ") & " WHERE " & wfPairs(strWhere, strWhereVal, " and "))
+            affected_rows = dbClient.Execute("UPDATE MOVESEQ SET " & wfPairs(strKey, " , ") & " WHERE " & wfPairs(strWhere, " and ", strKey.Length), strKeyValue.Concat(strWhereVal).ToArray())
         Else
-            affected_rows = dbClient.Execute("INSERT INTO MOVESEQ (" & String.Join(",", strKey) & ") VALUES ('" & String.Join("','", strKeyValue.Select(Function(v) Replace(v, "'", "''"))) & "')")
+            affected_rows = dbClient.Execute("INSERT INTO MOVESEQ (" & String.Join(",", strKey) & ") VALUES (" & String.Join(",", strKey.Select(Function(k, i) "@p" & i)) & ")", strKeyValue)
         End If
         Return affected_rows > 0
     End Function
 
-    ' col='value' terms joined by pstrSep, quotes doubled.
-    Private Function wfPairs(ByVal pstrKey() As String, ByVal pstrKeyValue() As String, ByVal pstrSep As String) As String
-        Return String.Join(pstrSep, pstrKey.Select(Function(k, i) k & "='" & Replace(pstrKeyValue(i), "'", "''") & "'"))
+    ' col=@pN terms joined by pstrSep, numbered from pintFirst; the values go with the statement.
+    Private Function wfPairs(ByVal pstrKey() As String, ByVal pstrSep As String, Optional ByVal pintFirst As Integer = 0) As String
+        Return String.Join(pstrSep, pstrKey.Select(Function(k, i) k & "=@p" & (pintFirst + i)))
     End Function
 
     '=========== [主要処理] ================================

@@ -15,10 +15,11 @@ Public Class PackingScreenForm
     Dim scanHandler As Boolean = False
     ''' <summary>
     ''' Holds the last PACKCP query result; the stock and plan methods read their keys from its
-    ''' first row.
+    ''' row mintRow.
     ''' </summary>
     Dim tmpStr As List(Of Dictionary(Of String, String))
     Dim affected_rows As Integer
+    Dim mintRow As Integer                  ' the row of tmpStr_PACKCP being reserved
     Public tmpStr_PACKCP As List(Of Dictionary(Of String, String))
     Public mint7014status As Integer
     Public Sub New()
@@ -276,6 +277,7 @@ Public Class PackingScreenForm
                                 gstrctPPDisp.intNumOfPkg += 1
 
                                 'Stockから取得
+                                mintRow = i
                                 interations = fSearchStock2("PKCP1")
                                 ' One failing line stops the scan with result -1. Lines processed
                                 ' earlier in this loop keep their database updates.
@@ -392,10 +394,10 @@ Public Class PackingScreenForm
         Dim wstrCartonType As String
         Dim strStockLctn As String
         Dim strSerialNo As String
-        ' tmpStr_PACKCP and tmpStr point to the same list set in fProcInput, so this count check
-        ' covers the index below.
+        ' tmpStr_PACKCP and tmpStr point to the same list set in fProcInput; mintRow is the row the
+        ' caller's loop is on.
         If tmpStr_PACKCP.Count > 0 Then
-            tmpDictionary = tmpStr(0)
+            tmpDictionary = tmpStr(mintRow)
             'データ取得
             Dim strValue As String = Nothing
             If (tmpDictionary.TryGetValue("PicsType", strValue)) Then
@@ -513,7 +515,7 @@ Public Class PackingScreenForm
             Dim wstrStockLctn As String = ""
             Dim wstrPackQtyP As String = ""
             If tmpStr_PACKCP.Count > 0 Then
-                tmpDictionary = tmpStr(0)
+                tmpDictionary = tmpStr(mintRow)
                 'データ取得
                 Dim strValue As String = Nothing
                 If (tmpDictionary.TryGetValue("PicsType", strValue)) Then
@@ -614,8 +616,9 @@ Public Class PackingScreenForm
             Dim wstrSerialNo_DB As String = ""
             Dim wstrStockLctn_DB As String = ""
             Dim intCounter As Integer = 0
-            If tmpStr.Count > 0 Then
-                tmpDictionary = tmpStr(intCounter)
+            Dim tmpStrStock As List(Of Dictionary(Of String, String)) = dbClient.Query("SELECT * FROM STOCK WHERE " & wstrKeyF)
+            If tmpStrStock.Count > 0 Then
+                tmpDictionary = tmpStrStock(intCounter)
                 'データ取得
                 Dim strValue As String = Nothing
                 If (tmpDictionary.TryGetValue("PicsType", strValue)) Then
@@ -730,7 +733,7 @@ Public Class PackingScreenForm
             Dim wstrPlanSerial As String = ""
             Dim wstrPackQtyP As String = ""
             If tmpStr_PACKCP.Count > 0 Then
-                tmpDictionary = tmpStr(0)
+                tmpDictionary = tmpStr(mintRow)
                 'データ取得
                 Dim strValue As String = Nothing
                 If (tmpDictionary.TryGetValue("ItemCode", strValue)) Then

@@ -149,6 +149,7 @@ Module modPublic025
             Dim valueItemGr As String = ""          '商品群コード（７０桁）
             Dim valueItemCode As String = ""        '商品コード（３０桁）
             Dim valueItemInCode As String = ""      '内数量コード（３０桁）
+            Dim valueSerialNo As String = ""
             Dim intCount As Integer = 0
             'DBから読み込んだtmpStr配列の中身を順番にチェックしていく
             If tmpStr.Count > 0 Then
@@ -157,11 +158,11 @@ Module modPublic025
                     Dim strWk As String = Nothing
                     If dt.TryGetValue("ItemGr", strWk) = True Then valueItemGr = RTrim(strWk)
                     If dt.TryGetValue("ItemInCode", strWk) = True Then valueItemInCode = RTrim(strWk)
-                    If dt.TryGetValue("ItemInCode", strWk) = True Then valueItemInCode = RTrim(strWk)
+                    If dt.TryGetValue("SerialNo", strWk) = True Then valueSerialNo = RTrim(strWk)
 
                     If strSearch(0) = RTrim(valueItemGr) And _
                         gstrctPPDispPart.strItemInCode = RTrim(valueItemInCode) Then
-                        If pstrSerial = RTrim(valueItemInCode) Then
+                        If pstrSerial = valueSerialNo Then
                             intRtn = 1  'OK
                             Exit Try
                         End If
@@ -676,7 +677,7 @@ Module modPublic025
                 For intCount As Integer = 0 To 53
                     strSQLCmd = strSQLCmd & strField(intCount) & ","
                 Next
-                strSQLCmd = strSQLCmd & " ) VALUES ("
+                strSQLCmd = strSQLCmd.TrimEnd(","c) & " ) VALUES ("
                 For intCount As Integer = 0 To 53
                     If intCount <> 53 Then
                         strSQLCmd = strSQLCmd & "'" & strData(intCount) & "'" & ","
@@ -839,7 +840,7 @@ Module modPublic025
         dt_PACKCx = New Dictionary(Of String, String)
 
         If tmpStrCP.Count > 0 Then
-            dt_PACKCx = tmpStr(0)
+            dt_PACKCx = tmpStrCP(0)
             Dim strWk As String = Nothing
             Dim strPicsType As String = ""
             Dim strCstmid As String = ""
@@ -961,7 +962,7 @@ Module modPublic025
         dt_PACKCX = New Dictionary(Of String, String)
 
         If tmpStrCP.Count > 0 Then
-            dt_PACKCX = tmpStr(0)
+            dt_PACKCX = tmpStrCP(0)
             Dim strWk As String = Nothing
             Dim strPicsType As String = ""
             Dim strCstmid As String = ""
@@ -1210,11 +1211,11 @@ Module modPublic025
             strItemInCode = ""
             strPlanSerial = ""
             If tmpStrCP.Count > 0 Then
-                dt = tmpStr(0)
+                dt = tmpStrCP(0)
                 Dim wk As String = Nothing
                 If dt.TryGetValue("ItemCode", wk) = True Then strItemCode = RTrim(wk)
                 If dt.TryGetValue("ItemInCode", wk) = True Then strItemInCode = RTrim(wk)
-                If dt.TryGetValue("sPlanSerial", wk) = True Then strPlanSerial = RTrim(wk)
+                If dt.TryGetValue("PlanSerial", wk) = True Then strPlanSerial = RTrim(wk)
 
                 strField(0) = "ItemCode"
                 strSearch(0) = strItemCode
@@ -1832,7 +1833,7 @@ Module modPublic025
             strWhere = strWhere & " and " & strField(4) & " = '" & strSearch(4) & "'"
             strWhere = strWhere & " and " & strField(5) & " = '" & strSearch(5) & "'"
             strWhere = strWhere & " and " & strField(6) & " = '" & strSearch(6) & "'"
-            tmpStr = dbClient.Query("SELECT * FROM PACKAP WHERE " & strWhere)
+            tmpStr = dbClient.Query("SELECT * FROM PACKCP WHERE " & strWhere)
 
             Dim dt1 As New Dictionary(Of String, String)
             Dim wk_itmGr As String = ""          '商品群コード（７０桁）
@@ -1849,7 +1850,7 @@ Module modPublic025
             If tmpStr.Count > 0 Then
                 Do While Not blFound
                     Do
-                        dt1 = tmpStr(rc)                   'PACKAPテーブルの読込データを格納
+                        dt1 = tmpStr(rc)                   'PACKCPテーブルの読込データを格納
                         Dim wk As String = Nothing
                         If dt1.TryGetValue("ItemGr", wk) = True Then wk_itmGr = RTrim(wk)
                         If dt1.TryGetValue("ItemCode", wk) = True Then wk_itmC = RTrim(wk)
@@ -2150,7 +2151,7 @@ Module modPublic025
             pBunkatuJ = ""
 
             If tmpStrCP.Count > 0 Then
-                dt1 = tmpStr(0)
+                dt1 = tmpStrCP(0)
                 Dim wk2 As String = Nothing
                 If dt1.TryGetValue("HandyNo", wk2) = True Then pstrHandyNo = RTrim(wk2)
                 If dt1.TryGetValue("PicsType", wk2) = True Then pstrPicsType = RTrim(wk2)

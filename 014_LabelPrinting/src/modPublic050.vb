@@ -52,8 +52,8 @@ Module modPublic050
 
         Try
             '' Õvf[^öėŹņÉ¼
-            If System.IO.File.Exists(pstrFolder) = False Then
-                System.IO.File.Create(pstrFolder)
+            If System.IO.Directory.Exists(pstrFolder) = False Then
+                System.IO.Directory.CreateDirectory(pstrFolder)
             End If
 
             fMakeFolder = 0
