@@ -1,5 +1,3 @@
-Imports System.IO
-Imports BTClientLib
 ''' <summary>
 ''' Start of program 3000: builds the database client from Setting.ini, then shows one screen at a time
 ''' according to gintStatus until it becomes 4.
@@ -23,10 +21,7 @@ Module MainModule
     Sub Main()
         gstrctKDHT.initialize()
         gstrctKDHT.strPrgID = G_CONST_PGID_3000
-        Dim words() As String = {"192.168.1.1", "11433", "demodata"}
-        Dim strPath As String = Path.Combine(fgetAppPath(), "Setting.ini")
-        If File.Exists(strPath) Then words = File.ReadAllText(strPath).Trim().Split(","c)
-        dbClient = New BtrieveDbClient(words(0), CInt(words(1)), words(2))
+        sOpenDbClient()
         If fGetIniData(fGetPrgID(), "") = False Then Exit Sub
 
         gintStatus = 0

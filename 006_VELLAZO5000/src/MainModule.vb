@@ -1,5 +1,3 @@
-Imports System.IO
-Imports BTClientLib
 Imports Vellazo3000Forms
 ''' <summary>
 ''' Start of the stock-take screen 5015: the database client from Setting.ini, the terminal's start-up check
@@ -27,10 +25,7 @@ Module MainModule
         gstrctKDHT.initialize()
         gstrctKDHT.strPrgID = G_CONST_PGID_5000
         Dim args() As String = Environment.GetCommandLineArgs()
-        Dim words() As String = {"192.168.1.1", "11433", "demodata"}
-        Dim strPath As String = Path.Combine(fgetAppPath(), "Setting.ini")
-        If File.Exists(strPath) Then words = File.ReadAllText(strPath).Trim().Split(","c)
-        dbClient = New BtrieveDbClient(words(0), CInt(words(1)), words(2))
+        sOpenDbClient()
         If args.Length < 4 OrElse fGetIniData(fGetPrgID(), "") = False Then Exit Sub
         gstrctS5000.strCenterCode = args(2)
         gstrctS5000.strBhk = Left(args(3), 3)

@@ -71,7 +71,7 @@ Module modPublic000
 
     ''' <summary>
     ''' Reads the HTCTRL row for this terminal (gstrctKDHT.strHdNo) and copies its section,
-    ''' customer, pack type and search key fields into gstrctKDHT and gstrctKDPL. When the stored
+    ''' customer, pack type and search key fields into gstrctKDHT, gstrctKDPL and gstrctCALNOREX. When the stored
     ''' country is "000", or no row exists, the country falls back to "001" and is written back.
     ''' </summary>
     Public Function fGetCountry() As Integer
@@ -167,7 +167,7 @@ Module modPublic000
 
                 gstrctKDPL.strSectionID = RTrim(_sectionid)
                 gstrctKDPL.strSection = RTrim(_section)
-                gstrctKDPL.strSearchKey = RTrim(_SearchKey)
+                gstrctCALNOREX.strSearchKey = RTrim(_SearchKey)
 
                 ' A country other than "000" is used as it is, together with the user number, and
                 ' nothing is written. strUserNo is set only on this path.
@@ -682,8 +682,36 @@ Module modPublic000
 
 
     Public Function fMakeRecovery2() As Integer
-
-
+        ' Program 5000 saves the carton's ItemCode as its search key. The carton's rows still to
+        ' pack (PACKCP) and packed (PACKCJ) give its group and its counts, as in fMakeRecovery.
+        Dim strKeys() As String = {"ItemCode", "ItemInCode", "PlanSerial"}
+        Dim strVals() As String = {gstrctCALNOREX.strSearchKey, Space(30), Space(6)}
+        Dim strGr As String = ""
+        fMakeRecovery2 = -1
+        Try
+            fOpenPackCP("", "", strKeys, strVals)
+            fOpenPackCJ("", "", strKeys, strVals)
+            For Each rec As Dictionary(Of String, String) In tmpStrCP.Concat(tmpStrCJ)
+                Dim strKey As String = Mid(RTrim(rec("ItemCode")), 21, 5) & RTrim(rec("StockLctn")) & RTrim(rec("ItemInCode"))
+                Dim intSlot As Integer = If(tmpStrCJ.Contains(rec), 1, 0)
+                strGr = RTrim(rec("ItemGr"))
+                gstrctCALNOREX.strCenterCode = RTrim(rec("CenterCode")) : gstrctCALNOREX.strBhk = RTrim(rec("Bhk"))
+                gstrctPPDisp.intNumOfPkg += 1 : gstrctPPDisp.intNumOfScanned += intSlot
+                For intMode As Integer = 0 To intSlot
+                    gstrctPPDisp.fSetQty(strKey, RTrim(rec("BunkatuJ")), intMode) : gstrctPPDisp.fSetPkg(strKey, 1, intMode)
+                Next
+            Next
+            If strGr = "" Then Exit Function
+            gstrctCALNOREX.strItemGr = strGr
+            gstrctPPDisp.strItemCode = gstrctCALNOREX.strSearchKey
+            gstrctPPDisp.strAlratra = Mid(strGr, 1, 13) : gstrctPPDisp.strMsc = Mid(strGr, 1, 7)
+            gstrctPPDisp.strPNT = Mid(strGr, 8, 3) : gstrctPPDisp.strTRM = Mid(strGr, 11, 3)
+            gstrctPPDisp.strCaseNo = Mid(strGr, 14, 7)
+            gstrctPPDisp.strCrtnFrom = Mid(strGr, 21, 5) : gstrctPPDisp.strCrtnTo = Mid(strGr, 26, 5)
+            fMakeRecovery2 = 0
+        Catch ex As Exception
+            sErrLog(gAppName, "fMakeRecovery2", ex.ToString)
+        End Try
     End Function
 
     Public Function fMakeRecovery4Ohmono() As Integer

@@ -793,12 +793,12 @@ Proc_InsertErr:
                             strDelvMoveEmpNo = gstrctKDHT.strUserNo
 
                             strTable = "UPDATE PACKCP SET " & _
-                                "PickFlag='1' SerialNo='" & fSqlLiteral(pstrScanSerial) & "'" & _
-                                " PackQtyJ='" & CStr(pintRestCnt).PadLeft(5, "0") & "'" & _
-                                " SortLctn3='" & fSqlLiteral(strSortLctn3) & "'" & _
-                                " ScanDate='" & fSqlLiteral(strDelvMoveDate) & "'" & _
-                                " ScanTime='" & fSqlLiteral(strDelvMoveTime) & "'" & _
-                                " UserNo='" & fSqlLiteral(strDelvMoveEmpNo) & "' WHERE "
+                                "PickFlag='1' , SerialNo='" & fSqlLiteral(pstrScanSerial) & "'" & _
+                                " , PackQtyJ='" & CStr(pintRestCnt).PadLeft(5, "0") & "'" & _
+                                " , SortLctn3='" & fSqlLiteral(strSortLctn3) & "'" & _
+                                " , ScanDate='" & fSqlLiteral(strDelvMoveDate) & "'" & _
+                                " , ScanTime='" & fSqlLiteral(strDelvMoveTime) & "'" & _
+                                " , UserNo='" & fSqlLiteral(strDelvMoveEmpNo) & "' WHERE "
                         Else
                             strTable = "UPDATE PACKCP SET " & _
                                     "SortLctn3='" & fSqlLiteral(strSortLctn3) & "' WHERE "
@@ -1009,7 +1009,7 @@ Proc_InsertErr:
                 If tmpDic.TryGetValue("OffDate", tmpValue) Then tmpOffDate = RTrim(tmpValue)
                 If tmpDic.TryGetValue("OffTime", tmpValue) Then tmpOffTime = RTrim(tmpValue)
                 If tmpDic.TryGetValue("S6030", tmpValue) Then tmpS6030 = RTrim(tmpValue)
-                If tmpDic.TryGetValue("sartName", tmpValue) Then tmpPartName = RTrim(tmpValue)
+                If tmpDic.TryGetValue("PartName", tmpValue) Then tmpPartName = RTrim(tmpValue)
 
                 ' PackQtyJ and the label quantity come from BunkatuJ, not from PackQtyP. If the
                 ' row has no BunkatuJ, PadLeft below throws, the exception is logged and the
@@ -1157,7 +1157,7 @@ Proc_InsertErr:
             ' The arrays hold 54 entries, 0 to 53. A new column needs both arrays enlarged and the
             ' bounds of both loops changed.
             For i = 0 To 53
-                strTable = strTable & strKeyName_PACKCJ(i) & ","
+                strTable = strTable & strKeyName_PACKCJ(i) & If(i <> 53, ",", "")
             Next
             strTable = strTable & " ) VALUES ("
 
@@ -1870,7 +1870,7 @@ Proc_InsertErr:
 
                 strTable = "INSERT INTO STOCK ("
                 For i = 0 To 19
-                    strTable = strTable & strKeyName_STOCK(i) & ","
+                    strTable = strTable & strKeyName_STOCK(i) & If(i <> 19, ",", "")
                 Next
                 strTable = strTable & " ) VALUES ("
 

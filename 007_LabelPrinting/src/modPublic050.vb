@@ -689,9 +689,9 @@ fEditIPAddress_err:
             lngCrtnFrom = CLng(gstrctPPDisp.strCrtnFrom)
             lngCrtnTo = CLng(gstrctPPDisp.strCrtnTo)
 
-            ' In single mode only the count is 1. The array below is still filled for the whole
-            ' range.
+            ' In single mode only the carton on screen, whose label was printed, is expected.
             If intSisyoFlg = gLABEL_FLAG_ONE Then
+                lngCrtnFrom = CLng(gstrctPPDisp.strCrtnNo) : lngCrtnTo = lngCrtnFrom
                 pItemCode.intMaxCount = 1
             Else
                 ' Inclusive range: From 3 To 5 gives 3. When To is below From, the loop never

@@ -835,11 +835,11 @@ Module modPublicE
                         strWHERE = strWHERE & " and " & strFieldName(5) & " = '" & fSqlLiteral(strFieldValue(5)) & "'"
                         strWHERE = strWHERE & " and " & strFieldName(6) & " = '" & fSqlLiteral(strFieldValue(6)) & "'"
                         ' Resets the pick: PickFlag goes to 0, the pair and stock locations take
-                        ' these fixed values, and PlanSerial takes a new number from TempSerial,
+                        ' the ????? marker, and PlanSerial takes a new number from TempSerial,
                         ' left-padded with zeros to 6 characters, e.g. "57" gives "000057".
                         ' PadLeft does not shorten a value that is already 6 or more characters
                         ' long.
-                        strQuery = "UPDATE PACKCP SET PickFlag='0' , PairLctn=',?????,?????' , StockLctn=',' , PlanSerial='" & fSqlLiteral(fGetNewSerialNo(strTempSerial).PadLeft(6, "0"c)) & "' WHERE " & strWHERE
+                        strQuery = "UPDATE PACKCP SET PickFlag='0' , PairLctn='?????' , StockLctn='?????' , PlanSerial='" & fSqlLiteral(fGetNewSerialNo(strTempSerial).PadLeft(6, "0"c)) & "' WHERE " & strWHERE
 
                         affected_rows = dbClient.Execute(strQuery)
 
@@ -961,7 +961,7 @@ Module modPublicE
                                     strWHERE = strWHERE & " and " & strFieldStock0(5) & " = '" & fSqlLiteral(strFieldStock0Value(5)) & "'"
                                     strWHERE = strWHERE & " and " & strFieldStock0(6) & " = '" & fSqlLiteral(strFieldStock0Value(6)) & "'"
                                     strWHERE = strWHERE & " and " & strFieldStock0(7) & " = '" & fSqlLiteral(strFieldStock0Value(7)) & "'"
-                                    strQuery = "UPDATE PLAN SET ZaikoStatus='3' WHERE " & strWHERE
+                                    strQuery = "UPDATE STOCK SET ZaikoStatus='3' WHERE " & strWHERE
                                     affected_rows = dbClient.Execute(strQuery)
                                 ElseIf strZaikoStatus = "7" Then
                                     intRet = fFreeZaikoStatus("STOCK1", 0) '-1:Error, -2:None

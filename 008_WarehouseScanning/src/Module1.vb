@@ -1,5 +1,4 @@
 Imports System.IO
-Imports BTClientLib
 
 ''' <summary>
 ''' Start of the stock-take program: builds the database client from Setting.ini, reads PICS.INI, then shows
@@ -25,10 +24,7 @@ Module Module1
         gstrctKDHT.initialize()
         gstrctKDHT.strPrgID = G_CONST_PGID_1000
         gstrctS1000.strdata = Space(2)
-        Dim words() As String = {"192.168.1.1", "11433", "DEMODATA"}
-        Dim strPath As String = Path.Combine(fgetAppPath(), "Setting.ini")
-        If File.Exists(strPath) Then words = File.ReadAllText(strPath).Trim().Split(","c)
-        dbClient = New BtrieveDbClient(words(0), CInt(words(1)), words(2))
+        sOpenDbClient()
         fGetIniData(fGetPrgID(), "")
         Directory.CreateDirectory(fgetAppPath() & "DATA") : Directory.CreateDirectory(fgetAppPath() & "FTP")
 

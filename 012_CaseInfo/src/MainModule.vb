@@ -1,4 +1,3 @@
-Imports System.IO
 Imports BTClientLib
 ''' <summary>
 ''' Start of program 1000: builds the database client from Setting.ini, reads the ini files, then shows one
@@ -17,10 +16,7 @@ Module MainModule
         gintStatus = 0
         gstrctKDHT.initialize()
         gstrctKDHT.strPrgID = G_CONST_PGID_1000
-        Dim words() As String = {"192.168.1.1", "11433", "demodata"}
-        Dim strPath As String = Path.Combine(fgetAppPath(), "Setting.ini")
-        If File.Exists(strPath) Then words = File.ReadAllText(strPath).Trim().Split(","c)
-        Ralrinor.Terminal.modConst.dbClient = New BtrieveDbClient(words(0), CInt(words(1)), words(2))
+        sOpenDbClient()
         If Not fGetIniData(fGetPrgID(), "") Then Exit Sub
         fGetCreateAPFlag()
 

@@ -93,7 +93,6 @@ gettitle:
 
                 ' In Visual Basic, comparing Nothing with "" is true, so a Nothing key also skips
                 ' recovery.
-                gstrctCALNOREX.strSearchKey = gstrctKDPL.strSearchKey
                 If gstrctCALNOREX.strSearchKey <> "" Then
 
                     intResult = fMakeRecovery()

@@ -649,6 +649,9 @@ Partial Public Class frm2025
                             Exit Function
                         End If
                     End If
+                    If fUpdProc("UPD_KEY01", "UPD_KEY02", intPacQty) <> 0 Then
+                        Exit Function
+                    End If
 
                     typeData = New Dictionary(Of String, String)
 

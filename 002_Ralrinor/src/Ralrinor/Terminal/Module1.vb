@@ -1,5 +1,3 @@
-Imports System.IO
-Imports BTClientLib
 Namespace Ralrinor.Terminal
 ''' <summary>
 ''' Start of program 4000: builds the database client from Setting.ini, then shows one screen at a time
@@ -10,10 +8,7 @@ Module Module1
     Sub Main()
         gstrctKDHT.initialize()
         gstrctKDHT.strPrgID = G_CONST_PGID_4000
-        Dim words() As String = {"192.168.1.1", "11433", "DEMODATA"}
-        Dim strPath As String = Path.Combine(fgetAppPath(), "Setting.ini")
-        If File.Exists(strPath) Then words = File.ReadAllText(strPath).Trim().Split(","c)
-        dbClient = New BtrieveDbClient(words(0), CInt(words(1)), words(2))
+        sOpenDbClient()
         fGetIniData(fGetPrgID(), "")
 
         gintStatus = 0

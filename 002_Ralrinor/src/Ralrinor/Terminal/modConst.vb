@@ -19,6 +19,14 @@ Public Module modConst
     Public gstrZaikoIniPath As String
     Public gstrAPLinkIniPath As String
 
+    ''' <summary>Builds dbClient from Setting.ini beside the program (address,port,database), or the defaults.</summary>
+    Public Sub sOpenDbClient()
+        Dim words() As String = {"192.168.1.1", "11433", "demodata"}
+        Dim strPath As String = IO.Path.Combine(fgetAppPath(), "Setting.ini")
+        If IO.File.Exists(strPath) Then words = IO.File.ReadAllText(strPath).Trim().Split(","c)
+        dbClient = New BtrieveDbClient(words(0), CInt(words(1)), words(2))
+    End Sub
+
     Public Enum DispItemChg
         None
         ToLorvitra

@@ -1,0 +1,69 @@
+Imports System.Reflection
+
+''' <summary>A carton of program 2000 in the test database, and a screen's own input and key steps.</summary>
+Module Pack
+
+    ''' <summary>Group MSC0001+PNT+TRM, case LOT0101, carton 00001 (ItemGr), and its carton code (PACKCP.ItemCode).</summary>
+    Public Const Group As String = "MSC0001PNTTRMLOT01010000100001"
+    Public Const Carton As String = "MSC0001PNTTRMLOT010100001"
+    Public Const Badge As String = "J123456"
+    Public Const Sect As String = "GC0001AS01"
+
+    ''' <summary>Empties the tables, puts the worker TARO, the title of program 2000, the section and its parts.</summary>
+    Public Sub Reset()
+        Clear("HTCTRL", "HTTITLE", "PICSUSER", "SECTION", "PARTM", "STOCK", "PACKCP", "PACKCJ", "PACKAP", "LOCATION", "PACKPLAN")
+        Exec("INSERT INTO PICSUSER (EmplCode, EmplName) VALUES ('123456', 'TARO')")
+        Exec("INSERT INTO HTTITLE (Country, PrgID, Title) VALUES ('001', '2000', 'ELVINEX PACK')")
+        Exec("INSERT INTO SECTION (CenterCode, SectionID, Section, Name, Bhk) VALUES ('C0001', 'A', 'S01', 'SECTION ONE', 'B01')")
+        Exec("INSERT INTO PARTM VALUES ('P1','C','CST01','B01','P','9000000001AB1','P'), ('P1','C','CST01','B01','P','9000000002AB1','P')")
+    End Sub
+
+    ''' <summary>One package of the carton as fMakePackCP leaves it: part (10 + CL + Z), its location and plan serial, 10 pieces.</summary>
+    Public Sub Part(ByVal code As String, ByVal lctn As String, ByVal serial As String, Optional ByVal id As String = "P")
+        Exec("INSERT INTO PACKCP (HandyNo, PicsType, Cstmid, CstmCode, PickFlag, ItemID, ItemGr, ItemCode, ItemCodeDisp, ItemInID, " &
+             "ItemInCode, ItemInCodeDisp, PackQtyP, PackQtyJ, CaseQty, CenterCode, Bhk, SortLctn1, DisplayLctn, PairLctn, StockLctn, " &
+             "PlanSerial, PartID, BunkatuJ) VALUES ('HT01', 'P1', 'C', 'CST01', '1', 'Z', @p0, @p1, @p1, @p2, @p3, @p4, '00010', '00000', " &
+             "'00001', 'C0001', 'B01', @p5, @p5, @p5, @p5, @p6, 'P1', '00010')", Group, Carton, id, code, Left(code, 5) & "-" & Mid(code, 6), lctn, serial)
+        Exec("INSERT INTO STOCK (PicsType, Cstmid, CstmCode, CenterCode, Bhk, Location, SerialNo, Itemid, ItemCode, Qty, ZaikoStatus) " &
+             "VALUES ('P1', 'C', 'CST01', 'C0001', 'B01', @p0, @p1, @p2, @p3, '00010', '5')", lctn, serial, id, code)
+    End Sub
+
+    ''' <summary>The two packages of carton 00001.</summary>
+    Public Sub Parts()
+        Part("9000000001AB1", "A0101", "S00001")
+        Part("9000000002AB1", "A0102", "S00002")
+    End Sub
+
+    ''' <summary>Points the program's code at the test database as terminal HT01 of worker 123456 on the carton's section.</summary>
+    Public Sub InProcess()
+        UseTestDb()
+        gstrctKDHT.initialize()
+        gstrctKDHT.strHdNo = "HT01" : gstrctKDHT.strPrgID = "2000" : gstrctKDHT.strUserNo = "123456"
+        gstrctKDHT.strPackType = "P1" : gstrctKDHT.strCstmid = "C" : gstrctKDHT.strCstmCode = "CST01"
+        gstrctCALNOREX.initialize()
+        gstrctCALNOREX.strItemGr = Group : gstrctCALNOREX.strCenterCode = "C0001" : gstrctCALNOREX.strBhk = "B01"
+        gstrctCALNOREX.strSectionID = "A" : gstrctCALNOREX.strSection = "S01"
+        gstrctPPDisp.initialize()
+        gstrctPPDisp.strCrtnNo = "00001" : gstrctPPDisp.strCrtnFrom = "00001" : gstrctPPDisp.strCrtnTo = "00001"
+        gstrctPPDispPart.initialize()
+    End Sub
+
+    ''' <summary>Calls the screen's own fProcInput with a scan whose check character is already taken off.</summary>
+    Public Function Input(ByVal form As Form, ByVal data As String) As Integer
+        Return CInt(form.GetType().GetMethod("fProcInput", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {data}))
+    End Function
+
+    ''' <summary>The scan is taken (fProcInput gives 0) and leaves the screen's status (mint20x0status) at status.</summary>
+    Public Sub Expect(ByVal form As Form, ByVal data As String, ByVal status As Integer)
+        Assert.Equal(0, Input(form, data))
+        Assert.Equal(status, form.GetType().GetFields().First(Function(x) x.Name.EndsWith("status")).GetValue(form))
+    End Sub
+
+    ''' <summary>Presses a key on the screen (its own KeyDown handler) and gives the status it leaves.</summary>
+    Public Function Press(ByVal form As Form, ByVal key As Keys) As Integer
+        gintStatus = -1
+        form.GetType().GetMethods(BindingFlags.NonPublic Or BindingFlags.Instance).First(Function(m) m.Name.EndsWith("_KeyDown")).Invoke(form, {form, New KeyEventArgs(key)})
+        Return gintStatus
+    End Function
+
+End Module
