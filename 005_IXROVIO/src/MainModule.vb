@@ -5,7 +5,7 @@ Module MainModule
 
     Public errFlag As Boolean = False
     ''' <summary>
-    ''' A single startup form is reused for the whole run and closed only after the loop ends.
+    ''' A single startup form is reused for the whole run and disposed only after the loop ends.
     ''' </summary>
     Public _startupForm As New frm2000
     Sub Main()
@@ -36,7 +36,7 @@ Module MainModule
             ' The loop leaves only when gintStatus is FinCurrentPrg; any other value runs its case
             ' again.
             While (True)
-                Console.Error.WriteLine("DBG status " & gintStatus) : Select Case gintStatus
+                Select Case gintStatus
                     Case Status.Initiate
                         'Initiate process
                         _startupForm.ShowDialog()

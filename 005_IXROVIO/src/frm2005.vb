@@ -86,7 +86,6 @@ Public Class frm2005
     End Sub
 
     Private Sub btScanLib_OnScan(ByVal result As String)
-        Console.Error.WriteLine("DBG scan " & Me.Name & " " & result)
         Dim wCode As String, ret As Integer
         wCode = result
 

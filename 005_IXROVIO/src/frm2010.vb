@@ -62,6 +62,7 @@ Public Class frm2010
 
         Try
             mint2010status = M2010_STATUS.INIT
+            Call sDisp2010()
 
         Catch Exc As Exception
             ' A load failure sets the same status value (5) as a shutdown scan.
@@ -87,7 +88,6 @@ Public Class frm2010
     End Sub
 
     Private Sub btScanLib_OnScan(ByVal result As String)
-        Console.Error.WriteLine("DBG scan " & Me.Name & " " & result)
         Dim strResult As String = result
         Dim intRtn As Integer = 0
         Try

@@ -70,7 +70,6 @@ Public Class frm2015
 
 #Region "HandHeld"
     Private Sub btScanLib_OnScan(ByVal result As String)
-        Console.Error.WriteLine("DBG scan " & Me.Name & " " & result)
 
         Dim strReadData As String = result
         Dim intRet As Integer = 0

@@ -1233,12 +1233,9 @@ Module modPublic025
 
         '在庫データの取り出し
         If tmpStrCP.Count > 0 Then
-            ' This block runs only when tmpStrCP has a row, but the key values come from the first
-            ' row of the shared tmpStr. Whatever query ran last in this module decides the key,
-            ' and pstrKey is not used in the WHERE clause. When fUpdateStock calls this, the first
-            ' call sees whatever tmpStr held before, and a second call sees the STOCK result of
-            ' the first.
-            recData = tmpStr(0)
+            ' The key values come from the pack row (flag 1, the item as planned) or from the
+            ' stock row opened by fOpenStock (the location's stock); pstrKey is not used.
+            recData = If(pintFlag = 1, tmpStrCP(0), tmpStrSTOCK(0))
 
             '変数の初期化
             Dim strValue As String = Nothing
@@ -1452,11 +1449,9 @@ Module modPublic025
         '在庫データの取り出し
         '（パラメータの設定と検索用の設定）
         If tmpStrCP.Count > 0 Then
-            ' As in fGetStockStatus, the key values come from the first row of the shared tmpStr,
-            ' not from pstrKey. tmpStr is private to this module and fUpdStock only runs Execute,
-            ' so when fUpdateStock calls this, the key comes from the STOCK row found by the last
-            ' fGetStockStatus call.
-            recData = tmpStr(0)
+            ' As in fGetStockStatus, the key values come from the pack row (flag 1) or the stock
+            ' row opened by fOpenStock, not from pstrKey.
+            recData = If(pintFlag = 1, tmpStrCP(0), tmpStrSTOCK(0))
 
             Dim strValue As String = Nothing
 
@@ -1844,6 +1839,8 @@ Exit_ErrEnd:
                 KeyData(1) = strItemInCode
                 KeyName(2) = "PlanSerial"
                 KeyData(2) = strPlanSerial
+                ' Mode 1 gave the result row a new serial, so it is opened without one.
+                If intZeroFlg = 1 Then KeyData(2) = Space(6)
 
                 Dim strCondition As String = ""
 

@@ -694,7 +694,7 @@ Proc_InsertErr:
                                ByRef pstrDelvLctn As String _
                                ) As Integer
         ' Marks the scanned D rows of a pack as picked and sets their delivery location. It takes
-        ' the key and TempSerial from the first row of the module's tmpStr and updates the PACKCP
+        ' the key and TempSerial from the PACKCP row opened last (tmpStrCP) and updates the PACKCP
         ' rows found under that key with a blank TempSerial. It then reloads the rows for the
         ' first row's TempSerial into modPublicCALNOREX.tmpStrCP and updates STOCK and LOCATION.
         ' Returns 1 on success and -1 otherwise; pstrDelvLctn receives the location used.
@@ -723,7 +723,7 @@ Proc_InsertErr:
         tmpDic = New Dictionary(Of String, String)
 
         If modPublicCALNOREX.tmpStrCP.Count > 0 Then
-            tmpDic = tmpStr.Item(0)
+            tmpDic = modPublicCALNOREX.tmpStrCP.Item(0)
             tmpValue = Nothing
             If tmpDic.TryGetValue("ItemCode", tmpValue) Then tmpItemCode = tmpValue
             If tmpDic.TryGetValue("ItemInCode", tmpValue) Then tmpItemInCode = tmpValue

@@ -266,14 +266,13 @@ fEditIPAddress_err:
             strSQL = strSQL & " and " & strData(5) & " = '" & strData_Field(5) & "'"
             strSQL = strSQL & " and " & strData(6) & " = '" & strData_Field(6) & "'"
 
-            ' An empty PACKCP result skips everything and returns abnormal without printing.
+            ' An empty PACKCP result means every carton of the group is packed.
             tmpStr = dbClient.Query("SELECT * FROM PACKCP WHERE " & strSQL)
             tmpStrCP2 = tmpStr
-            If tmpStr.Count <> 0 Then
                 ''↓↓↓'20190131
-                strData1(0) = "ItemCode"
-                ' The PACKCJ key uses only the first 25 characters of the group.
-                strData1_Field(0) = Replace(Mid(RTrim(pstrItemCodeGrp), 1, 25), "'", "''")
+                strData1(0) = "ItemGr"
+                ' The PACKCJ rows of every carton of the group.
+                strData1_Field(0) = Replace(RTrim(pstrItemCodeGrp), "'", "''")
                 strData1(1) = "ItemInCode"
                 strData1_Field(1) = Space(30)
                 strData1(2) = "PlanSerial"
@@ -294,16 +293,12 @@ fEditIPAddress_err:
                 strItemCodeCJ = ""
                 strItemID = ""
 
-                If tmpStr.Count = 0 Then
-                    Exit Function
-                End If
-
                 ''20190130
-                tmpDicCJ = tmpStr(0) ''ピッキングフラグ2～9
+                If tmpStr.Count > 0 Then tmpDicCJ = tmpStr(0) ''ピッキングフラグ2～9
                 strWork = Nothing
 
-                ' Only the first PACKCJ record is read. Its ItemCode and ItemID drive the carton
-                ' text and label type for every carton in the range.
+                ' Only the first PACKCJ record is read. Its ItemID drives the label type for every
+                ' carton in the range.
                 If tmpDicCJ.TryGetValue("ItemCode", strWork) Then
                     strItemCodeCJ = RTrim(strWork)
                 End If
@@ -324,14 +319,13 @@ fEditIPAddress_err:
                         ''##### カートンラベル作成済チェック(PICS2_CP) #####
                         prtCount = fSearchPackCP2(strItemCode, tmp_PICS2_KEY, tmpStrCP2)
 
-                        ' -1 aborts the whole run with nothing printed. -2 re-reads PACKCP and
-                        ' still falls through to the CJ check below, because only 0 takes the
-                        ' not-packed branch.
+                        ' -1 aborts the whole run with nothing printed. 0 (not packed) re-reads
+                        ' PACKCP for the label type; -2 goes on to the CJ check below.
                         Select Case prtCount
                             Case gPP_ERR '-1
                                 Exit Function
 
-                            Case gPP_None '-2
+                            Case gFNC_NORMAL
                                 strSQL = ""
                                 strSQL = strData(0) & " = '" & strData_Field(0) & "'"
                                 strSQL = strSQL & " and " & strData(1) & " = '" & strData_Field(1) & "'"
@@ -372,7 +366,7 @@ fEditIPAddress_err:
                             strctLabel.strCaseNO = gstrctPPDisp.strCaseNo
                             ' Characters 21 to 25 hold the 5-digit carton number that follows the
                             ' 20-character group part.
-                            strctLabel.strCarton = Mid(RTrim(strItemCodeCP), 21, 5)
+                            strctLabel.strCarton = Mid(strItemCode, 21, 5)
 
                             ''##### 印刷種別　設定　#####
                             ReDim Preserve i_pPrintType(intCntPrint)
@@ -421,7 +415,7 @@ fEditIPAddress_err:
                                 ''##### カートンラベルの印刷対象 #####
                                 strctLabel.strALRATRA = gstrctPPDisp.strAlratra
                                 strctLabel.strCaseNO = gstrctPPDisp.strCaseNo
-                                strctLabel.strCarton = Mid(RTrim(strItemCodeCJ), 21, 5)
+                                strctLabel.strCarton = Mid(strItemCode, 21, 5)
 
                                 ''##### 印刷データ　設定　#####
                                 intCntPrint = intCntPrint + 1
@@ -472,7 +466,6 @@ fEditIPAddress_err:
                 If intRslt = gFNC_NORMAL Then
                     fMakeLabelData = gFNC_NORMAL
                 End If
-            End If
 
         Catch ex As Exception
 

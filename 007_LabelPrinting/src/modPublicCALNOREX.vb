@@ -1164,8 +1164,8 @@ ErrorInfo:
     ''' <remarks></remarks>
     Function fSearchPackCP2(ByVal pstrItemCode As String, ByVal pstrKey As String, ByVal pstrTable As List(Of Dictionary(Of String, String))) As Integer
         ' Searches an already fetched table without querying the database. Returns 0 when found,
-        ' -2 when absent, and -1 when the table is empty or an exception occurs, including a table
-        ' of Nothing.
+        ' -2 when absent (also from an empty table), and -1 when an exception occurs, including a
+        ' table of Nothing.
         fSearchPackCP2 = -1
         Try
             Dim tmpDic As New Dictionary(Of String, String)
@@ -1176,7 +1176,7 @@ ErrorInfo:
 
             If pstrTable.Count <= 0 Then
                 '存在しないキーの場合
-                Exit Function
+                Return -2
             End If
 
             Do
@@ -1242,8 +1242,8 @@ ErrorInfo:
         Dim Keys(2) As String
         Dim KeyValues(2) As String
 
-        ' Same return codes as fSearchPackCP2: 0 when found, -2 when absent, and -1 when empty or
-        ' on an exception.
+        ' Same return codes as fSearchPackCP2: 0 when found, -2 when absent or empty, and -1 on an
+        ' exception.
         fSearchPackCJ = -1
 
         Try
@@ -1255,7 +1255,7 @@ ErrorInfo:
 
             If pstrTable.Count <= 0 Then
                 '存在しないキーの場合
-                Exit Function
+                Return -2
             End If
             Do
 
