@@ -350,6 +350,7 @@ Public Class PackingForm
 
         Dim intNotG As Integer
 
+Console.WriteLine("DBG 353") 'TMPDBG
         fProcInput = -1
 
         Try
@@ -361,15 +362,18 @@ Public Class PackingForm
             If pstrInput = "OCMENUBACK" Then
                 mint5027status = M5027_STATUS.MENUBACK
                 fProcInput = 0
+Console.WriteLine("DBG 364") 'TMPDBG
                 Exit Function
             End If
             If pstrInput = CONST_ALLCANCEL Then
                 mint5027status = M5027_STATUS.ALLCANCEL
                 fProcInput = 0
+Console.WriteLine("DBG 369") 'TMPDBG
                 Exit Function
             End If
 
             If pstrInput = "OCMTLINFO" Then
+Console.WriteLine("DBG 373") 'TMPDBG
                 Exit Function
             End If
 
@@ -377,6 +381,7 @@ Public Class PackingForm
             If gstrctPPDispPart.strLocation = "?????" Then
                 mint5027status = M5027_STATUS.INIT
                 fProcInput = 0
+Console.WriteLine("DBG 380") 'TMPDBG
                 Exit Function
             End If
 
@@ -390,10 +395,12 @@ Public Class PackingForm
                 If len = 9 And gstrctPPDispPart.strLocation1 & gstrctPPDispPart.strLocation2 = RTrim(Mid(pstrInput, 5)) Then
                     mint5027status = M5027_STATUS.SEARCH
                     fProcInput = 0
+Console.WriteLine("DBG 393") 'TMPDBG
                     Exit Function
                 Else
                     mint5027status = M5027_STATUS.NOTT
                     fProcInput = 0
+Console.WriteLine("DBG 397") 'TMPDBG
                     Exit Function
 
                 End If
@@ -417,6 +424,7 @@ Public Class PackingForm
                     If Not IsNumeric(pstrctDelv.strQty) Then
                         mint5027status = M5027_STATUS.NOTCD
                         fProcInput = 0
+Console.WriteLine("DBG 420") 'TMPDBG
                         Exit Function
                     Else
 
@@ -427,21 +435,25 @@ Public Class PackingForm
                             Case 1
                                 mint5027status = M5027_STATUS.DSCAN
                                 fProcInput = 0
+Console.WriteLine("DBG 430") 'TMPDBG
                                 Exit Function
 
                             Case 2
                                 mint5027status = M5027_STATUS.SSTNG
                                 fProcInput = 0
+Console.WriteLine("DBG 435") 'TMPDBG
                                 Exit Function
 
                             Case 3
                                 mint5027status = M5027_STATUS.LOCNG
                                 fProcInput = 0
+Console.WriteLine("DBG 440") 'TMPDBG
                                 Exit Function
 
                             Case 4
                                 mint5027status = M5027_STATUS.SRLNG
                                 fProcInput = 0
+Console.WriteLine("DBG 445") 'TMPDBG
                                 Exit Function
 
                         End Select
@@ -456,6 +468,7 @@ Public Class PackingForm
 
                         intRet = fOpenPackCP("PACKCPKEY06", "UPD_KEY01", strWorkKeyS, strWorkDataS, False)
                         If intRet <> 0 Then
+Console.WriteLine("DBG 459") 'TMPDBG
                             Exit Function
                         End If
 
@@ -522,8 +535,10 @@ Public Class PackingForm
                             If intRetu = -2 Then
                                 mint5027status = M5027_STATUS.LOCNG
                                 fProcInput = 0
+Console.WriteLine("DBG 525") 'TMPDBG
                                 Exit Function
                             Else
+Console.WriteLine("DBG 527") 'TMPDBG
                                 Exit Function
                             End If
                         Else
@@ -571,7 +586,9 @@ Public Class PackingForm
                                 ' the label quantity. Later lines use strKeepLctn as the location
                                 ' for the second label or for release.
                                 If fUpdPackCP("UPD_KEY01", "UPD_KEY02", pstrctDelv.strSerial, intNumOn + CInt(RTrim(pstrQty)), strKeepLctn) = -1 Then
+Console.WriteLine("DBG 574") 'TMPDBG
                                     fProcInput = -1
+Console.WriteLine("DBG 575") 'TMPDBG
                                     Exit Function
                                 End If
 
@@ -594,14 +611,18 @@ Public Class PackingForm
 
                                     intRet = fOpenPackCP("PACKCPKEY07", "UPD_KEY01", strWorkKeyS, strWorkDataS, True)
                                     If intRet <> 0 Then
+Console.WriteLine("DBG 597") 'TMPDBG
                                         fProcInput = -1
+Console.WriteLine("DBG 598") 'TMPDBG
                                         Exit Function
                                     End If
 
                                     '//PackTranへ１件情報セットする
 
                                     If fMakePackCJ2("UPD_KEY01", strPackTrn) = -1 Then
+Console.WriteLine("DBG 604") 'TMPDBG
                                         fProcInput = -1
+Console.WriteLine("DBG 605") 'TMPDBG
                                         Exit Function
                                     End If
 
@@ -630,6 +651,7 @@ Public Class PackingForm
                                             ' fRenewLocation returns nonzero on failure.
                                             ' fProcInput is still -1 here, so the caller shows the
                                             ' DB Error box.
+Console.WriteLine("DBG 633") 'TMPDBG
                                             Exit Function
                                         End If
 
@@ -640,7 +662,9 @@ Public Class PackingForm
                                         pblnlblprt = True
                                     Else
                                         If fReleaseLctn(strKeepLctn) Then
+Console.WriteLine("DBG 643") 'TMPDBG
                                             fProcInput = -1
+Console.WriteLine("DBG 644") 'TMPDBG
                                             Exit Function
                                         End If
                                     End If
@@ -649,7 +673,9 @@ Public Class PackingForm
                                     ' the label fields. Any nonzero result from fUpdProc3 counts
                                     ' as failure.
                                     If fUpdProc3("UPD_KEY01", "UPD_KEY02", pblnlblprt, strPackTrn) Then
+Console.WriteLine("DBG 652") 'TMPDBG
                                         fProcInput = -1
+Console.WriteLine("DBG 653") 'TMPDBG
                                         Exit Function
                                     End If
 
@@ -659,18 +685,22 @@ Public Class PackingForm
 
                                 Else
                                     If fSearchPackCP4Delv(gstrctPPDispPart.strItemInCode, 0, 0) <> 0 Then
+Console.WriteLine("DBG 662") 'TMPDBG
                                         fProcInput = -1
+Console.WriteLine("DBG 663") 'TMPDBG
                                         Exit Function
                                     End If
 
                                     mint5027status = M5027_STATUS.DONE
                                     fProcInput = 0
+Console.WriteLine("DBG 668") 'TMPDBG
                                     Exit Function
                                 End If
 
                             Catch ex As Exception
                                 ' The failure result is set before rethrowing; the outer handler
                                 ' logs the exception and the function returns -1.
+Console.WriteLine("DBG 674") 'TMPDBG
                                 fProcInput = -1
 
                                 Throw ex
@@ -686,6 +716,7 @@ Public Class PackingForm
                 Else
                     mint5027status = M5027_STATUS.NONG
                     fProcInput = 0
+Console.WriteLine("DBG 689") 'TMPDBG
                     Exit Function
                 End If
 
@@ -694,6 +725,7 @@ Public Class PackingForm
                 ' as a wrong code.
                 mint5027status = M5027_STATUS.NOTCD
                 fProcInput = 0
+Console.WriteLine("DBG 697") 'TMPDBG
                 Exit Function
 
             End If
@@ -924,10 +956,12 @@ Public Class PackingForm
                 End If
 
             Else
+Console.WriteLine("DBG 927") 'TMPDBG
                 Exit Function
             End If
 
             If fRenewLocation <> 0 Then
+Console.WriteLine("DBG 931") 'TMPDBG
                 Exit Function
             End If
 
@@ -941,6 +975,7 @@ Public Class PackingForm
 
             affected_rows = dbClient.Execute("UPDATE LOCATION SET Qty='00000' , AkiKB='0' WHERE " & strWorksJoken)
             If affected_rows = 0 Then
+Console.WriteLine("DBG 944") 'TMPDBG
                 Exit Function
             End If
 
@@ -1002,6 +1037,7 @@ Public Class PackingForm
 
 
             If fRenewLocation <> 0 Then
+Console.WriteLine("DBG 1005") 'TMPDBG
                 Exit Function
             End If
 
@@ -1017,6 +1053,7 @@ Public Class PackingForm
 
 
             If affected_rows = 0 Then
+Console.WriteLine("DBG 1020") 'TMPDBG
                 Exit Function
             End If
 
@@ -1045,6 +1082,7 @@ Public Class PackingForm
         fGetLocation = -1
 
         If IsNothing(pstrctLoc) Then
+Console.WriteLine("DBG 1048") 'TMPDBG
             Exit Function
         End If
 
@@ -1148,6 +1186,7 @@ Public Class PackingForm
                     End If
 
                 Else
+Console.WriteLine("DBG 1151") 'TMPDBG
                     Exit Function
                 End If
 

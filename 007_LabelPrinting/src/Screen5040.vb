@@ -72,10 +72,11 @@ Public Class Screen5040
 
         strScan = result
 
-        ' Processing continues after this warning, and fProcInput sets the final status.
+        ' A code that fails its check digit is refused with this warning.
         If fCheckCode(strScan) = False Then
             sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
             fFnc_WrpMsg("E", CStr(G_CONST_MID_E5E25), "ND", 1)      'Txt E
+            Exit Sub
         End If
 
         Dim iButtonNo As Integer

@@ -694,8 +694,8 @@ Module modPublic000
             For Each rec As Dictionary(Of String, String) In tmpStrCP.Concat(tmpStrCJ)
                 Dim strKey As String = Mid(RTrim(rec("ItemCode")), 21, 5) & RTrim(rec("StockLctn")) & RTrim(rec("ItemInCode"))
                 Dim intSlot As Integer = If(tmpStrCJ.Contains(rec), 1, 0)
+                If strGr = "" Then gstrctCALNOREX.strCenterCode = RTrim(rec("CenterCode")) : gstrctCALNOREX.strBhk = RTrim(rec("Bhk"))
                 strGr = RTrim(rec("ItemGr"))
-                gstrctCALNOREX.strCenterCode = RTrim(rec("CenterCode")) : gstrctCALNOREX.strBhk = RTrim(rec("Bhk"))
                 gstrctPPDisp.intNumOfPkg += 1 : gstrctPPDisp.intNumOfScanned += intSlot
                 For intMode As Integer = 0 To intSlot
                     gstrctPPDisp.fSetQty(strKey, RTrim(rec("BunkatuJ")), intMode) : gstrctPPDisp.fSetPkg(strKey, 1, intMode)

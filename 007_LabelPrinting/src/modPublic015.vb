@@ -44,7 +44,7 @@ Partial Module modPublic015
         Dim strCvHinmei As String
         Dim strKey(2) As String
         Dim strVal(2) As String
-        ' The result stays -1 when an exception is logged. It is 0 when no SPM row matches the
+        ' The result stays -1 when an exception is logged. It is 0 when no SECTION row matches the
         ' current section, and 1 once the four structures are filled.
         fSearchSection = -1
 
@@ -64,7 +64,7 @@ Partial Module modPublic015
             qClsry = qClsry & " and " & strKey(2) & " = '" & strVal(2) & "'"
 
 
-            tmpStr = dbClient.Query("SELECT * FROM SPM" & " WHERE " & qClsry)
+            tmpStr = dbClient.Query("SELECT * FROM SECTION" & " WHERE " & qClsry)
 
             Dim dicStr = New Dictionary(Of String, String)
             Dim strHinmei As String = ""
@@ -417,9 +417,9 @@ Partial Module modPublic015
             qClsry = qClsry & " and " & strKey(1) & " = '" & strVal(1) & "'"
             qClsry = qClsry & " and " & strKey(2) & " = '" & strVal(2) & "'"
 
-            ' The unlock writes Access='F' to PLAN rows matching the section key. Zero matched
+            ' The unlock writes Access='F' to SECTION rows matching the section key. Zero matched
             ' rows counts as failure and returns False.
-            strQuery = "UPDATE PLAN SET Access='F' WHERE " & qClsry
+            strQuery = "UPDATE SECTION SET Access='F' WHERE " & qClsry
             affected_rows = dbClient.Execute(strQuery)
             If (affected_rows = 0) Then
                 Exit Function
@@ -481,7 +481,7 @@ Partial Module modPublic015
                 Do
                     dicStr = tmpStr(intCnt)
                     Dim strVal1 As String = Nothing
-                    If dicStr.TryGetValue(strKey(0), strVal1) Then
+                    If dicStr.TryGetValue("Access", strVal1) Then
                         strAccsess = RTrim(strVal1)
                     End If
                     ' Only locking reads the section into the structures. Unlocking leaves them as
@@ -754,7 +754,7 @@ ExitProc:
             End If
         Loop
 
-        ' Result 6 is returned before the section is marked, so the VANPJ row is left unchanged.
+        ' Result 6 is returned before the section is marked, so the SECTION row is left unchanged.
         If wfCheckPackCP(pstrctPlan) = 1 Then
             ''台帳に梱包引当済のレコードがあるとき
             fSearchData2 = 6
@@ -762,7 +762,7 @@ ExitProc:
         End If
 
         ' This must run after fSearchTrans. Mode 0 writes CartonFrom, CartonTo and Dansa from the
-        ' module fields that only fSearchTrans sets. If no VANPJ row matches the center and
+        ' module fields that only fSearchTrans sets. If no SECTION row matches the center and
         ' section, zero rows are updated and this aborts with -1.
         If fUpdSection(0, pstrctPlan) = False Then
             GoTo ExitFunction
@@ -1246,7 +1246,7 @@ ExitFunction:
 ExitFunction:
     End Function
     ''' <summary>
-    ''' Marks the section row in VANPJ, keyed by center code, section id and section. Mode 0 writes
+    ''' Marks the section row in SECTION, keyed by center code, section id and section. Mode 0 writes
     ''' the whole plan and mode 1 writes only the carton range and Dansa. It returns False when no
     ''' row is updated or on an exception.
     ''' </summary>
@@ -1287,20 +1287,20 @@ ExitFunction:
                 aryUpdFN(8) = "Seq"
                 aryUpdFN(9) = "Dansa"
 
-                aryUpdData(0) = gstrctCALNOREX.YYYYMMDD
-                aryUpdData(1) = gstrctCALNOREX.YYYYMMDDS
+                aryUpdData(0) = pobjSetStruct.YYYYMMDD
+                aryUpdData(1) = pobjSetStruct.YYYYMMDDS
                 ' Hinmei joins the six case key fields in the same order as the case number.
-                aryUpdData(2) = gstrctCALNOREX.Msc & gstrctCALNOREX.Pnt & gstrctCALNOREX.Trm & _
-                                gstrctCALNOREX.Lot & gstrctCALNOREX.Gr & gstrctCALNOREX.Seq
-                aryUpdData(3) = gstrctCALNOREX.OffDate
-                aryUpdData(4) = gstrctCALNOREX.OffTime
+                aryUpdData(2) = pobjSetStruct.Msc & pobjSetStruct.Pnt & pobjSetStruct.Trm & _
+                                pobjSetStruct.Lot & pobjSetStruct.Gr & pobjSetStruct.Seq
+                aryUpdData(3) = pobjSetStruct.OffDate
+                aryUpdData(4) = pobjSetStruct.OffTime
                 aryUpdData(5) = mstrCartonFrom
                 aryUpdData(6) = mstrCartonTo
-                aryUpdData(7) = gstrctCALNOREX.Line
-                aryUpdData(8) = gstrctCALNOREX.PackSeq
+                aryUpdData(7) = pobjSetStruct.Line
+                aryUpdData(8) = pobjSetStruct.PackSeq
                 ' The Dansa column holds the transfer pallet location.
                 aryUpdData(9) = PalLocationCache
-                strSQL = "UPDATE VANPJ SET " & _
+                strSQL = "UPDATE SECTION SET " & _
                          "YYYYMMDD='" & fSqlStr(aryUpdData(0)) & "' , YYYYMMDDS='" & fSqlStr(aryUpdData(1)) & "' , " & _
                          "Hinmei='" & fSqlStr(aryUpdData(2)) & "' , OffDate='" & fSqlStr(aryUpdData(3)) & "' , " & _
                          "OffTime='" & fSqlStr(aryUpdData(4)) & "' , CartonFrom='" & fSqlStr(aryUpdData(5)) & "' , " & _
@@ -1314,11 +1314,11 @@ ExitFunction:
                 aryUpdFN(1) = "CartonTo"
                 aryUpdFN(2) = "Dansa"
 
-                aryUpdData(0) = gstrctCALNOREX.CartonFrom
-                aryUpdData(1) = gstrctCALNOREX.CartonTo
-                aryUpdData(2) = gstrctCALNOREX.TRANS_PalLctn
+                aryUpdData(0) = pobjSetStruct.CartonFrom
+                aryUpdData(1) = pobjSetStruct.CartonTo
+                aryUpdData(2) = pobjSetStruct.TRANS_PalLctn
 
-                strSQL = "UPDATE VANPJ SET " & _
+                strSQL = "UPDATE SECTION SET " & _
                          "CartonFrom='" & fSqlStr(aryUpdData(0)) & "' , CartonTo='" & fSqlStr(aryUpdData(1)) & "' , " & _
                          "Dansa='" & fSqlStr(aryUpdData(2)) & "' WHERE " & strWhere
 
@@ -2871,11 +2871,11 @@ ExitFunction:
             strValue(53) = Space(102)                                   '54    ƒtƒBƒ‰[
 
             'INSERT•¶¶¬
-            strSQL = "INSERT INTO PACKAJ ("
+            strSQL = "INSERT INTO PACKCP ("
             ' Columns are listed in strTable order, so the values appended below must follow the
             ' same order.
             For iCnt1 = 0 To 53
-                strSQL = strSQL & strTable(iCnt1) & ","
+                strSQL = strSQL & strTable(iCnt1) & IIf(iCnt1 < 53, ",", "")
             Next      'INSERT•¶
             strSQL = strSQL & " ) VALUES ("
 
@@ -3571,8 +3571,8 @@ fExit:
 
             tmpStr = dbClient.Query("SELECT * FROM PACKCP WHERE " & strWkKey)
             ' List is a reference type, so this shares the same list as tmpStr rather than copying
-            ' it. fMakeDelivery and fSetPackCpValue test tmpStr_KEYCP1.Count but read rows through
-            ' tmpStr, so both names must still point at this result when they run.
+            ' it. This loop, fMakeDelivery and fSetPackCpValue read their rows through tmpStr_KEYCP1,
+            ' which the queries they run in between do not replace.
             tmpStr_KEYCP1 = tmpStr
 
             stritem = New Dictionary(Of String, String)
@@ -3587,7 +3587,7 @@ fExit:
                 fSearchData3 = -2
                 Do
                     ' ３）Item情報を取得する
-                    stritem = tmpStr.Item(i)
+                    stritem = tmpStr_KEYCP1.Item(i)
                     Dim str As String = Nothing
 
                     If stritem.TryGetValue("ItemCode", str) = True Then
@@ -3643,7 +3643,7 @@ fExit:
                         GoTo fExit
                     End If
                     i = i + 1
-                    If tmpStr.Count = i Then '２）該当するデータがなくなったらLoop抜け
+                    If tmpStr_KEYCP1.Count = i Then '２）該当するデータがなくなったらLoop抜け
                         GoTo fExit
                     End If
                 Loop
@@ -3708,7 +3708,7 @@ fExit:
             intCount = 0
             If tmpStr_KEYCP1.Count > 0 Then
                 Do
-                    tmpStr_item = tmpStr.Item(intCount)
+                    tmpStr_item = tmpStr_KEYCP1.Item(intCount)
                     If tmpStr_item.TryGetValue("BunkatuJ", str) = True Then
                         wkBunkatsu = RTrim(str)
                     End If
@@ -3785,7 +3785,7 @@ fExit:
                                 GoTo fExit
                         End Select
                         intCount = intCount + 1
-                        If tmpStr.Count = intCount Then
+                        If tmpStr_KEYCP1.Count = intCount Then
                             Exit Do
                         End If
                     End If
@@ -3949,7 +3949,7 @@ fExit:
         ' Only locations, serials, part ID and quantity come from pstrctStock. With no rows, the
         ' array keeps what it held and 0 is still returned.
         If tmpStr_KEYCP1.Count > 0 Then
-            xkbPack = tmpStr.Item(0)
+            xkbPack = tmpStr_KEYCP1.Item(0)
             Dim str As String = Nothing
             ' A key absent from the row leaves that field as an empty string.
             If xkbPack.TryGetValue("HandyNo", str) = True Then

@@ -854,7 +854,7 @@ Proc_InsertErr:
                     GoTo Proc_InsertErr
                 End If
 
-                rtn = modPublic025.fUpdateLocation(pstrKey1, pstrKey2, 1, False, strPStockLoc, True)  'LOCATION更新
+                rtn = modPublic025.fUpdateLocation("KEY01", pstrKey2, 1, False, strPStockLoc, True)  'LOCATION更新
                 If rtn = -1 Then
                     GoTo Proc_InsertErr
                 End If
@@ -1346,7 +1346,7 @@ Proc_InsertErr:
 
         If modPublicCALNOREX.tmpStrCP.Count > 0 Then
 
-            tmpDic = tmpStr.Item(0)
+            tmpDic = modPublicCALNOREX.tmpStrCP.Item(0)
             Dim tmpValue As String = Nothing
             Dim tmpCenterCode As String = Nothing
             Dim tmpBhk As String = Nothing
@@ -1939,7 +1939,7 @@ Proc_InsertErr:
             tmpDic = New Dictionary(Of String, String)
 
             If modPublicCALNOREX.tmpStrCP.Count > 0 Then
-                tmpDic = tmpStr.Item(0)
+                tmpDic = modPublicCALNOREX.tmpStrCP.Item(0)
 
                 tmpValue = Nothing
                 tmpPicsType = Nothing
@@ -2086,7 +2086,7 @@ Proc_InsertErr:
             tmpDic = New Dictionary(Of String, String)
 
             If modPublicCALNOREX.tmpStrCP.Count > 0 Then
-                tmpDic = tmpStr.Item(0)
+                tmpDic = modPublicCALNOREX.tmpStrCP.Item(0)
 
                 tmpValue = Nothing
                 tmpPicsType = ""

@@ -1095,8 +1095,9 @@ ErrorInfo:
                     ElseIf wblnFlag And (wstrScanPartNo = RTrim(wstrItemInCode)) And ((wstrScanSerialNo = RTrim(wstrSerialNo)) Or ((wblnFound = False) And (wstrScanSerialNo = "999999") And ("5" = RTrim(wstrPickFlag)))) Then
                         '配膳済みチェック
                         If (("7" = RTrim(wstrPickFlag)) And (wstrScanSerialNo <> "999999")) Then
-                            ' Here a serial scan that hits an already picked row returns -1.
-                            ' fProcData4SRetry returns -3 for the same case.
+                            ' A serial scan that hits an already picked row returns -3, as in
+                            ' fProcData4SRetry.
+                            fProcData4SRetry2 = -3
                             Exit Function
                         End If
 
@@ -1121,8 +1122,8 @@ ErrorInfo:
                         gastrctPPDispPart(wintCnt).strPartNoDisp = Mid(wstrItemInCodeDisp2, 1, 12)
                         Dim wstrItemInCode10 As String
                         wstrItemInCode10 = RTrim(Mid(wstrItemInCode, 1, 10))
-                        gastrctPPDispPart(wintCnt).strCL = Mid(wstrItemInCode10, 11, 2)
-                        gastrctPPDispPart(wintCnt).strZ = Mid(wstrItemInCode10, 13, 1)
+                        gastrctPPDispPart(wintCnt).strCL = Mid(wstrItemInCode, 11, 2)
+                        gastrctPPDispPart(wintCnt).strZ = Mid(wstrItemInCode, 13, 1)
                         gastrctPPDispPart(wintCnt).strSerial = RTrim(wstrSerialNo)
                         wintCnt = wintCnt + 1
                     End If

@@ -535,7 +535,7 @@ Module modPublicE
                     And strFieldStock2Value(5) = RTrim(strItemInID) _
                     And strFieldStock2Value(6) = RTrim(strItemCode) _
                     And strFieldStock2Value(7) = RTrim(strZaikoStatus) _
-                    And strFieldStock2Value(8) = RTrim(strQty) _
+                    And strFieldStock2Value(8) = RTrim(strStockQty) _
                     And strFieldStock2Value(9) = RTrim(strCartonType) Then
 
                         '余剰が見つかるまで行う

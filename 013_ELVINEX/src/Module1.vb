@@ -98,7 +98,7 @@ Module Module1
         Try
 
             ' Each pass opens the screen for the current gintStatus modally and reads the status
-            ' again once that screen closes. Only status 24 leaves the loop.
+            ' again once that screen closes. Status 24 leaves the loop.
             Do
                 Select Case gintStatus
                     Case 0
@@ -161,7 +161,9 @@ Module Module1
                         f20 = New UserInfoForm()
                         f20.ShowDialog()
                         Call f20.Dispose()
-                    Case 24
+                    ' 9, 11, 13, 15, 17, 18 and 19 led to screens this program does not have (see README): they end
+                    ' it as 24 does.
+                    Case 24, 9, 11, 13, 15, 17, 18, 19
                         Exit Do
                 End Select
             Loop

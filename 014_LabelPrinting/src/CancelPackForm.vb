@@ -184,7 +184,7 @@ Public Class CancelPackForm
 #Region " ファンクションキー処理 "
     Private Sub frm7E55_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 
-        ' The key is matched by its Keys enum name, e.g. Enter arrives as "Return".
+        ' The key is matched by its Keys enum name; Enter is Keys.Return.ToString().
         Dim key As String = CType(e.KeyCode, Keys).ToString()
         Dim intChk As Integer
 
@@ -192,7 +192,7 @@ Public Class CancelPackForm
             '-----------------------
             ' ENTERキー
             '-----------------------
-            Case "Return"
+            Case Keys.Return.ToString()
                 ' IF ﾊﾟﾚｯﾄに含まれるケースの次ｼｰｹﾝｽが最終値であった場合
 
                 '★★　全てのケースが全出荷された旨、パレットに書込み　★★

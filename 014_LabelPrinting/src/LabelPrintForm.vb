@@ -94,7 +94,7 @@ Public Class LabelPrintForm
 
         fDoPrint = -1
 
-        folder = fgetAppPath() & "FTP"
+        folder = fgetAppPath() & "\FTP"
         rtn = fMakeFolder(folder, 0)
         ' Only -1 stops the print.
         If rtn = -1 Then Exit Function

@@ -106,7 +106,7 @@ Public Class LabelPrintForm2
         Dim sFTPPath As String
         ' The file name is the IP address followed by the terminal number, e.g. "10" and "05" give
         ' FTP\1005.DAT.
-        sFTPPath = fgetAppPath() & "FTP"
+        sFTPPath = fgetAppPath() & "\FTP"
 
         '-----FTP用のフォルダを作成
         ret = fMakeFolder(sFTPPath, 0)

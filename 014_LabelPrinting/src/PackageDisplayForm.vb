@@ -159,7 +159,7 @@ Public Class PackageDisplayForm
         pstrKey = e.KeyCode.ToString()
 
         Select Case pstrKey
-            Case "Return" 'SCAN押下
+            Case Keys.Return.ToString() 'SCAN押下
                 gstrctCALNOREX.intIndex = 0
                 ' Status 6 is set and the form closes whether or not the lookup fails; -1 only
                 ' adds the warning.

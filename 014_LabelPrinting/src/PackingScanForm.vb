@@ -208,7 +208,7 @@ Public Class PackingScanForm
                 If iRtn = 0 Then
 
                     'GHybrid出力ファイル作成
-                    strDplFile = fgetAppPath() & "DATA"
+                    strDplFile = fgetAppPath() & "\DATA"
                     lRet = fMakeFolder(strDplFile, 0)
                     If lRet = -1 Then
                         MessageBox.Show("    Push 1", "DB Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
@@ -314,7 +314,7 @@ Public Class PackingScanForm
         Dim strDplFile As String
 
         Select Case e.KeyCode.ToString
-            Case "Return"
+            Case Keys.Return.ToString()
                 ' Return does nothing until at least one tag has been scanned.
                 If gstrctOMData.intNumOfTagScanned = 0 Then
                     Exit Sub
@@ -349,7 +349,7 @@ Public Class PackingScanForm
             Case "F1" 'Stop
             Case "F2" 'maint                  
                 'GHybrid出力ファイル作成
-                strDplFile = fgetAppPath() & "DATA"
+                strDplFile = fgetAppPath() & "\DATA"
                 lRet = fMakeFolder(strDplFile, 0)
                 If lRet = -1 Then
                     MessageBox.Show("    Push 1", "DB Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)

@@ -207,11 +207,11 @@ EndProc:
         'Enter
         Dim stRtn As Integer
         Dim key_str As String
-        ' Keys are matched by their enum names, so Enter arrives as "Return".
+        ' Keys are matched by their enum names; Enter is Keys.Return.ToString().
         key_str = e.KeyCode.ToString
 
         Select Case key_str
-            Case "Return"
+            Case Keys.Return.ToString()
                 stRtn = fZeroPicked()
                 If (stRtn <> 0) Then
                     MessageBox.Show("    Push 1", "DB Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)

@@ -105,7 +105,7 @@ Public Class PickConfirmForm
         Dim ret As Integer
 
         Select Case e.KeyCode.ToString
-            Case "Return"
+            Case Keys.Return.ToString()
                 ret = fInvalidatePKCP()
                 If ret = -1 Then
                     MessageBox.Show("    Push 1", "DB Error", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)

@@ -268,10 +268,9 @@ Public Class SectionScanForm
                     '変数初期化
                     strQuery = ""
 
-                    ' Unlike the sign-in form, HTNumber is quoted here.
                     strQuery = condition_name(0) & " = '" & Replace(condition_value(0), "'", "''") & "'"
 
-                    strSQL = "UPDATE HTCTRL SET SectionID='" & Replace(gstrctKDHT.strSectionID, "'", "''") & "' and Section='" & Replace(gstrctKDHT.strSection, "'", "''") & "' WHERE " & strQuery
+                    strSQL = "UPDATE HTCTRL SET SectionID='" & Replace(gstrctKDHT.strSectionID, "'", "''") & "' , Section='" & Replace(gstrctKDHT.strSection, "'", "''") & "' WHERE " & strQuery
 
                     affected_rows = dbClient.Execute(strSQL)
 

@@ -526,7 +526,7 @@ Module modPublic025
                 If dt_PACKCP.TryGetValue("ItemInCodeDisp", strWk) = True Then strItemInCodeDisp = RTrim(strWk)
 
                 Dim strSerialNo As String = ""
-                If tmpStrSTOCK.Count > 0 Then
+                If tmpStrSTOCK IsNot Nothing AndAlso tmpStrSTOCK.Count > 0 Then
                     dt_PACKCP = tmpStrSTOCK(0)
                     strWk = Nothing
                     strSerialNo = ""
@@ -840,7 +840,7 @@ Module modPublic025
         dt_PACKCx = New Dictionary(Of String, String)
 
         If tmpStrCP.Count > 0 Then
-            dt_PACKCx = tmpStrCP(0)
+            dt_PACKCx = If(pintFlag = 1, tmpStrCP(0), tmpStrSTOCK(0))
             Dim strWk As String = Nothing
             Dim strPicsType As String = ""
             Dim strCstmid As String = ""
@@ -962,7 +962,7 @@ Module modPublic025
         dt_PACKCX = New Dictionary(Of String, String)
 
         If tmpStrCP.Count > 0 Then
-            dt_PACKCX = tmpStrCP(0)
+            dt_PACKCX = If(pintFlag = 1, tmpStrCP(0), tmpStrSTOCK(0))
             Dim strWk As String = Nothing
             Dim strPicsType As String = ""
             Dim strCstmid As String = ""
@@ -1162,12 +1162,12 @@ Module modPublic025
 
             If intLocationFlag = 1 And strQty = "000000" Then
                 If pbKeepKbn Then '数量０で保留区分有り
-                    strSQL = "UPDATE LOCATION SET Qty='" & strQty & "' AkiKB='1' WHERE " & strWhere
+                    strSQL = "UPDATE LOCATION SET Qty='" & strQty & "' , AkiKB='1' WHERE " & strWhere
                 Else
                     If pstrKeepLctn = "" Then '保留ロケーションをセットしていない場合
-                        strSQL = "UPDATE LOCATION SET Qty='" & strQty & "' AkiKB='0' WHERE " & strWhere
+                        strSQL = "UPDATE LOCATION SET Qty='" & strQty & "' , AkiKB='0' WHERE " & strWhere
                     Else
-                        strSQL = "UPDATE LOCATION SET Qty='" & strQty & "' AkiKB='1' WHERE " & strWhere
+                        strSQL = "UPDATE LOCATION SET Qty='" & strQty & "' , AkiKB='1' WHERE " & strWhere
                     End If
                 End If
             ElseIf intLocationFlag <> 0 Then
@@ -1236,6 +1236,7 @@ Module modPublic025
                 End If
             End If
 
+            If intZeroFlg = 1 Then strSearch(2) = Space(6) ' the result row got a new serial (fMakePackCJ)
             intRtn = fOpenPackCJ("PACKCJKEY06", "UPD_KEY03", strField, strSearch)
             If intRtn <> 0 Then
                 Exit Try

@@ -11,7 +11,7 @@ Module Pack
 
     ''' <summary>Empties the tables, puts the worker TARO, the title of program 2000, the section and its parts.</summary>
     Public Sub Reset()
-        Clear("HTCTRL", "HTTITLE", "PICSUSER", "SECTION", "PARTM", "STOCK", "PACKCP", "PACKCJ", "PACKAP", "LOCATION", "PACKPLAN")
+        Clear("HTCTRL", "HTTITLE", "PICSUSER", "SECTION", "PARTM", "STOCK", "PACKCP", "PACKCJ", "PACKAP", "LOCATION", "PACKPLAN", "TRANS", "PLAN", "SPM", "SUBSPM")
         Exec("INSERT INTO PICSUSER (EmplCode, EmplName) VALUES ('123456', 'TARO')")
         Exec("INSERT INTO HTTITLE (Country, PrgID, Title) VALUES ('001', '2000', 'ELVINEX PACK')")
         Exec("INSERT INTO SECTION (CenterCode, SectionID, Section, Name, Bhk) VALUES ('C0001', 'A', 'S01', 'SECTION ONE', 'B01')")
@@ -19,11 +19,13 @@ Module Pack
     End Sub
 
     ''' <summary>One package of the carton as fMakePackCP leaves it: part (10 + CL + Z), its location and plan serial, 10 pieces.</summary>
-    Public Sub Part(ByVal code As String, ByVal lctn As String, ByVal serial As String, Optional ByVal id As String = "P")
+    Public Sub Part(ByVal code As String, ByVal lctn As String, ByVal serial As String, Optional ByVal id As String = "P",
+                    Optional ByVal pair As String = Nothing)
         Exec("INSERT INTO PACKCP (HandyNo, PicsType, Cstmid, CstmCode, PickFlag, ItemID, ItemGr, ItemCode, ItemCodeDisp, ItemInID, " &
              "ItemInCode, ItemInCodeDisp, PackQtyP, PackQtyJ, CaseQty, CenterCode, Bhk, SortLctn1, DisplayLctn, PairLctn, StockLctn, " &
              "PlanSerial, PartID, BunkatuJ) VALUES ('HT01', 'P1', 'C', 'CST01', '1', 'Z', @p0, @p1, @p1, @p2, @p3, @p4, '00010', '00000', " &
-             "'00001', 'C0001', 'B01', @p5, @p5, @p5, @p5, @p6, 'P1', '00010')", Group, Carton, id, code, Left(code, 5) & "-" & Mid(code, 6), lctn, serial)
+             "'00001', 'C0001', 'B01', @p5, @p5, @p7, @p5, @p6, 'P1', '00010')", Group, Carton, id, code, Left(code, 5) & "-" & Mid(code, 6), lctn, serial,
+             If(pair, lctn))
         Exec("INSERT INTO STOCK (PicsType, Cstmid, CstmCode, CenterCode, Bhk, Location, SerialNo, Itemid, ItemCode, Qty, ZaikoStatus) " &
              "VALUES ('P1', 'C', 'CST01', 'C0001', 'B01', @p0, @p1, @p2, @p3, '00010', '5')", lctn, serial, id, code)
     End Sub
@@ -32,6 +34,27 @@ Module Pack
     Public Sub Parts()
         Part("9000000001AB1", "A0101", "S00001")
         Part("9000000002AB1", "A0102", "S00002")
+    End Sub
+
+    ''' <summary>The section's plan as the host leaves it for fMakePackCP: both parts of carton 00001 in stock, reserved (status 3).</summary>
+    Public Sub Plan()
+        Exec("UPDATE SECTION SET Hinmei = 'MSC0001PNTTRMLOT0101', YYYYMMDD = '20240101', YYYYMMDDS = '202401011', CartonFrom = '00001', " &
+             "CartonTo = '00001', Line = 'L1', OffDate = '0101', OffTime = '0800', Seq = 'PK0001'")
+        Exec("INSERT INTO TRANS VALUES ('20240101', 'A', 'S01', 'A', 'MSC000101', '', 'MSC0001010000100001', 'Z')")
+        Exec("INSERT INTO PLAN (PicsType, CstmId, CstmCode, Line, Msc, Pnt, Trm, Lot, Gr, Seq, YYYYMMDD, YYYYMMDDS, OffDate, OffTime, PackSeq, " &
+             "CenterCode) VALUES ('P1', 'C', 'CST01', 'L1', 'MSC0001', 'PNT', 'TRM', 'LOT', '01', '01', '20240101', '202401011', '0101', '0800', 'PK0001', 'C0001')")
+        For Each p In {"9000000001", "9000000002"}
+            For Each t In {"SPM", "SUBSPM"}
+                Exec("INSERT INTO " & t & " (YYYYMMDD, PicsType, CstmId, CstmCode, Msc, Pnt, Trm, Gr, CartonFrom, CartonTo, PartNo, PartID, PartCL, " &
+                     "PartZnc, CenterCode, CartonTume, CartonType) VALUES ('20240101', 'P1', 'C', 'CST01', 'MSC0001', 'PNT', 'TRM', '01', '00001', " &
+                     "'00001', @p0, 'P1', 'AB', '1', 'C0001', '00010', 'T01')", p)
+            Next
+            Exec("INSERT INTO PACKPLAN (PicsType, Cstmid, CstmCode, CenterCode, Date, Line, Alratra, CaseNo, CartonNo, ItemID, ItemCode, Bhk, " &
+                 "Product, Tume, CaseType, PartID, BunkatuJ) VALUES ('P1', 'C', 'CST01', 'C0001', '202401011', 'L1', 'MSC0001PNTTRM', 'LOT0101', " &
+                 "'00001', 'P', @p0, 'B01', '20240101', '00010', 'T01', 'P1', '00010')", p & "AB1")
+            Exec("INSERT INTO STOCK (PicsType, Cstmid, CstmCode, CenterCode, Bhk, Location, SerialNo, Itemid, ItemCode, Qty, ZaikoStatus, CartonType) " &
+                 "VALUES ('P1', 'C', 'CST01', 'C0001', 'B01', @p0, @p1, 'P', @p2, '00010', '3', 'T01')", "A010" & Right(p, 1), "S0000" & Right(p, 1), p & "AB1")
+        Next
     End Sub
 
     ''' <summary>Points the program's code at the test database as terminal HT01 of worker 123456 on the carton's section.</summary>
@@ -45,6 +68,7 @@ Module Pack
         gstrctCALNOREX.strSectionID = "A" : gstrctCALNOREX.strSection = "S01"
         gstrctPPDisp.initialize()
         gstrctPPDisp.strCrtnNo = "00001" : gstrctPPDisp.strCrtnFrom = "00001" : gstrctPPDisp.strCrtnTo = "00001"
+        gstrctPPDisp.strAlratra = "MSC0001PNTTRM" : gstrctPPDisp.strCaseNo = "LOT0101"
         gstrctPPDispPart.initialize()
     End Sub
 
@@ -62,7 +86,9 @@ Module Pack
     ''' <summary>Presses a key on the screen (its own KeyDown handler) and gives the status it leaves.</summary>
     Public Function Press(ByVal form As Form, ByVal key As Keys) As Integer
         gintStatus = -1
-        form.GetType().GetMethods(BindingFlags.NonPublic Or BindingFlags.Instance).First(Function(m) m.Name.EndsWith("_KeyDown")).Invoke(form, {form, New KeyEventArgs(key)})
+        For Each m In form.GetType().GetMethods(BindingFlags.NonPublic Or BindingFlags.Instance).Where(Function(x) x.Name.EndsWith("_Activated") OrElse x.Name.EndsWith("_KeyDown")).OrderBy(Function(x) x.Name.EndsWith("_KeyDown"))
+            m.Invoke(form, {form, If(m.Name.EndsWith("_KeyDown"), New KeyEventArgs(key), EventArgs.Empty)})
+        Next
         Return gintStatus
     End Function
 

@@ -1,0 +1,126 @@
+Imports System.IO
+
+''' <summary>Issue 6: start and log-in, carton scan and stock reservation, first parts, carton packing, resume, delivery.</summary>
+Public Class PackingTests
+
+    Private ReadOnly mstrDir As String = AppDomain.CurrentDomain.BaseDirectory
+
+    Public Sub New()
+        Group.Reset()
+        If Directory.Exists(Path.Combine(mstrDir, "FTP")) Then Directory.Delete(Path.Combine(mstrDir, "FTP"), True)
+    End Sub
+
+    <Fact>
+    Public Sub NewTerminalLogsInAndShutsDown()
+        Assert.Equal(0, Run("LabelPrinting.exe", "HT02", Scan("J012345"), Scan("OCSHUTDOWN")))
+        Assert.Equal("001", Value("SELECT Country FROM HTCTRL WHERE HTNumber = 'HT02'"))
+        Assert.Equal("012345", Value("SELECT EmplCode FROM HTCTRL WHERE HTNumber = 'HT02'"))
+    End Sub
+
+    <Fact>
+    Public Sub UnknownWorkerIsRefusedAndMenuBackEnds()
+        Assert.Equal(0, Run("LabelPrinting.exe", "HT01", Scan("J999999"), "{F1}", Scan("OCMENUBACK")))
+        Assert.Equal("", Value("SELECT EmplCode FROM HTCTRL WHERE HTNumber = 'HT01'"))
+    End Sub
+
+    ''' <summary>Jobs 3 to 5 and the label print and check that follow: the whole of carton 1 as a worker does it.</summary>
+    <Fact>
+    Public Sub CartonIsReservedPackedPrintedAndChecked()
+        Assert.Equal(0, Run("LabelPrinting.exe", "HT01", Scan("J012345"), Scan("I" & Crtn1), "{Return}",
+                            Scan(Part1), Scan(Part2), Scan("OP192168001010"), Scan("C" & Crtn1), Scan("OCSHUTDOWN")))
+        Assert.Equal("2", Value("SELECT COUNT(*) FROM PACKCJ WHERE ItemCode = @p0 AND PickFlag = '7'", Crtn1))
+        Assert.Equal({"7", "3", "7", "3"}, {Status("000123"), Status("000124"), Status("000200"), Status("000300")})
+        Assert.Equal("000009", Value("SELECT Qty FROM LOCATION WHERE Location = 'A0101'"))
+        Assert.Equal({"C0" & Crtn1 & "     PACKCJ", "50" & Crtn1 & "     PACKCJ"}, LabelFile(mstrDir).Select(Function(l) RTrim(l)))
+        Assert.Equal("", Value("SELECT SearchKey FROM HTCTRL WHERE HTNumber = 'HT01'"))
+    End Sub
+
+    <Fact>
+    Public Sub StoppedTerminalResumesItsCarton()
+        Group.InProcess()
+        ScanCarton1()
+        gstrctCALNOREX.intIndex = 0 : fSearchPackCP(2)
+        Using f As New CartonPackForm
+            Expect(f, Part1, CartonPackForm.M5025_STATUS.DONE)
+        End Using
+        Exec("UPDATE HTCTRL SET EmplCode = '012345'")
+        Assert.Equal(0, Run("LabelPrinting.exe", "HT01", Scan(Part2), Scan("OP192168001010"), Scan("C" & Crtn1), Scan("OCSHUTDOWN")))
+        Assert.Equal("0", Value("SELECT COUNT(*) FROM PACKCP WHERE ItemCode = @p0", Crtn1))
+        Assert.Equal(2, LabelFile(mstrDir).Length)
+    End Sub
+
+    ''' <summary>The carton's plan rows get a location and serial; only one of two equal stock rows is reserved.</summary>
+    <Fact>
+    Public Sub CartonScanReservesOneStockRowPerPlanRow()
+        Group.InProcess()
+        ScanCarton1()
+        Assert.Equal({"1", "A0101", "000123"}, {Value("SELECT PickFlag FROM PACKCP WHERE ItemInCode = 'PART000001AAZ'"),
+                     Value("SELECT StockLctn FROM PACKCP WHERE ItemInCode = 'PART000001AAZ'"), Value("SELECT PlanSerial FROM PACKCP WHERE ItemInCode = 'PART000001AAZ'")})
+        Assert.Equal({"5", "3", "5", "3"}, {Status("000123"), Status("000124"), Status("000200"), Status("000300")})
+        Assert.Equal(Crtn1, Value("SELECT SearchKey FROM HTCTRL"))
+        Assert.Equal({Gr, "ABCDEFGHIJKLM", "1234567", "00001", "00002"},
+                     {gstrctCALNOREX.strItemGr, gstrctPPDisp.strAlratra, gstrctPPDisp.strCaseNo, gstrctPPDisp.strCrtnFrom, gstrctPPDisp.strCrtnTo})
+        Using f As New CartonScanForm
+            Expect(f, "I" & Left(Crtn1, 24), CartonScanForm.M5010_STATUS.NOTI)
+            Expect(f, "I" & Crtn2.Replace("A", "Z"), CartonScanForm.M5010_STATUS.NOTEXIST)
+            Expect(f, "OCMENUBACK", CartonScanForm.M5010_STATUS.MENUBACK)
+        End Using
+    End Sub
+
+    ''' <summary>Part labels are checked before anything is written; control codes lead to their screens.</summary>
+    <Fact>
+    Public Sub PackingChecksLabelsAndControlCodes()
+        Group.InProcess()
+        ScanCarton1()
+        gstrctCALNOREX.intIndex = 0 : fSearchPackCP(2)
+        Using f As New CartonPackForm
+            Expect(f, "P0000PART02AAZ00010000123", CartonPackForm.M5025_STATUS.NONG)
+            Expect(f, "P0000PART01AAZ00009000123", CartonPackForm.M5025_STATUS.QTYNG)
+            Expect(f, "P0000PART01AAZ00010000999", CartonPackForm.M5025_STATUS.SRLNG)
+            Expect(f, "P0000PART01AAZ00010000124", CartonPackForm.M5025_STATUS.LOCNG)
+            Expect(f, "TXXXA0201", CartonPackForm.M5025_STATUS.NOTT)
+            Expect(f, "TXXXA0101", CartonPackForm.M5025_STATUS.SEARCH)
+            Expect(f, "OCNEXTLCTN", CartonPackForm.M5025_STATUS.SEARCH)
+            Expect(f, "OCNOTPACK", CartonPackForm.M5025_STATUS.NOTPACK)
+            Expect(f, "OCALLCAN", CartonPackForm.M5025_STATUS.ALLCANCEL)
+            Expect(f, "OCZEROOK", CartonPackForm.M5025_STATUS.ZEROOK)
+        End Using
+        Assert.Equal("0", Value("SELECT COUNT(*) FROM PACKCJ"))
+    End Sub
+
+    <Fact>
+    Public Sub F1ToF4ResortTheCarton()
+        Group.InProcess()
+        ScanCarton1()
+        Using f As New CartonPackForm
+            Press(f, Keys.F2)
+            Assert.Equal({"??", "A0101"}, {Value("SELECT SortLctn1 FROM PACKCP WHERE ItemInCode = 'PART000001AAZ'"),
+                                          Value("SELECT SortLctn2 FROM PACKCP WHERE ItemInCode = 'PART000001AAZ'")})
+            Press(f, Keys.F1)
+            Assert.Equal({"A0101", ""}, {Value("SELECT SortLctn1 FROM PACKCP WHERE ItemInCode = 'PART000001AAZ'"),
+                                        Value("SELECT SortLctn2 FROM PACKCP WHERE ItemInCode = 'PART000001AAZ'")})
+        End Using
+    End Sub
+
+    ''' <summary>A carton with a delivery (D) row goes to delivery packing, where its D labels are checked.</summary>
+    <Fact>
+    Public Sub DeliveryCartonGoesToDeliveryPacking()
+        Group.InProcess()
+        Exec("UPDATE PACKCP SET ItemInID = 'D', PickFlag = 'D', StockLctn = 'A0101', PlanSerial = '000123' WHERE ItemInCode = 'PART000001AAZ'")
+        Plan(Crtn1, "PART000001AAZ", "000009", "00010")
+        Exec("UPDATE PACKCP SET PickFlag = '1', StockLctn = 'A0102', PlanSerial = '000124' WHERE TempSerial = '000009'")
+        Exec("UPDATE STOCK SET Itemid = 'D', ZaikoStatus = '5' WHERE SerialNo = '000123'")
+        ScanCarton1()
+        Using f As New PackageDisplayForm
+            Press(f, Keys.Return)
+        End Using
+        Assert.Equal(5, gintStatus)
+        Assert.Equal({"D", "A0101", "PART000001AAZ"}, {gstrctPPDispPart.strItemInID, gstrctPPDispPart.strLocation, gstrctPPDispPart.strItemInCode})
+        Using f As New PackingForm
+            Expect(f, "D0000PART02AAZ00010000123", PackingForm.M5027_STATUS.NONG)
+            Expect(f, "DXXX", PackingForm.M5027_STATUS.NONG)
+            Expect(f, "TXXXA0101", PackingForm.M5027_STATUS.SEARCH)
+        End Using
+    End Sub
+
+End Class
