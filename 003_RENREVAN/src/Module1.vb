@@ -4,13 +4,11 @@ Imports BTClientLib
 Module Module1
 
     Public PIC_DIR As String = "\FlashDisk\BT_FILES\drv1\LAT\pic\"
-    Public LOG_DIR As String = "\FlashDisk\BT_FILES\drv1\LAT\log\"
 
     '.iniファイル取得情報
     Public strIP As String                  'IPアドレス
     Public intPort As Integer               'PortNo.
     Public strDatabase As String            'Database
-    Public dbClient As BtrieveDbClient      'DBクライアント生成
 
     Public errFlag As Boolean = False
     '2010.06.18 構内⇔構内実施

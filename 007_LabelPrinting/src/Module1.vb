@@ -9,11 +9,10 @@ Module Module1
 
 
     ''' <summary>
-    ''' Both folders are absolute device paths ending in a backslash, so a file name can be appended
-    ''' directly. They are fields, not Const, so they can be reassigned at run time.
+    ''' An absolute device path ending in a backslash, so a file name can be appended directly. The
+    ''' log folder LOG_DIR is the shared one of 002's modConst.
     ''' </summary>
     Public PIC_DIR As String = "\FlashDisk\BT_FILES\drv1\LAT\pic\"
-    Public LOG_DIR As String = "\FlashDisk\BT_FILES\drv1\LAT\log\"
 
     ''' <summary>
     ''' Filled in Main from the defaults and Setting.ini before dbClient is built. Changing these
@@ -22,11 +21,6 @@ Module Module1
     Public strIP As String
     Public intPort As Integer
     Public strDatabase As String
-
-    ''' <summary>
-    ''' Assigned once in Main, before any screen opens.
-    ''' </summary>
-    Public dbClient As BtrieveDbClient
 
     ''' <summary>
     ''' Order matters. State is reset, the settings file is read, the client is built from it, and

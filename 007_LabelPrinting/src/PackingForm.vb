@@ -350,7 +350,6 @@ Public Class PackingForm
 
         Dim intNotG As Integer
 
-Console.WriteLine("DBG 353") 'TMPDBG
         fProcInput = -1
 
         Try
@@ -362,18 +361,15 @@ Console.WriteLine("DBG 353") 'TMPDBG
             If pstrInput = "OCMENUBACK" Then
                 mint5027status = M5027_STATUS.MENUBACK
                 fProcInput = 0
-Console.WriteLine("DBG 364") 'TMPDBG
                 Exit Function
             End If
             If pstrInput = CONST_ALLCANCEL Then
                 mint5027status = M5027_STATUS.ALLCANCEL
                 fProcInput = 0
-Console.WriteLine("DBG 369") 'TMPDBG
                 Exit Function
             End If
 
             If pstrInput = "OCMTLINFO" Then
-Console.WriteLine("DBG 373") 'TMPDBG
                 Exit Function
             End If
 
@@ -381,7 +377,6 @@ Console.WriteLine("DBG 373") 'TMPDBG
             If gstrctPPDispPart.strLocation = "?????" Then
                 mint5027status = M5027_STATUS.INIT
                 fProcInput = 0
-Console.WriteLine("DBG 380") 'TMPDBG
                 Exit Function
             End If
 
@@ -395,12 +390,10 @@ Console.WriteLine("DBG 380") 'TMPDBG
                 If len = 9 And gstrctPPDispPart.strLocation1 & gstrctPPDispPart.strLocation2 = RTrim(Mid(pstrInput, 5)) Then
                     mint5027status = M5027_STATUS.SEARCH
                     fProcInput = 0
-Console.WriteLine("DBG 393") 'TMPDBG
                     Exit Function
                 Else
                     mint5027status = M5027_STATUS.NOTT
                     fProcInput = 0
-Console.WriteLine("DBG 397") 'TMPDBG
                     Exit Function
 
                 End If
@@ -424,7 +417,6 @@ Console.WriteLine("DBG 397") 'TMPDBG
                     If Not IsNumeric(pstrctDelv.strQty) Then
                         mint5027status = M5027_STATUS.NOTCD
                         fProcInput = 0
-Console.WriteLine("DBG 420") 'TMPDBG
                         Exit Function
                     Else
 
@@ -435,25 +427,21 @@ Console.WriteLine("DBG 420") 'TMPDBG
                             Case 1
                                 mint5027status = M5027_STATUS.DSCAN
                                 fProcInput = 0
-Console.WriteLine("DBG 430") 'TMPDBG
                                 Exit Function
 
                             Case 2
                                 mint5027status = M5027_STATUS.SSTNG
                                 fProcInput = 0
-Console.WriteLine("DBG 435") 'TMPDBG
                                 Exit Function
 
                             Case 3
                                 mint5027status = M5027_STATUS.LOCNG
                                 fProcInput = 0
-Console.WriteLine("DBG 440") 'TMPDBG
                                 Exit Function
 
                             Case 4
                                 mint5027status = M5027_STATUS.SRLNG
                                 fProcInput = 0
-Console.WriteLine("DBG 445") 'TMPDBG
                                 Exit Function
 
                         End Select
@@ -468,7 +456,6 @@ Console.WriteLine("DBG 445") 'TMPDBG
 
                         intRet = fOpenPackCP("PACKCPKEY06", "UPD_KEY01", strWorkKeyS, strWorkDataS, False)
                         If intRet <> 0 Then
-Console.WriteLine("DBG 459") 'TMPDBG
                             Exit Function
                         End If
 
@@ -535,10 +522,8 @@ Console.WriteLine("DBG 459") 'TMPDBG
                             If intRetu = -2 Then
                                 mint5027status = M5027_STATUS.LOCNG
                                 fProcInput = 0
-Console.WriteLine("DBG 525") 'TMPDBG
                                 Exit Function
                             Else
-Console.WriteLine("DBG 527") 'TMPDBG
                                 Exit Function
                             End If
                         Else
@@ -586,9 +571,7 @@ Console.WriteLine("DBG 527") 'TMPDBG
                                 ' the label quantity. Later lines use strKeepLctn as the location
                                 ' for the second label or for release.
                                 If fUpdPackCP("UPD_KEY01", "UPD_KEY02", pstrctDelv.strSerial, intNumOn + CInt(RTrim(pstrQty)), strKeepLctn) = -1 Then
-Console.WriteLine("DBG 574") 'TMPDBG
                                     fProcInput = -1
-Console.WriteLine("DBG 575") 'TMPDBG
                                     Exit Function
                                 End If
 
@@ -611,18 +594,14 @@ Console.WriteLine("DBG 575") 'TMPDBG
 
                                     intRet = fOpenPackCP("PACKCPKEY07", "UPD_KEY01", strWorkKeyS, strWorkDataS, True)
                                     If intRet <> 0 Then
-Console.WriteLine("DBG 597") 'TMPDBG
                                         fProcInput = -1
-Console.WriteLine("DBG 598") 'TMPDBG
                                         Exit Function
                                     End If
 
                                     '//PackTranへ１件情報セットする
 
                                     If fMakePackCJ2("UPD_KEY01", strPackTrn) = -1 Then
-Console.WriteLine("DBG 604") 'TMPDBG
                                         fProcInput = -1
-Console.WriteLine("DBG 605") 'TMPDBG
                                         Exit Function
                                     End If
 
@@ -651,7 +630,6 @@ Console.WriteLine("DBG 605") 'TMPDBG
                                             ' fRenewLocation returns nonzero on failure.
                                             ' fProcInput is still -1 here, so the caller shows the
                                             ' DB Error box.
-Console.WriteLine("DBG 633") 'TMPDBG
                                             Exit Function
                                         End If
 
@@ -662,9 +640,7 @@ Console.WriteLine("DBG 633") 'TMPDBG
                                         pblnlblprt = True
                                     Else
                                         If fReleaseLctn(strKeepLctn) Then
-Console.WriteLine("DBG 643") 'TMPDBG
                                             fProcInput = -1
-Console.WriteLine("DBG 644") 'TMPDBG
                                             Exit Function
                                         End If
                                     End If
@@ -673,9 +649,7 @@ Console.WriteLine("DBG 644") 'TMPDBG
                                     ' the label fields. Any nonzero result from fUpdProc3 counts
                                     ' as failure.
                                     If fUpdProc3("UPD_KEY01", "UPD_KEY02", pblnlblprt, strPackTrn) Then
-Console.WriteLine("DBG 652") 'TMPDBG
                                         fProcInput = -1
-Console.WriteLine("DBG 653") 'TMPDBG
                                         Exit Function
                                     End If
 
@@ -685,22 +659,18 @@ Console.WriteLine("DBG 653") 'TMPDBG
 
                                 Else
                                     If fSearchPackCP4Delv(gstrctPPDispPart.strItemInCode, 0, 0) <> 0 Then
-Console.WriteLine("DBG 662") 'TMPDBG
                                         fProcInput = -1
-Console.WriteLine("DBG 663") 'TMPDBG
                                         Exit Function
                                     End If
 
                                     mint5027status = M5027_STATUS.DONE
                                     fProcInput = 0
-Console.WriteLine("DBG 668") 'TMPDBG
                                     Exit Function
                                 End If
 
                             Catch ex As Exception
                                 ' The failure result is set before rethrowing; the outer handler
                                 ' logs the exception and the function returns -1.
-Console.WriteLine("DBG 674") 'TMPDBG
                                 fProcInput = -1
 
                                 Throw ex
@@ -716,7 +686,6 @@ Console.WriteLine("DBG 674") 'TMPDBG
                 Else
                     mint5027status = M5027_STATUS.NONG
                     fProcInput = 0
-Console.WriteLine("DBG 689") 'TMPDBG
                     Exit Function
                 End If
 
@@ -725,7 +694,6 @@ Console.WriteLine("DBG 689") 'TMPDBG
                 ' as a wrong code.
                 mint5027status = M5027_STATUS.NOTCD
                 fProcInput = 0
-Console.WriteLine("DBG 697") 'TMPDBG
                 Exit Function
 
             End If
@@ -956,12 +924,10 @@ Console.WriteLine("DBG 697") 'TMPDBG
                 End If
 
             Else
-Console.WriteLine("DBG 927") 'TMPDBG
                 Exit Function
             End If
 
             If fRenewLocation <> 0 Then
-Console.WriteLine("DBG 931") 'TMPDBG
                 Exit Function
             End If
 
@@ -975,7 +941,6 @@ Console.WriteLine("DBG 931") 'TMPDBG
 
             affected_rows = dbClient.Execute("UPDATE LOCATION SET Qty='00000' , AkiKB='0' WHERE " & strWorksJoken)
             If affected_rows = 0 Then
-Console.WriteLine("DBG 944") 'TMPDBG
                 Exit Function
             End If
 
@@ -1037,7 +1002,6 @@ Console.WriteLine("DBG 944") 'TMPDBG
 
 
             If fRenewLocation <> 0 Then
-Console.WriteLine("DBG 1005") 'TMPDBG
                 Exit Function
             End If
 
@@ -1053,7 +1017,6 @@ Console.WriteLine("DBG 1005") 'TMPDBG
 
 
             If affected_rows = 0 Then
-Console.WriteLine("DBG 1020") 'TMPDBG
                 Exit Function
             End If
 
@@ -1082,7 +1045,6 @@ Console.WriteLine("DBG 1020") 'TMPDBG
         fGetLocation = -1
 
         If IsNothing(pstrctLoc) Then
-Console.WriteLine("DBG 1048") 'TMPDBG
             Exit Function
         End If
 
@@ -1186,7 +1148,6 @@ Console.WriteLine("DBG 1048") 'TMPDBG
                     End If
 
                 Else
-Console.WriteLine("DBG 1151") 'TMPDBG
                     Exit Function
                 End If
 

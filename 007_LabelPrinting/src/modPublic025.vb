@@ -1969,7 +1969,7 @@ Exit_ErrEnd:
                 tmpInt = 0
                 If tmpStrCJ.Count > 0 Then
                     Do
-                        recData1 = tmpStr(tmpInt)
+                        recData1 = tmpStrCJ(tmpInt)
 
                         Dim strValue As String = Nothing
 
@@ -1980,17 +1980,16 @@ Exit_ErrEnd:
                         ' Rows are handled while their trimmed group equals the current group. The
                         ' first row of another group ends the pass.
                         If strVals(0) = rTrim(strItemGr) Then
-                            ' fUpdatePackPlan2 takes no row argument. It builds its keys from the
-                            ' shared buffers and the display globals, and it replaces tmpStr with
-                            ' its PACKPLAN result.
-                            If fUpdatePackPlan2("UPD_PKPLN") <> 0 Then
+                            ' fUpdatePackPlan2 builds its keys from this row and the display globals,
+                            ' and it replaces tmpStr with its PACKPLAN result.
+                            If fUpdatePackPlan2("UPD_PKPLN", recData1) <> 0 Then
                                 GoTo Exit_ErrEnd
                             End If
                         Else
                             Exit Do
                         End If
                         tmpInt = tmpInt + 1
-                    Loop While Not (tmpStr.Count = tmpInt)
+                    Loop While Not (tmpStrCJ.Count = tmpInt)
                 End If
 
                 recData1 = New Dictionary(Of String, String)
@@ -2010,14 +2009,14 @@ Exit_ErrEnd:
                         End If
 
                         If strVals(0) = RTrim(strItemGr) Then
-                            If fUpdatePackPlan2("UPD_PKPLN") <> 0 Then
+                            If fUpdatePackPlan2("UPD_PKPLN", recData1) <> 0 Then
                                 GoTo Exit_ErrEnd
                             End If
                         Else
                             Exit Do
                         End If
                         tmpInt = tmpInt + 1
-                    Loop While Not (tmpStr.Count = tmpInt)
+                    Loop While Not (tmpStrCP.Count = tmpInt)
                 End If
             End If
 
@@ -2039,7 +2038,7 @@ Exit_ErrEnd:
     '戻り値:0:処理済み
     '　　　-1:ファンクションエラー
     '********************************************************************************
-    Public Function fUpdatePackPlan2(ByVal pstrKey As String) As Integer
+    Public Function fUpdatePackPlan2(ByVal pstrKey As String, ByVal pdicRow As Dictionary(Of String, String)) As Integer
         Dim tmpSQL As String
         Dim recData As Dictionary(Of String, String)
         Dim strSetKey(12) As String
@@ -2062,8 +2061,8 @@ Exit_ErrEnd:
             Dim strItemID As String = ""
 
 
-            If tmpStrCP.Count > 0 Then
-                recData = tmpStr(0)
+            If pdicRow IsNot Nothing Then
+                recData = pdicRow
 
                 Dim strValue As String = Nothing
 

@@ -371,6 +371,7 @@ Proc_InsertErr:
         strKeyName = strKeyName & " and " & strKeyName2(2) & " = '" & fSqlLiteral(strKeyValue2(2)) & "'"
         Try
             tmpStr = dbClient.Query("SELECT * FROM PACKCP WHERE " & strKeyName)
+            Dim tmpRowsCP As List(Of Dictionary(Of String, String)) = tmpStr
 
             Dim tmpDic As New Dictionary(Of String, String)
             Dim tmpValue As String
@@ -382,7 +383,7 @@ Proc_InsertErr:
             i = 0
             If tmpStr.Count > 0 Then
                 Do
-                    tmpDic = tmpStr.Item(i)
+                    tmpDic = tmpRowsCP.Item(i)
                     tmpValue = Nothing
                     If tmpDic.TryGetValue("ItemCode", tmpValue) Then tmpItemCode = RTrim(tmpValue)
                     If tmpDic.TryGetValue("ItemInCode", tmpValue) Then tmpItemInCode = RTrim(tmpValue)
@@ -393,18 +394,20 @@ Proc_InsertErr:
                     If RTrim(tmpItemCode) = strKeyValue2(0) AndAlso RTrim(tmpItemInCode) = strKeyValue2(1) Then
 
                         '出荷対象ではない製品のクリア
+                        modPublic015.tmpStr_KEYCP1 = tmpRowsCP.GetRange(i, 1)
                         If fNotPackForDelv(strTable) = -1 Then
                             GoTo Proc_InsertErr
                         End If
 
                         If RTrim(tmpItemInID) = "D" Then
                             'PACKCPのクリア処理
-                            Call modPublicCALNOREX.fDeletePackCP(strTable, strKeyName)
+                            Call dbClient.Execute("DELETE FROM PACKCP WHERE ItemCode = @p0 AND ItemInCode = @p1 AND TempSerial = @p2", tmpItemCode, tmpItemInCode, tmpDic("TempSerial"))
                         End If
                     End If
                     i = i + 1
-                Loop Until tmpStr.Count = i
+                Loop Until tmpRowsCP.Count = i
             End If
+            fItemNotPack = 0
         Catch ex As Exception
             sErrLog(modConst.gAppName, "fItemNotPack", ex.ToString)
         End Try
@@ -1243,13 +1246,16 @@ Proc_InsertErr:
 
         'PACKCP検索
         tmpStr = dbClient.Query("SELECT * FROM PACKCP WHERE " & strKeyName)
+        Dim tmpRowsCP As List(Of Dictionary(Of String, String)) = tmpStr
 
         tmpDic = New Dictionary(Of String, String)
 
         i = 0
         If tmpStr.Count > 0 Then
             Do
-                tmpDic = tmpStr.Item(i)
+                tmpDic = tmpRowsCP.Item(i)
+                ' The stock steps below read the row being processed from modPublicCALNOREX.tmpStrCP.
+                modPublicCALNOREX.tmpStrCP = tmpRowsCP.GetRange(i, 1)
                 tmpItemCode = Nothing
                 tmpItemInCode = Nothing
                 tmpItemInID = Nothing
@@ -1293,7 +1299,7 @@ Proc_InsertErr:
 
                 i = i + 1
 
-            Loop Until i = tmpStr.Count
+            Loop Until i = tmpRowsCP.Count
         End If
 
         ' fSetStock runs after the loop even when no PACKCP row was found.

@@ -6,7 +6,7 @@ Module Module1
 
     ''' <summary>
     ''' Created once when the module loads and shown again each time gintStatus returns to 0. It is
-    ''' closed and disposed only after the loop ends.
+    ''' closed and disposed only after the loop ends. MainMenuForm is 007's StartupForm (project import).
     ''' </summary>
     Public MainForm As New MainMenuForm
     Public PIC_DIR As String = "\FlashDisk\BT_FILES\drv1\LAT\pic\"
@@ -104,8 +104,9 @@ Module Module1
         Try
 
             ' The loop never changes gintStatus itself, so each dialog must leave the next screen
-            ' number in it. 16 ends the loop. A value with no Case, such as 2 or 15, repeats at
-            ' once with nothing shown.
+            ' number in it. 16 ends the loop, as do 20 (G_STATUS_END of the start screen) and 10 and 12,
+            ' whose screens this program does not have (see README). A value with no Case, such as 2 or
+            ' 15, repeats at once with nothing shown.
             While True
 
                 Select Case gintStatus
@@ -172,7 +173,7 @@ Module Module1
                         f80.ShowDialog()
                         f80.Dispose()
 
-                    Case 16, G_STATUS_END
+                    Case 16, G_STATUS_END, 10, 12
 
                         Exit While
 

@@ -761,6 +761,8 @@ Public Class PackingScreenForm
             wstrKeyF = wstrKey(0) & " = " & "'" & fSqlText(wstrKeydata(0)) & "'"
             wstrKeyF = wstrKeyF & " and " & wstrKey(1) & " = " & "'" & fSqlText(wstrKeydata(1)) & "'"
             wstrKeyF = wstrKeyF & " and " & wstrKey(2) & " = " & "'" & fSqlText(wstrKeydata(2)) & "'"
+            ' Rows of one part share the blank PlanSerial until reserved; TempSerial keeps this row's own.
+            wstrKeyF = wstrKeyF & " and TempSerial = '" & fSqlText(RTrim(tmpDictionary("TempSerial"))) & "'"
             ' PlanSerial is both a WHERE key (its old value) and a column set to the new serial,
             ' alongside the picked flag, location and carton type.
             affected_rows = dbClient.Execute("UPDATE PACKCP SET PickFlag='1' , StockLctn='" & fSqlText(pstrLocation) & _

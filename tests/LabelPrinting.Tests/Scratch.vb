@@ -11,16 +11,15 @@ Public Class Scratch
         Using f As New PackageDisplayForm
             Press(f, Keys.Return)
         End Using
-        Console.WriteLine("DISP0 [" & gstrctPPDispPart.strItemCode & "][" & gstrctPPDispPart.strItemInCode & "][" & gstrctPPDispPart.strSerial & "][" & gstrctPPDispPart.strLocation & "]")
-        Using f As New PackingForm
-            Dim r = Invoke(f, "fProcInput", "D0000PART01AAZ00010000123")
-            Console.WriteLine("RESULT " & CStr(r) & " " & CStr(f.GetType().GetFields(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).First(Function(x) x.Name.EndsWith("status")).GetValue(f)))
+        Console.WriteLine("BEFORE " & Value("SELECT GROUP_CONCAT(CONCAT(ItemInID,':',ItemInCode,':',PickFlag,':',PlanSerial,':',TempSerial)) FROM PACKCP") & " / " & Value("SELECT GROUP_CONCAT(CONCAT(SerialNo,':',ZaikoStatus)) FROM STOCK"))
+        Console.WriteLine("INP [" & gstrctPPDispPart.strItemInCode & "][" & gstrctPPDisp.strCrtnNo & "] " & fItemNotPack(gstrctPPDispPart.strItemInCode))
+        Console.WriteLine("AFTER " & Value("SELECT GROUP_CONCAT(CONCAT(ItemInID,':',ItemInCode,':',PickFlag,':',PlanSerial,':',TempSerial)) FROM PACKCP") & " / " & Value("SELECT GROUP_CONCAT(CONCAT(SerialNo,':',ZaikoStatus)) FROM STOCK"))
+        gstrctCALNOREX.intIndex = 0
+        Console.WriteLine("SP " & CStr(fSearchPackCP(0)) & " CD " & fCheckDelivery(0) & " CK " & fCheckPackCP(gstrctCALNOREX.strItemGr, "0"))
+        Console.WriteLine("DISP [" & gstrctPPDispPart.strItemCode & "][" & gstrctPPDispPart.strItemInCode & "][" & gstrctPPDispPart.strSerial & "][" & gstrctPPDispPart.strLocation & "][" & gstrctPPDisp.strCrtnNo & "]")
+        Using f As New CartonPackForm
+            Console.WriteLine("P2 " & CStr(Invoke(f, "fProcInput", Part2)) & " " & CStr(f.GetType().GetFields(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).First(Function(x) x.Name.EndsWith("status")).GetValue(f)))
         End Using
-        Console.WriteLine("DISP [" & gstrctPPDispPart.strItemCode & "][" & gstrctPPDispPart.strItemInCode & "][" & gstrctPPDispPart.strSerial & "]")
-        Console.WriteLine("OPEN " & fOpenPackCP("PACKCPKEY07", "UPD_KEY01", {"ItemCode", "ItemInCode", "PlanSerial"}, {gstrctPPDispPart.strItemCode, gstrctPPDispPart.strItemInCode, gstrctPPDispPart.strSerial}, True))
-        Dim s As String = ""
-        Console.WriteLine("CJ2 " & fMakePackCJ2("UPD_KEY01", s))
-        Console.WriteLine("CJ " & Value("SELECT COUNT(*) FROM PACKCJ"))
         Assert.True(False)
     End Sub
 End Class

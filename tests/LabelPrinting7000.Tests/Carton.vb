@@ -48,6 +48,7 @@ Module Carton
         UseTestDb()
         gstrctKDHT.initialize()
         gstrctKDHT.strHdNo = "HT14" : gstrctKDHT.strPrgID = "7000" : gstrctKDHT.strUserNo = "012345"
+        gstrctOMData.initialize()
     End Sub
 
     ''' <summary>Calls a screen's own method, e.g. fProcInput with a scan whose check character is taken off.</summary>
@@ -62,11 +63,22 @@ Module Carton
                                   First(Function(x) x.Name.EndsWith("status")).GetValue(form)))
     End Sub
 
+    ''' <summary>Attaches the screen to the scanner, as its Activated handler does.</summary>
+    Public Sub Activate(ByVal form As Form)
+        Dim m = form.GetType().GetMethods(BindingFlags.NonPublic Or BindingFlags.Instance).First(Function(x) x.Name.EndsWith("_Activated"))
+        m.Invoke(form, {form, EventArgs.Empty})
+    End Sub
+
     ''' <summary>Presses a key on the screen (its KeyDown handler).</summary>
     Public Sub Press(ByVal form As Form, ByVal key As Keys)
         Dim m = form.GetType().GetMethods(BindingFlags.NonPublic Or BindingFlags.Instance).First(Function(x) x.Name.EndsWith("_KeyDown"))
         m.Invoke(form, {form, New KeyEventArgs(key)})
     End Sub
+
+    ''' <summary>A screen of program 7000 whose name 007 also uses (PackageDisplayForm, LabelPrintForm2).</summary>
+    Public Function Screen7000(ByVal name As String) As Form
+        Return CType(Activator.CreateInstance(GetType(PickConfirmForm).Assembly.GetType("LabelPrinting." & name)), Form)
+    End Function
 
     ''' <summary>Starts the carton on PackingScreenForm (stock reserved) and shows its first part.</summary>
     Public Sub StartCarton()

@@ -39,7 +39,7 @@ Namespace Ralrinor.Terminal
 		''' Call once per instance: the form is created with the field and disposed here, after its
 		''' return code has been read.
 		''' </summary>
-		Sub ShowMessage()
+		Sub ShowMessageBox()
 			frmMessage.pImgFile = mstrImgFile
 			frmMessage.pSelection = mintSelection
 			frmMessage.ShowDialog()

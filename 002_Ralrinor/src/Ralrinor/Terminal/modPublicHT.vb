@@ -65,7 +65,7 @@ Module modPublicHT
             .pSelection = wintSelect    '•¨ŠÛˆóŠ—p‚È‚µ‚àI
 
             '“à•”ˆ—'
-            .ShowMessage()
+            .ShowMessageBox()
 
             '•Ô’lݒ'
             fFnc_WrpMsg = .pRtnCode

@@ -1,0 +1,138 @@
+Imports System.IO
+
+''' <summary>Program 7000, one test per job: from its start as a worker runs it, or the screen's own code in-process.</summary>
+Public Class JobTests
+
+    Private Const Exe As String = "LabelPrinting7000.exe"
+
+    Public Sub New()
+        Carton.Reset()
+    End Sub
+
+    <Fact>
+    Public Sub J1_NewTerminalStartsWithCountry001()
+        Assert.Equal(0, Run(Exe, "HT15", "{F2}"))
+        Assert.Equal("001", Value("SELECT Country FROM HTCTRL WHERE HTNumber = 'HT15'"))
+        Assert.Equal("7000", Value("SELECT ExeName FROM HTCTRL WHERE HTNumber = 'HT15'"))
+    End Sub
+
+    <Fact>
+    Public Sub J2_BadgeLogsIn()
+        Assert.Equal(0, Run(Exe, "HT14", Scan("J012345"), Scan("OCMENUBACK"), Scan("OCMENUBACK")))
+        Assert.Equal("012345", Value("SELECT EmplCode FROM HTCTRL WHERE HTNumber = 'HT14'"))
+    End Sub
+
+    <Fact>
+    Public Sub J3_PrinterPcIsTakenFromTheOpScan()
+        InProcess()
+        Using f As New StatusForm
+            Expect(f, "OP192168001010", StatusForm.M7013_STATUS.DONE)
+        End Using
+        Assert.Equal("192168001010", gstrctCALNOREX.strIPAddress)
+        Assert.Equal(0, Run(Exe, "HT14", Scan("J012345"), Scan("OP192168001010"), Scan("OCSHUTDOWN")))
+        Assert.Equal("", Value("SELECT ExeName FROM HTCTRL WHERE HTNumber = 'HT14'"))
+    End Sub
+
+    <Fact>
+    Public Sub J4_CartonReservesStockAndSetsThePlan()
+        InProcess()
+        StartCarton()
+        Assert.Equal({"1", "A0101", "S00001"}, {Row("PickFlag", "912345678901A"), Row("StockLctn", "912345678901A"), Row("PlanSerial", "912345678901A")})
+        Assert.Equal({"1", "A0102", "S00002"}, {Row("PickFlag", "987654321002B"), Row("StockLctn", "987654321002B"), Row("PlanSerial", "987654321002B")})
+        Assert.Equal({"5", "5"}, {Stock("S00001"), Stock("S00002")})
+        Assert.Equal(Code, Value("SELECT SearchKey FROM HTCTRL"))
+    End Sub
+
+    <Fact>
+    Public Sub J5_PartsListLeadsToTheFirstPart()
+        InProcess()
+        StartCarton()
+        Using f = Screen7000("PackageDisplayForm")
+            Press(f, Keys.Return)
+        End Using
+        Assert.Equal(6, gintStatus)
+        Assert.Equal({"912345678901A", "A0101"}, {gstrctPPDispPart.strItemInCode, gstrctPPDispPart.strLocation})
+    End Sub
+
+    <Fact>
+    Public Sub J6_PartLabelIsCheckedIntoTheCarton()
+        InProcess()
+        StartCarton()
+        Using f As New PackCartonScanForm
+            Expect(f, Part1, PackCartonScanForm.M7025_STATUS.DONE)
+        End Using
+        Assert.Equal({"3", "S00001", "00010", "012345"}, {Row("PickFlag", "912345678901A"), Row("SerialNo", "912345678901A"),
+                     Row("PackQtyJ", "912345678901A"), Row("UserNo", "912345678901A")})
+    End Sub
+
+    <Fact>
+    Public Sub J7_PackingTagsAreLoggedThenTheNextPartComes()
+        InProcess()
+        StartCarton()
+        Using f As New PackCartonScanForm
+            Expect(f, Part1, PackCartonScanForm.M7025_STATUS.DONE)
+        End Using
+        Using f As New PackingScanForm
+            Expect(f, "A123459123456789", PackingScanForm.M7027_STATUS.DONE)
+            Activate(f)
+            Press(f, Keys.Return)
+        End Using
+        Assert.Equal(6, gintStatus)
+        Assert.Equal("987654321002B", gstrctPPDispPart.strItemInCode)
+        Assert.EndsWith("123459123456789", File.ReadAllLines(Path.Combine(Dir, "DATA", "HT14SCAN.LOG")).Single())
+    End Sub
+
+    ''' <summary>Jobs 2 to 8 as a worker does them: the carton's label request is written for the printer PC.</summary>
+    <Fact>
+    Public Sub J8_PackedCartonPrintsItsLabel()
+        Assert.Equal(0, Run(Exe, "HT14", Scan("J012345"), Scan("OP192168001010"), Scan("I" & Code), "{Return}", Scan(Part1),
+                            Scan("A123459123456789"), "{Return}", Scan(Part2), Scan("A123459876543210"), "{Return}", Scan("OCSHUTDOWN")))
+        Assert.Equal({"C0MSC0001PNTTRM001010100001     PACKCP"},
+                     File.ReadAllLines(Path.Combine(Dir, "FTP", "192168001010HT14.DAT")).Select(Function(l) RTrim(l)))
+        Assert.Equal("", Value("SELECT SearchKey FROM HTCTRL"))
+    End Sub
+
+    <Fact>
+    Public Sub J8_SecondLabelScreenPrintsToo()
+        InProcess()
+        StartCarton()
+        gstrctCALNOREX.strIPAddress = "192168001010"
+        Exec("UPDATE PACKCP SET PickFlag = '0'")              ' parts left unpacked: the not-packed label
+        Using f = Screen7000("LabelPrintForm2")
+            Invoke(f, "sMain")
+        End Using
+        Assert.Equal(4, gintStatus)
+        Assert.StartsWith("C1MSC0001PNTTRM001010100001", File.ReadAllText(Path.Combine(Dir, "FTP", "192168001010HT14.DAT")))
+    End Sub
+
+    <Fact>
+    Public Sub J9_PickConfirmPutsThePartBack()
+        InProcess()
+        StartCarton()
+        Using f As New PickConfirmForm
+            Press(f, Keys.Return)
+        End Using
+        Assert.Equal({"0", "?????"}, {Row("PickFlag", "912345678901A"), Row("StockLctn", "912345678901A")})
+        Assert.Equal(6, gintStatus)
+    End Sub
+
+    <Fact>
+    Public Sub J9_CancelDropsTheCarton()
+        Assert.Equal(0, Run(Exe, "HT14", Scan("J012345"), Scan("OP192168001010"), Scan("I" & Code), "{Return}",
+                            Scan("OCALLCAN"), "{Return}", Scan("OCSHUTDOWN")))
+        Assert.Equal("0", Value("SELECT COUNT(*) FROM PACKCP"))
+    End Sub
+
+    <Fact>
+    Public Sub J9_ZeroPickMovesThePartWithNoQuantity()
+        InProcess()
+        StartCarton()
+        Using f As New PartLabelForm
+            Press(f, Keys.Return)
+        End Using
+        Assert.Equal(6, gintStatus)
+        Assert.Equal({"7", "00000", "?????"}, {Value("SELECT PickFlag FROM PACKCJ"), Value("SELECT PackQtyJ FROM PACKCJ"), Value("SELECT StockLctn FROM PACKCJ")})
+        Assert.Equal({Nothing, "3"}, {Row("PickFlag", "912345678901A"), Stock("S00001")})
+    End Sub
+
+End Class
