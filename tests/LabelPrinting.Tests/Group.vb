@@ -37,6 +37,14 @@ Module Group
         Exec("INSERT IGNORE INTO PARTM (PicsType, Cstmid, CstmCode, Bhk, Itemid, ItemCode, LabelKB) VALUES ('P1', 'C', 'CST00001', 'B01', 'P', @p0, 'P')", part)
     End Sub
 
+    ''' <summary>Part 1 of carton 1 becomes a delivery part: moved stock (D row, A0101) and its part row (A0102).</summary>
+    Public Sub Delivery()
+        Exec("UPDATE PACKCP SET ItemInID = 'D', PickFlag = 'D', StockLctn = 'A0101', PlanSerial = '000123' WHERE ItemInCode = 'PART000001AAZ'")
+        Plan(Crtn1, "PART000001AAZ", "000009", "00010")
+        Exec("UPDATE PACKCP SET PickFlag = '1', StockLctn = 'A0102', PlanSerial = '000124' WHERE TempSerial = '000009'")
+        Exec("UPDATE STOCK SET Itemid = 'D', ZaikoStatus = '5' WHERE SerialNo = '000123'")
+    End Sub
+
     ''' <summary>A free stock row (status 3) and its location.</summary>
     Public Sub Stock(ByVal lctn As String, ByVal serial As String, ByVal part As String, ByVal qty As String)
         Exec("INSERT INTO STOCK (PicsType, Cstmid, CstmCode, CenterCode, Bhk, Location, SerialNo, Itemid, ItemCode, Qty, ZaikoStatus) " &
@@ -83,8 +91,8 @@ Module Group
     End Sub
 
     ''' <summary>The label file written beside the program for printer 192.168.001.010 and terminal HT01.</summary>
-    Public Function LabelFile(ByVal dir As String) As String()
-        Return File.ReadAllLines(Path.Combine(dir, "FTP", "192168001010HT01.DAT"))
+    Public Function LabelFile(ByVal dir As String, Optional ByVal printer As String = "192168001010") As String()
+        Return File.ReadAllLines(Path.Combine(dir, "FTP", printer & "HT01.DAT"))
     End Function
 
 End Module

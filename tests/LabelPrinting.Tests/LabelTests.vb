@@ -37,6 +37,17 @@ Public Class LabelTests
         Assert.Equal({"B0", "53", "B1"}, Label(gLABEL_FLAG_DEFAULT).Select(Function(l) Left(l, 2)))
     End Sub
 
+    ''' <summary>When the carton's last part is packed, its PACKPLAN rows get Status 30 and the pick data.</summary>
+    <Fact>
+    Public Sub LastPartSetsPackPlanDone()
+        For Each p In {"PART000001AAZ", "PART000002BBZ"}
+            Exec("INSERT INTO PACKPLAN (PicsType, Cstmid, CstmCode, CenterCode, Date, Line, Alratra, CaseNo, CartonNo, ItemID, ItemCode, Status) " &
+                 "VALUES ('P1', 'C', 'CST00001', 'CT001', '2026120 1', 'L1', 'ABCDEFGHIJKLM', '1234567', '00001', 'P', @p0, '20')", p)
+        Next
+        PackCarton1()
+        Assert.Equal("30:A0101:012345,30:A0201:012345", Value("SELECT GROUP_CONCAT(CONCAT(Status, ':', PickLctn1, ':', PickEmp) ORDER BY ItemCode) FROM PACKPLAN"))
+    End Sub
+
     <Fact>
     Public Sub PrinterCodeMustBeOPAnd12Digits()
         Using f As New PrintCountForm

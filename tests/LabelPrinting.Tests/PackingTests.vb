@@ -106,10 +106,7 @@ Public Class PackingTests
     <Fact>
     Public Sub DeliveryCartonGoesToDeliveryPacking()
         Group.InProcess()
-        Exec("UPDATE PACKCP SET ItemInID = 'D', PickFlag = 'D', StockLctn = 'A0101', PlanSerial = '000123' WHERE ItemInCode = 'PART000001AAZ'")
-        Plan(Crtn1, "PART000001AAZ", "000009", "00010")
-        Exec("UPDATE PACKCP SET PickFlag = '1', StockLctn = 'A0102', PlanSerial = '000124' WHERE TempSerial = '000009'")
-        Exec("UPDATE STOCK SET Itemid = 'D', ZaikoStatus = '5' WHERE SerialNo = '000123'")
+        Group.Delivery()
         ScanCarton1()
         Using f As New PackageDisplayForm
             Press(f, Keys.Return)
@@ -121,6 +118,25 @@ Public Class PackingTests
             Expect(f, "DXXX", PackingForm.M5027_STATUS.NONG)
             Expect(f, "TXXXA0101", PackingForm.M5027_STATUS.SEARCH)
         End Using
+    End Sub
+
+    ''' <summary>A D label that completes the location makes the PACKCJ row and leads to the parts/delivery label; then the carton goes on.</summary>
+    <Fact>
+    Public Sub DeliveryScanLeadsToPartsAndDeliveryLabel()
+        Group.Delivery()
+        Assert.Equal(0, Run("LabelPrinting.exe", "HT01", Scan("J012345"), Scan("I" & Crtn1), "{Return}", Scan("D0000PART01AAZ00010000123"),
+                            Scan("OP192168001011"), Scan(Part2), Scan("OP192168001010"), Scan("C" & Crtn1), Scan("OCSHUTDOWN")))
+        Assert.Equal({"10PART000001AAZ00010000124A0102", "20PART000001AAZ00010000123A0101"}, LabelFile(mstrDir, "192168001011").Select(Function(l) Left(l, 31)))
+        Assert.Equal({"7", "7"}, {Value("SELECT PickFlag FROM PACKCJ WHERE ItemInCode = 'PART000001AAZ'"), Status("000124")})
+        Assert.Equal("0", Value("SELECT COUNT(*) FROM PACKCP WHERE ItemCode = @p0", Crtn1))
+    End Sub
+
+    ''' <summary>F2 on delivery packing, confirmed with Enter: the moved stock is freed and carton packing follows (here cancelled).</summary>
+    <Fact>
+    Public Sub F2MarksDeliveryItemNotPackable()
+        Group.Delivery()
+        Assert.Equal(0, Run("LabelPrinting.exe", "HT01", Scan("J012345"), Scan("I" & Crtn1), "{Return}", "{F2}", "{Return}", Scan("OCALLCAN"), "{Return}", Scan("OCSHUTDOWN")))
+        Assert.Equal("3", Status("000123"))
     End Sub
 
 End Class
