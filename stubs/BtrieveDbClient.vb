@@ -1,6 +1,7 @@
 ' Stand-in for BTClientLib.BtrieveDbClient, the terminal's SQL client of the record engine.
 ' It hands the SQL on to MariaDB through MySqlConnector. As the old engine's key look-ups did, a WHERE term
-' whose value is all blanks leaves that field open, and SELECT rows come back in the order of the table's key 0.
+' whose value is all blanks leaves that field open, and SELECT rows come back in the order of the key the WHERE
+' names (its fields in the order written), then of the table's key 0.
 Imports System.Text.RegularExpressions
 Imports MySqlConnector
 
@@ -24,7 +25,7 @@ Namespace BTClientLib
             Dim result As New List(Of Dictionary(Of String, String))
             Using con As New MySqlConnection(mstrConn)
                 con.Open()
-                Using cmd As New MySqlCommand(KeyOrder(con, OpenBlankKeys(sql)), con)
+                Using cmd As New MySqlCommand(KeyOrder(con, OpenBlankKeys(sql), sql), con)
                     AddValues(cmd, values)
                     Using rd = cmd.ExecuteReader()
                         While rd.Read()
@@ -64,8 +65,8 @@ Namespace BTClientLib
             Return sql.Substring(0, m.Index) & mobjBlank.Replace(sql.Substring(m.Index), "1=1")
         End Function
 
-        ' Appends ORDER BY the primary key of the table a plain SELECT reads.
-        Private Shared Function KeyOrder(ByVal con As MySqlConnection, ByVal sql As String) As String
+        ' Appends ORDER BY the fields of the WHERE as written (the key looked up), then the primary key of the table.
+        Private Shared Function KeyOrder(ByVal con As MySqlConnection, ByVal sql As String, ByVal keyed As String) As String
             Dim m = Regex.Match(sql, "^\s*select\s.*?\sfrom\s+(\w+)", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             If Not m.Success OrElse Regex.IsMatch(sql, "\border\s+by\b", RegexOptions.IgnoreCase) Then Return sql
             Dim table = m.Groups(1).Value
@@ -84,6 +85,11 @@ Namespace BTClientLib
                     mobjKeys(table) = keys
                 End If
             End SyncLock
+            Dim w = mobjWhere.Match(keyed)
+            If w.Success Then
+                Dim lead = From f In Regex.Matches(keyed.Substring(w.Index), "\b(\w+)\s*=\s*'").Cast(Of Match)() Select "`" & f.Groups(1).Value & "`"
+                keys = String.Join(",", lead.Concat(If(keys = "", {}, {keys})))
+            End If
             Return If(keys = "", sql, sql.TrimEnd(" "c, ";"c, vbCr(0), vbLf(0)) & " ORDER BY " & keys)
         End Function
 
