@@ -389,8 +389,9 @@ Public Class CartonScanForm
                     strKey2 = strKey2 & " and " & strKey(2) & " = '" & fSqlText(strOpe(2)) & "'"
 
                     ' tmpStr now holds STOCK rows from the first pass, so the plan rows are read
-                    ' again.
+                    ' again and kept in tmpStr_PKCP1, which InsertPackPlanRows reads at mintRow.
                     tmpStr = dbClient.Query("SELECT * FROM PACKCP WHERE " + strKey2)
+                    tmpStr_PKCP1 = tmpStr
 
 
                     dic = New Dictionary(Of String, String)
@@ -405,7 +406,8 @@ Public Class CartonScanForm
                     intCount = 0
                     If tmpStr.Count > 0 Then
                         Do
-                            dic = tmpStr.Item(intCount)
+                            dic = tmpStr_PKCP1.Item(intCount)
+                            mintRow = intCount
                             Dim vAns As String = Nothing
 
                             If dic.TryGetValue("ItemCode", vAns) Then
@@ -446,6 +448,7 @@ Public Class CartonScanForm
                                                     ' -1 ends the scan with DB Error.
                                                     Case 0
                                                         '在庫には有ったが移動作業が未完了
+                                                        modPublic015.tmpStr_KEYCP1 = tmpStr_PKCP1.GetRange(intCount, 1)
                                                         If fNotPackForDelv("PKCP1") <> 0 Then
                                                             Exit Function
                                                         End If
@@ -465,7 +468,7 @@ Public Class CartonScanForm
                                 ' Only an empty second result falls through to NOTEXIST below.
                                 GoTo OK_EXIT
                             End If
-                            If tmpStr.Count = intCount Then
+                            If tmpStr_PKCP1.Count = intCount Then
                                 GoTo OK_EXIT
                             End If
                         Loop
@@ -1073,9 +1076,9 @@ OK_EXIT:
         Dim sValue(53) As String
         iCount = 0
 
-        ' Reserves stock rows for the plan rows until their total reaches BunkatuJ, then inserts
-        ' one PACKCP row per reserved stock row. Returns 1 after all inserts. Returns 0 when stock
-        ' runs out or nothing was needed. Returns -1 on a non-numeric Qty or a failed insert.
+        ' Reserves moved stock rows for the plan row mintRow until their total reaches its
+        ' BunkatuJ, then inserts one PACKCP row per reserved stock row. Returns 1 after all inserts.
+        ' Returns 0 when stock runs out or nothing was needed. Returns -1 on a non-numeric Qty or a failed insert.
         InsertPackPlanRows = -1
         ' * 設定
         ' * キー
@@ -1154,7 +1157,7 @@ OK_EXIT:
             If tmpStr_PKCP1.Count > 0 Then
 
                 Do
-                    dic = tmpStr_PKCP1.Item(iCount)
+                    dic = tmpStr_PKCP1.Item(mintRow)
                     sAns = Nothing
 
                     If dic.TryGetValue("BunkatuJ", sAns) Then
@@ -1183,9 +1186,8 @@ OK_EXIT:
                         strProductDate = sAns
                     End If
 
-                    ' Copies every column named in sKey from the current plan row. The array is
-                    ' not cleared, so after the loop it holds the last row read, and every
-                    ' inserted row takes its copied columns from that row.
+                    ' Copies every column named in sKey from the current plan row, which every
+                    ' inserted row takes its copied columns from.
                     For Ans = 0 To strPackCP.Length - 1
                         If dic.TryGetValue(sKey(Ans), sAns) Then
                             strPackCP(Ans) = sAns
@@ -1236,13 +1238,13 @@ OK_EXIT:
                     End With
 
                     iCount = iCount + 1
-                Loop Until tmpStr.Count = iCount
+                Loop
             End If
 
 
             InsertPackPlanRows = 0
-            ' Nothing was reserved: either there were no plan rows, or the first row's BunkatuJ
-            ' was 0 or less, since Qty starts at 0.
+            ' Nothing was reserved: either there were no plan rows, or the row's BunkatuJ was 0
+            ' or less, since Qty starts at 0.
             If strPKCP2 Is Nothing Then Exit Function
 
 

@@ -3858,7 +3858,7 @@ fExit:
                     '２）納品データを作成する
                     strWKKey = "INSERT INTO PACKCP ("
                     For ii As Integer = 0 To 53
-                        strWKKey = strWKKey & cpFiled(ii) & ","
+                        strWKKey = strWKKey & cpFiled(ii) & If(ii <> 53, ",", "")
                     Next
                     strWKKey = strWKKey & " ) VALUES ("
                     For ii As Integer = 0 To 53

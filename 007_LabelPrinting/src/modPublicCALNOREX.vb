@@ -17,7 +17,7 @@ Module modPublicCALNOREX
     ''' These three lists keep the last STOCK, PACKCP and PACKCJ results for later calls, such as
     ''' fFreeZaikoStatus and the fSearch functions.
     ''' </summary>
-    Public tmpStrSTOCK As List(Of Dictionary(Of String, String))
+    Public tmpStrSTOCK As New List(Of Dictionary(Of String, String))
     Public tmpStrCP As List(Of Dictionary(Of String, String))
     Public tmpStrCJ As List(Of Dictionary(Of String, String))
 

@@ -77,6 +77,28 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub Job7DeliveryLabelPacksThePartThenLabelsArePrinted()
+        Delivery()
+        Dim dir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FTP") & "/"
+        If Directory.Exists(dir) Then Directory.Delete(dir, True)
+        Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("D9000000001AB100010D00001"),
+                            Scan("OP192168001010"), Scan("OCSHUTDOWN")))
+        Assert.Equal({"109000000001AB100010S00001A0101", "209000000001AB100010D00001D0101"},
+                     File.ReadAllLines(dir & "192168001010HT01.DAT").Select(Function(l) Left(l, 31)))
+        Assert.Equal({"7", "0", "73"}, {Value("SELECT PickFlag FROM PACKCJ"), Value("SELECT COUNT(*) FROM PACKCP"),
+                                        Value("SELECT GROUP_CONCAT(ZaikoStatus ORDER BY SerialNo DESC SEPARATOR '') FROM STOCK")})
+        Assert.Equal("00012", Value("SELECT Qty FROM LOCATION WHERE Location = 'D0101'"))
+    End Sub
+
+    <Fact>
+    Public Sub Job7HoldFreesTheDeliveryLotAndGoesToLabels()
+        Delivery()
+        Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", "{F2}", "{Return}", "{F2}"))
+        Assert.Equal("P0?????", Value("SELECT CONCAT(ItemInID, PickFlag, StockLctn) FROM PACKCP"))
+        Assert.Equal("33", Value("SELECT GROUP_CONCAT(ZaikoStatus SEPARATOR '') FROM STOCK"))
+    End Sub
+
+    <Fact>
     Public Sub Job8CartonDoneThenPackagesAreScannedAgain()
         Job6PartsArePickedThenPrinted()
         Using f As New CartonLabelForm2

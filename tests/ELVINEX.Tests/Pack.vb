@@ -37,13 +37,13 @@ Module Pack
     End Sub
 
     ''' <summary>The section's plan as the host leaves it for fMakePackCP: both parts of carton 00001 in stock, reserved (status 3).</summary>
-    Public Sub Plan()
+    Public Sub Plan(Optional ByVal parts As String = "9000000001,9000000002")
         Exec("UPDATE SECTION SET Hinmei = 'MSC0001PNTTRMLOT0101', YYYYMMDD = '20240101', YYYYMMDDS = '202401011', CartonFrom = '00001', " &
              "CartonTo = '00001', Line = 'L1', OffDate = '0101', OffTime = '0800', Seq = 'PK0001'")
         Exec("INSERT INTO TRANS VALUES ('20240101', 'A', 'S01', 'A', 'MSC000101', '', 'MSC0001010000100001', 'Z')")
         Exec("INSERT INTO PLAN (PicsType, CstmId, CstmCode, Line, Msc, Pnt, Trm, Lot, Gr, Seq, YYYYMMDD, YYYYMMDDS, OffDate, OffTime, PackSeq, " &
              "CenterCode) VALUES ('P1', 'C', 'CST01', 'L1', 'MSC0001', 'PNT', 'TRM', 'LOT', '01', '01', '20240101', '202401011', '0101', '0800', 'PK0001', 'C0001')")
-        For Each p In {"9000000001", "9000000002"}
+        For Each p In parts.Split(","c)
             For Each t In {"SPM", "SUBSPM"}
                 Exec("INSERT INTO " & t & " (YYYYMMDD, PicsType, CstmId, CstmCode, Msc, Pnt, Trm, Gr, CartonFrom, CartonTo, PartNo, PartID, PartCL, " &
                      "PartZnc, CenterCode, CartonTume, CartonType) VALUES ('20240101', 'P1', 'C', 'CST01', 'MSC0001', 'PNT', 'TRM', '01', '00001', " &
@@ -55,6 +55,16 @@ Module Pack
             Exec("INSERT INTO STOCK (PicsType, Cstmid, CstmCode, CenterCode, Bhk, Location, SerialNo, Itemid, ItemCode, Qty, ZaikoStatus, CartonType) " &
                  "VALUES ('P1', 'C', 'CST01', 'C0001', 'B01', @p0, @p1, 'P', @p2, '00010', '3', 'T01')", "A010" & Right(p, 1), "S0000" & Right(p, 1), p & "AB1")
         Next
+    End Sub
+
+    ''' <summary>The plan of carton 00001 with its one part moved by delivery (PARTM D): its D lot D00001 of 10 in stock at D0101.</summary>
+    Public Sub Delivery()
+        Plan("9000000001")
+        Exec("UPDATE PARTM SET LabelKB = 'D' WHERE ItemCode = '9000000001AB1'")
+        Exec("INSERT INTO HTCTRL (HTNumber, Country, PackType, Cstmid, CstmCode) VALUES ('HT01', '001', 'P1', 'C', 'CST01')")
+        Exec("INSERT INTO STOCK (PicsType, Cstmid, CstmCode, CenterCode, Bhk, Location, SerialNo, Itemid, ItemCode, Qty, ZaikoStatus) " &
+             "VALUES ('P1', 'C', 'CST01', 'C0001', 'B01', 'D0101', 'D00001', 'D', '9000000001AB1', '00010', '3')")
+        Exec("INSERT INTO LOCATION (CenterCode, Bhk, Location, Product, Qty) VALUES ('C0001', 'B01', 'D0101', '202401', '00012')")
     End Sub
 
     ''' <summary>Points the program's code at the test database as terminal HT01 of worker 123456 on the carton's section.</summary>
