@@ -83,11 +83,10 @@ Public Class JobTests
         If Directory.Exists(dir) Then Directory.Delete(dir, True)
         Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("D9000000001AB100010D00001"),
                             Scan("OP192168001010"), Scan("OCSHUTDOWN")))
-        Assert.Equal({"109000000001AB100010S00001A0101", "209000000001AB100010D00001D0101"},
-                     File.ReadAllLines(dir & "192168001010HT01.DAT").Select(Function(l) Left(l, 31)))
-        Assert.Equal({"7", "0", "73"}, {Value("SELECT PickFlag FROM PACKCJ"), Value("SELECT COUNT(*) FROM PACKCP"),
+        Assert.Equal({"109000000001AB100010S00001A0101"}, File.ReadAllLines(dir & "192168001010HT01.DAT").Select(Function(l) Left(l, 31)))
+        Assert.Equal({"700010", "0", "7"}, {Value("SELECT CONCAT(PickFlag, PackQtyJ) FROM PACKCJ"), Value("SELECT COUNT(*) FROM PACKCP"),
                                         Value("SELECT GROUP_CONCAT(ZaikoStatus ORDER BY SerialNo DESC SEPARATOR '') FROM STOCK")})
-        Assert.Equal("00012", Value("SELECT Qty FROM LOCATION WHERE Location = 'D0101'"))
+        Assert.Equal("000011", Value("SELECT Qty FROM LOCATION WHERE Location = 'D0101'"))
     End Sub
 
     <Fact>
