@@ -79,8 +79,7 @@ Public Class JobTests
     <Fact>
     Public Sub Job7DeliveryLabelPacksThePartThenLabelsArePrinted()
         Delivery()
-        Dim dir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FTP") & "/"
-        If Directory.Exists(dir) Then Directory.Delete(dir, True)
+        Dim dir As String = EmptyLabelDir()
         Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("D9000000001AB100010D00001"),
                             Scan("OP192168001010"), Scan("OCSHUTDOWN")))
         Assert.Equal({"109000000001AB100010S00001A0101"}, File.ReadAllLines(dir & "192168001010HT01.DAT").Select(Function(l) Left(l, 31)))
@@ -112,8 +111,7 @@ Public Class JobTests
     <Fact>
     Public Sub Job9LabelsAreWrittenForThePrinter()
         Job6PartsArePickedThenPrinted()
-        Dim dir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FTP") & "/"
-        If Directory.Exists(dir) Then Directory.Delete(dir, True)
+        Dim dir As String = EmptyLabelDir()
         gstrctDelvLabelData.initialize() : gstrctDelvLabelData.strItemCode = "9000000001AB1" : gstrctDelvLabelData.strPQty = "00010"
         Using f As New PackLabelScanForm
             Expect(f, "OP192168001010", PackLabelScanForm.M2060_STATUS.DONE)

@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Reflection
 
 ''' <summary>A carton of program 2000 in the test database, and a screen's own input and key steps.</summary>
@@ -66,6 +67,13 @@ Module Pack
              "VALUES ('P1', 'C', 'CST01', 'C0001', 'B01', 'D0101', 'D00001', 'D', '9000000001AB1', '00010', '3')")
         Exec("INSERT INTO LOCATION (CenterCode, Bhk, Location, Product, Qty) VALUES ('C0001', 'B01', 'D0101', '202401', '00012')")
     End Sub
+
+    ''' <summary>The program's label folder (FTP/ beside it), emptied.</summary>
+    Public Function EmptyLabelDir() As String
+        Dim dir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FTP") & "/"
+        If Directory.Exists(dir) Then Directory.Delete(dir, True)
+        Return dir
+    End Function
 
     ''' <summary>Points the program's code at the test database as terminal HT01 of worker 123456 on the carton's section.</summary>
     Public Sub InProcess()

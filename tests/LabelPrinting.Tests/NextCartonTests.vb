@@ -1,13 +1,8 @@
-Imports System.IO
-
 ''' <summary>Issue 7 from the start: the next carton's label screen, and zero pick of a part that got no stock.</summary>
 Public Class NextCartonTests
 
-    Private ReadOnly mstrDir As String = AppDomain.CurrentDomain.BaseDirectory
-
     Public Sub New()
         Group.Reset()
-        If Directory.Exists(Path.Combine(mstrDir, "FTP")) Then Directory.Delete(Path.Combine(mstrDir, "FTP"), True)
     End Sub
 
     ''' <summary>
