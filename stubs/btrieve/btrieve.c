@@ -2,9 +2,8 @@
  * Stands in for the record engine's WBTRV32.dll and its one entry, BTRCALL, which 001_BtLib calls.
  * Built with winapi.c into libwbtrv32.so by 001_BtLib/src/BtLib.csproj; BtLib.dll.config maps
  * WBTRV32.dll to it. Operations: 0 Open, 1 Close, 2 Insert, 3 Update, 4 Delete, 5 GetEqual,
- * 6 GetNext, 7 GetPrevious, 8 GetGreater, 9 GetGreaterOrEqual, 10 GetLessThan, 11 GetLessOrEqual,
- * 12 GetFirst, 13 GetLast, 14 Create, 19 Begin, 20 End, 21 Abort transaction, 25 Stop and
- * 36 GetNextExtended; a lock bias (100..400) or the concurrent begin (1000) rides on the code.
+ * 6 GetNext, 9 GetGreaterOrEqual, 12 GetFirst, 14 Create, 19 Begin, 20 End, 21 Abort transaction
+ * and 36 GetNextExtended; a lock bias (100..400) or the concurrent begin (1000) rides on the code.
  * Statuses: 1 bad operation, 2 bad file, 3 file not open, 4 key not found, 5 duplicate key, 6 bad
  * key number, 8 no current record, 9 end of file, 12 file not found, 22 data buffer too short,
  * 37 transaction already begun, 39 no transaction, 60 reject count reached, 97 buffer too small.
@@ -158,28 +157,25 @@ static int cmprec(File *f, int k, int a, int b)
 	return cmpat(f, k, a, kb, f->pos[b]);
 }
 
-/* after: the first record above (key, pos) in key k's order; else the last one below it. A NULL
- * key means from the start (after) or from the end. -1 when there is none. */
-static int seek(File *f, int k, const uint8_t *key, uint32_t pos, int after)
+/* The first record above (key, pos) in key k's order; a NULL key means from the start. -1 when
+ * there is none. */
+static int seek(File *f, int k, const uint8_t *key, uint32_t pos)
 {
 	int r, best = -1;
 	for (r = 0; r < f->nrec; r++) {
-		if (key) {
-			int c = cmpat(f, k, r, key, pos);
-			if (after ? c <= 0 : c >= 0)
-				continue;
-		}
-		if (best < 0 || (after ? cmprec(f, k, r, best) < 0 : cmprec(f, k, r, best) > 0))
+		if (key && cmpat(f, k, r, key, pos) <= 0)
+			continue;
+		if (best < 0 || cmprec(f, k, r, best) < 0)
 			best = r;
 	}
 	return best;
 }
 
-static int step(File *f, int k, int r, int after)
+static int step(File *f, int k, int r)
 {
 	uint8_t kb[256];
 	keyof(f, k, rec(f, r), kb);
-	return seek(f, k, kb, f->pos[r], after);
+	return seek(f, k, kb, f->pos[r]);
 }
 
 static int findpos(File *f, uint32_t pos)
@@ -304,28 +300,24 @@ static int get(Pb *pb, File *f, int op, uint8_t *data, unsigned short *len, uint
 {
 	uint8_t kb[256];
 	int r = -1;
-	if (op == 6 || op == 7) {	/* next / previous on the key of the last get */
+	if (op == 6) {	/* next on the key of the last get */
 		int c = findpos(f, pb->pos);
 		if (c < 0)
 			return 8;
 		k = pb->key;
-		r = step(f, k, c, op == 6);
+		r = step(f, k, c);
 	} else {
 		if (k < 0 || !haskey(f, k))
 			return 6;
 		switch (op) {
-		case 5: case 9: r = seek(f, k, key, 0, 1); break;
-		case 8: r = seek(f, k, key, UINT32_MAX, 1); break;
-		case 10: r = seek(f, k, key, 0, 0); break;
-		case 11: r = seek(f, k, key, UINT32_MAX, 0); break;
-		case 12: r = seek(f, k, NULL, 0, 1); break;
-		case 13: r = seek(f, k, NULL, 0, 0); break;
+		case 5: case 9: r = seek(f, k, key, 0); break;
+		case 12: r = seek(f, k, NULL, 0); break;
 		}
 		if (op == 5 && r >= 0 && memcmp(kb, key, keyof(f, k, rec(f, r), kb)))
 			r = -1;
 	}
 	if (r < 0) {
-		if (op != 6 && op != 7)
+		if (op != 6)
 			pb->pos = 0;
 		return op == 5 ? 4 : 9;
 	}
@@ -390,8 +382,8 @@ static int extended(Pb *pb, File *f, uint8_t *buf, unsigned short *len)
 	for (size = 0, i = 0; i < nfld; i++)
 		size += u16(x + 4 + 4 * i);
 	if (req[2] == 'E')
-		r = step(f, pb->key, r, 1);
-	for (; r >= 0; r = step(f, pb->key, r, 1)) {
+		r = step(f, pb->key, r);
+	for (; r >= 0; r = step(f, pb->key, r)) {
 		if (match(rec(f, r), t, nterm)) {
 			if (out + 6 + size > *len) {
 				st = count ? 0 : 97;
@@ -447,8 +439,6 @@ int BTRCALL(unsigned short op, void *posblk, void *data, unsigned short *len, vo
 		endtrans(op == 21);
 		intrans = 0;
 		return 0;
-	case 25:
-		return 0;
 	case 0:
 		return bopen(pb, key);
 	case 14:
@@ -495,7 +485,7 @@ int BTRCALL(unsigned short op, void *posblk, void *data, unsigned short *len, vo
 	case 36:
 		return data && len ? extended(pb, f, data, len) : 22;
 	}
-	if (op >= 5 && op <= 13)
+	if (op == 5 || op == 6 || op == 9 || op == 12)
 		return data && len ? get(pb, f, op, data, len, key, keynum) : 22;
 	return 1;
 }
