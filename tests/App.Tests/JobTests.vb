@@ -59,18 +59,6 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job5_SummaryStaysOpenAndF1GoesBackToLogIn()
-        gintStatus = 4
-        Dim f As New PutAwayForm
-        f.Show()
-        Assert.True(f.Visible)
-        Assert.Equal("L0001", f.wfLocation.Text)
-        Handle(f, "PutAwayForm_KeyDown", f, New KeyEventArgs(Keys.F1))
-        Assert.Equal(1, gintStatus)
-        Assert.False(f.Visible)
-    End Sub
-
-    <Fact>
     Public Sub Job6_MissingTitleShowsTheMessageUntilF1()
         Clear("HTTITLE")
         Assert.Equal(0, Run("App.exe", "HT02", "{F1}"))

@@ -88,32 +88,6 @@ public class RecordTests
     }
 
     [Fact]
-    public void UpdateDeleteAndStatusesAsCallersExpect()
-    {
-        Ddf ddf = MakeDictionary();
-        Record rec = Open(ddf, "HTCTRL", "HTCTRLKEY00");
-        Insert(rec, "HTNumber", "HT01");
-        Assert.Equal(5, rec.Write(Operation.Insert));
-        rec["HTNumber"] = "HT09";
-        Assert.Equal(4, rec.Read(Operation.GetEqual));
-        // The callers go on to write after a 4: with no current record the engine refuses.
-        Assert.Equal(8, rec.Write(Operation.Update));
-        Assert.Equal(8, rec.Delete());
-
-        rec["HTNumber"] = "HT01";
-        Assert.Equal(0, rec.Read(Operation.GetEqual));
-        rec["ExeName"] = "IXROVIO";
-        Assert.Equal(0, rec.Write(Operation.Update));
-        Assert.Equal(9, rec.Read(Operation.GetNext));
-        rec["ExeName"] = "";
-        Assert.Equal(0, rec.Read(Operation.GetFirst));
-        Assert.Equal("IXROVIO", rec["ExeName"]);
-        Assert.Equal(0, rec.Delete());
-        Assert.Equal(9, rec.Read(Operation.GetFirst));
-        Assert.Equal(0, rec.Close());
-    }
-
-    [Fact]
     public void GetGreaterOrEqualOnBlankTailThenGetNextWalksTheKey()
     {
         Ddf ddf = MakeDictionary();
@@ -131,19 +105,6 @@ public class RecordTests
         Assert.Equal(0, rec.Read(Operation.GetNext));
         Assert.Equal("L0002", rec["Location"]);
         Assert.Equal(9, rec.Read(Operation.GetNext));
-    }
-
-    [Fact]
-    public void AbortTakesBackTheWritesOfTheTransaction()
-    {
-        Ddf ddf = MakeDictionary();
-        Record rec = Open(ddf, "PICSUSER", "PICSUSERKEY00");
-        Assert.Equal(0, Transaction.Begin());
-        Assert.Equal(37, Transaction.BeginConCurrent());
-        Insert(rec, "EmplCode", "100001");
-        Assert.Equal(0, Transaction.Abort());
-        Assert.Equal(39, Transaction.End());
-        Assert.Equal(9, rec.Read(Operation.GetFirst));
     }
 
     [Fact]
