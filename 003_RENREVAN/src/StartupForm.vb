@@ -129,7 +129,7 @@ Public Class StartupForm
         Select Case e.KeyCode.ToString
             ' Return continues with status 1 and F2 quits with status 5. F1 and all other keys are
             ' ignored.
-            Case "Return"
+            Case "Return", "Enter"
                 gintStatus = 1
                 Me.Close()
             Case "F1"

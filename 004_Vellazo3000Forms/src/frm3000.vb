@@ -424,7 +424,7 @@ Public Class frm3000
 
 		Select Case lstrKey
 
-			Case "Return"
+			Case "Return", "Enter"
 				gintStatus = 1
 				Me.Close()
 

@@ -61,7 +61,7 @@ Public Class frmMain
     Private Sub frmMain_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Select Case e.KeyCode.ToString()
             ' Enter takes the same path as a successful check; F1 and F2 do nothing.
-            Case "Return"
+            Case "Return", "Enter"
                 gintStatus = G_ENUM_STATUS.NAME
                 Me.Close()
             Case "F1"

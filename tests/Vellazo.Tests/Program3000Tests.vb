@@ -13,6 +13,13 @@ Public Class Program3000Tests
     End Sub
 
     <Fact>
+    Public Sub WithoutTitleEnterAfterTheMessageGoesOnToTheBadge()
+        Clear("HTTITLE")
+        Assert.Equal(0, Run("Vellazo3000Forms.exe", "HT04", "{F1}", "{Return}", Scan("J012345"), Scan("OCSHUTDOWN")))
+        Assert.Equal("012345", Value("SELECT EmplCode FROM HTCTRL WHERE HTNumber = @p0", "HT04"))
+    End Sub
+
+    <Fact>
     Public Sub BadgeIsLookedUpByItsSixCharacters()
         InProcess()
         Using f As New frm3005

@@ -400,7 +400,7 @@ Public Class MainForm
 		strKey = e.KeyCode.ToString
 
 		Select Case strKey
-			Case "Return"
+			Case "Return", "Enter"
 				gintStatus = 1
 				Me.Close()
 			Case "F1"
