@@ -244,6 +244,8 @@ Public Class clsCheck
                         clsPublicHT.PPHT_STR.strUserNo = strUser
                         blnGetData = True
                 End Select
+            Else
+                clsPublicHT.PPHT_STR.strCountry = "001"
             End If
             fSerchCountry = True
 

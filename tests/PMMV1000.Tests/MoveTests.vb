@@ -56,6 +56,13 @@ Public Class MoveTests
     End Sub
 
     <Fact>
+    Public Sub StartUpRegistersANewTerminalWithCountry001()
+        Assert.Equal(0, Run("PMMV1000.exe", "HT02", Scan("J012345"), "{F2}"))
+        Assert.Equal("001", Value("SELECT Country FROM HTCTRL WHERE HTNumber = @p0", "HT02"))
+        Assert.Equal("012345", Value("SELECT EmplCode FROM HTCTRL WHERE HTNumber = @p0", "HT02"))
+    End Sub
+
+    <Fact>
     Public Sub StartUpWithoutTitleEndsBeforeSignIn()
         Clear("HTTITLE")
         Assert.Equal(0, Run("PMMV1000.exe", "HT01", Scan("J012345"), "{Return}"))
