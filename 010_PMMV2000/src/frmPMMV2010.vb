@@ -333,6 +333,7 @@ Public Class frmPMMV2010
             Call wsDivBarcode(pstrInput)
 
             'データ存在チェック
+            Me.mintStatus = M_STATUS.INIT
             If wfExistData(pstrInput, blnExist) = False Then
                 Return False
             End If

@@ -47,7 +47,7 @@ Public Class MoveEndTests
         gstructHtData.Employer = "012345"
         Screen(G_ENUM_STATUS.MOVE_FROM, "K" & M1)
         Assert.Equal(G_ENUM_STATUS.MOVE_END, gintStatus)
-        Screen(G_ENUM_STATUS.MOVE_END, "K" & M1, "X" & M2, "K" & M2)
+        Screen(G_ENUM_STATUS.MOVE_END, "X" & M2, "K" & M1, "K" & M2)
         Assert.Equal(G_ENUM_STATUS.MOVE_END, gintStatus)
         Assert.Equal(2, gstructHtData.TotalScan)
         Assert.Equal("50012345", Moved(M2))
