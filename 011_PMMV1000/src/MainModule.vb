@@ -75,7 +75,12 @@ Public Module MainModule
     Public gclsCheck As clsCheck
     Public gclsPubHT As clsPublicHT
     Public gclsPub As clsPublic
-    Public dbClient As BtrieveDbClient
+    ''' <summary>The one client of the shared modConst.</summary>
+    Public ReadOnly Property dbClient As BtrieveDbClient
+        Get
+            Return Ralrinor.Terminal.modConst.dbClient
+        End Get
+    End Property
     ''' <summary>The terminal (HTCTRL.HTNumber), from the command line.</summary>
     Public strHdNo As String
 
@@ -93,10 +98,9 @@ Public Module MainModule
         Loop
     End Sub
 
-    ''' <summary>Builds the database client from Setting.ini (address,port,database) and the helper objects.</summary>
+    ''' <summary>Builds the database client from Setting.ini (modConst.sOpenDbClient) and the helper objects.</summary>
     Public Sub sStart(ByVal pstrPrgID As String)
-        Dim strSet() As String = IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Setting.ini")).Split(","c)
-        dbClient = New BtrieveDbClient(strSet(0), CInt(strSet(1)), strSet(2))
+        Ralrinor.Terminal.modConst.sOpenDbClient()
         gclsCheck = New clsCheck
         gclsPubHT = New clsPublicHT
         gclsPub = New clsPublic
