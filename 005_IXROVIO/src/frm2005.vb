@@ -82,7 +82,10 @@ Public Class frm2005
     End Sub
 
     Private Sub frm2005_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
-        If scanHandler Then RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan : scanLib.Disable()
+        If scanHandler Then
+            RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+            scanLib.Disable()
+        End If
     End Sub
 
     Private Sub btScanLib_OnScan(ByVal result As String)

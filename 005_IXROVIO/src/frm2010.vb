@@ -84,7 +84,10 @@ Public Class frm2010
     End Sub
 
     Private Sub frm2010_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
-        If scanHandler Then RemoveHandler objBtScanLib.OnScan, AddressOf btScanLib_OnScan : objBtScanLib.Disable()
+        If scanHandler Then
+            RemoveHandler objBtScanLib.OnScan, AddressOf btScanLib_OnScan
+            objBtScanLib.Disable()
+        End If
     End Sub
 
     Private Sub btScanLib_OnScan(ByVal result As String)

@@ -65,7 +65,10 @@ Public Class frm2015
     End Sub
 
     Private Sub frm2015_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
-        If scanHandler Then RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan : scanLib.Disable()
+        If scanHandler Then
+            RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+            scanLib.Disable()
+        End If
     End Sub
 
 #Region "HandHeld"

@@ -149,19 +149,38 @@ Public Class clsGetSeq
     '========================================================
     Private Function wfSetMoveSeq(ByVal pExist As Boolean, ByVal GetSeq As Integer) As Boolean
         Dim strKey() As String, strKeyValue() As String, strWhere() As String, strWhereVal() As String
+        Dim strParam As String = "@p0"
+        Dim i As Integer
         Call wsSetKey(strKey, strKeyValue, GetSeq)
         Call wsSearchKey(strWhere, strWhereVal)
         If pExist Then
-            affected_rows = dbClient.Execute("UPDATE MOVESEQ SET " & wfPairs(strKey, " , ") & " WHERE " & wfPairs(strWhere, " and ", strKey.Length), strKeyValue.Concat(strWhereVal).ToArray())
+            ' The key values follow the set values, as @p6 and @p7.
+            ReDim Preserve strKeyValue(strKey.Length + strWhere.Length - 1)
+            For i = 0 To strWhere.Length - 1
+                strKeyValue(strKey.Length + i) = strWhereVal(i)
+            Next
+            affected_rows = dbClient.Execute("UPDATE MOVESEQ SET " & wfPairs(strKey, " , ") & " WHERE " & wfPairs(strWhere, " and ", strKey.Length), strKeyValue)
         Else
-            affected_rows = dbClient.Execute("INSERT INTO MOVESEQ (" & String.Join(",", strKey) & ") VALUES (" & String.Join(",", strKey.Select(Function(k, i) "@p" & i)) & ")", strKeyValue)
+            For i = 1 To strKey.Length - 1
+                strParam = strParam & ",@p" & i
+            Next
+            affected_rows = dbClient.Execute("INSERT INTO MOVESEQ (" & String.Join(",", strKey) & ") VALUES (" & strParam & ")", strKeyValue)
         End If
         Return affected_rows > 0
     End Function
 
     ' col=@pN terms joined by pstrSep, numbered from pintFirst; the values go with the statement.
     Private Function wfPairs(ByVal pstrKey() As String, ByVal pstrSep As String, Optional ByVal pintFirst As Integer = 0) As String
-        Return String.Join(pstrSep, pstrKey.Select(Function(k, i) k & "=@p" & (pintFirst + i)))
+        Dim strSQL As String = ""
+        Dim i As Integer
+        For i = 0 To pstrKey.Length - 1
+            If i = 0 Then
+                strSQL = pstrKey(i) & "=@p" & (pintFirst + i)
+            Else
+                strSQL = strSQL & pstrSep & pstrKey(i) & "=@p" & (pintFirst + i)
+            End If
+        Next
+        Return strSQL
     End Function
 
     '=========== [主要処理] ================================
