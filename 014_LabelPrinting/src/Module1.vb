@@ -104,9 +104,8 @@ Module Module1
         Try
 
             ' The loop never changes gintStatus itself, so each dialog must leave the next screen
-            ' number in it. 16 ends the loop, as do 20 (G_STATUS_END of the start screen) and 10 and 12,
-            ' whose screens this program does not have (see README). A value with no Case, such as 2 or
-            ' 15, repeats at once with nothing shown.
+            ' number in it. 16 ends the loop, as does 20 (G_STATUS_END of the start screen). A value
+            ' with no Case, such as 2 or 15, repeats at once with nothing shown.
             While True
 
                 Select Case gintStatus
@@ -161,6 +160,17 @@ Module Module1
                         f65.ShowDialog()
                         f65.Dispose()
 
+                    Case 10
+                        Dim f45 As New ExportWindow
+                        f45.ShowDialog()
+                        f45.Dispose()
+
+                    Case 12
+
+                        Dim f50e As New CheckForm
+                        f50e.ShowDialog()
+                        f50e.Dispose()
+
                     Case 11
 
                         Dim f75 As New PickConfirmForm
@@ -173,7 +183,7 @@ Module Module1
                         f80.ShowDialog()
                         f80.Dispose()
 
-                    Case 16, G_STATUS_END, 10, 12
+                    Case 16, G_STATUS_END
 
                         Exit While
 
@@ -192,6 +202,26 @@ Module Module1
 
 
     End Sub
+
+    ''' <summary>
+    ''' The next screen that 007's StockSearchForm and CartonLabelForm2 (ExportWindow and CheckForm here)
+    ''' set, as this loop numbers the same screen: 007's 4 (CartonPackForm 5025) is 6 (PackCartonScanForm
+    ''' 7025), 12 (PackPlanEntryForm 5E75) is 11 (PickConfirmForm 7E75), 16 (LabelPrintForm 5E80) is 8
+    ''' (LabelPrintForm2 7E80) and 20 (end) is 16.
+    ''' </summary>
+    Public Function fStatus5000(ByVal pintStatus As Integer) As Integer
+        Select Case pintStatus
+            Case 4
+                Return 6
+            Case 12
+                Return 11
+            Case 16
+                Return 8
+            Case 20
+                Return 16
+        End Select
+        Return pintStatus
+    End Function
 
     '------------------------------------------------------------------------------
     'モジュール名: sGetIni

@@ -762,13 +762,13 @@ Public Class PackingScreenForm
             wstrKeyF = wstrKeyF & " and " & wstrKey(1) & " = " & "'" & fSqlText(wstrKeydata(1)) & "'"
             wstrKeyF = wstrKeyF & " and " & wstrKey(2) & " = " & "'" & fSqlText(wstrKeydata(2)) & "'"
             ' Rows of one part share the blank PlanSerial until reserved; TempSerial keeps this row's own.
-            wstrKeyF = wstrKeyF & " and TempSerial = '" & fSqlText(RTrim(tmpDictionary("TempSerial"))) & "'"
+            wstrKeyF = wstrKeyF & " and TempSerial = @p0"
             ' PlanSerial is both a WHERE key (its old value) and a column set to the new serial,
             ' alongside the picked flag, location and carton type.
             affected_rows = dbClient.Execute("UPDATE PACKCP SET PickFlag='1' , StockLctn='" & fSqlText(pstrLocation) & _
                                             "' , PlanSerial='" & fSqlText(pstrSerial) & _
                                             "' , ItemMCode='" & fSqlText(pstrCartonType) & _
-                                            "' WHERE " & wstrKeyF)
+                                            "' WHERE " & wstrKeyF, RTrim(tmpDictionary("TempSerial")))
 
             ' The PACKCP row is already written at this point, so a PackQtyP that CInt cannot read
             ' (blank or not numeric) makes the method return -1 with the line still marked picked.

@@ -526,7 +526,7 @@ Module modPublic025
                 If dt_PACKCP.TryGetValue("ItemInCodeDisp", strWk) = True Then strItemInCodeDisp = RTrim(strWk)
 
                 Dim strSerialNo As String = ""
-                If tmpStrSTOCK IsNot Nothing AndAlso tmpStrSTOCK.Count > 0 Then
+                If tmpStrSTOCK.Count > 0 Then
                     dt_PACKCP = tmpStrSTOCK(0)
                     strWk = Nothing
                     strSerialNo = ""
@@ -2022,7 +2022,9 @@ Module modPublic025
                 End If
             Else
                 'データがない場合
-                fSrchPackCP4Ohmono = -1
+                ' The carton has no PACKCP row left (its last part was zero-picked into PACKCJ):
+                ' nothing is left to pick, as when every row is picked.
+                fSrchPackCP4Ohmono = -2
             End If
 
         Catch ex As Exception

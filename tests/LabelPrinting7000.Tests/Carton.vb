@@ -31,8 +31,20 @@ Module Carton
         Exec("INSERT INTO PACKCP (PicsType, Cstmid, CstmCode, PickFlag, ItemID, ItemGr, ItemCode, ItemInID, ItemInCode, " &
              "ItemInCodeDisp, PackQtyP, BunkatuJ, CenterCode, Bhk, TempSerial, Line) VALUES ('P1', '1', 'CST00001', '0', 'C', " &
              "@p0, @p1, 'P', @p2, @p3, @p4, @p4, 'C0001', 'B01', @p5, 'L1')", Gr, Code, part, Left(part, 10) & " " & Mid(part, 11), qty, temp)
+        Lot(part, qty, serial, lctn)
+    End Sub
+
+    ''' <summary>A free stock row (status 3) of the part.</summary>
+    Public Sub Lot(ByVal part As String, ByVal qty As String, ByVal serial As String, ByVal lctn As String)
         Exec("INSERT INTO STOCK (PicsType, Cstmid, CstmCode, CenterCode, Bhk, Location, SerialNo, Itemid, ItemCode, Qty, ZaikoStatus) " &
              "VALUES ('P1', '1', 'CST00001', 'C0001', 'B01', @p0, @p1, 'P', @p2, @p3, '3')", lctn, serial, part, qty)
+    End Sub
+
+    ''' <summary>The group's PACKAP row of part 912345678901A as the carton's start reserves it (S00001 at A0101): the stock search reads it.</summary>
+    Public Sub PlanAP()
+        Exec("INSERT INTO PACKAP (PaletteID, ItemGr, ItemID, ItemCode, ItemInID, ItemInCode, TempSerial, PlanSerial, PicsType, Cstmid, " &
+             "CstmCode, CenterCode, Bhk, StockLctn, BunkatuJ) SELECT 'A', ItemGr, ItemID, ItemCode, ItemInID, ItemInCode, TempSerial, " &
+             "'S00001', PicsType, Cstmid, CstmCode, CenterCode, Bhk, 'A0101', BunkatuJ FROM PACKCP WHERE ItemInCode = '912345678901A'")
     End Sub
 
     Public Function Row(ByVal column As String, ByVal part As String) As String

@@ -93,30 +93,6 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J8_SecondLabelScreenPrintsToo()
-        InProcess()
-        StartCarton()
-        gstrctCALNOREX.strIPAddress = "192168001010"
-        Exec("UPDATE PACKCP SET PickFlag = '0'")              ' parts left unpacked: the not-packed label
-        Using f = Screen7000("LabelPrintForm2")
-            Invoke(f, "sMain")
-        End Using
-        Assert.Equal(4, gintStatus)
-        Assert.StartsWith("C1MSC0001PNTTRM001010100001", File.ReadAllText(Path.Combine(Dir, "FTP", "192168001010HT14.DAT")))
-    End Sub
-
-    <Fact>
-    Public Sub J9_PickConfirmPutsThePartBack()
-        InProcess()
-        StartCarton()
-        Using f As New PickConfirmForm
-            Press(f, Keys.Return)
-        End Using
-        Assert.Equal({"0", "?????"}, {Row("PickFlag", "912345678901A"), Row("StockLctn", "912345678901A")})
-        Assert.Equal(6, gintStatus)
-    End Sub
-
-    <Fact>
     Public Sub J9_CancelDropsTheCarton()
         Assert.Equal(0, Run(Exe, "HT14", Scan("J012345"), Scan("OP192168001010"), Scan("I" & Code), "{Return}",
                             Scan("OCALLCAN"), "{Return}", Scan("OCSHUTDOWN")))
@@ -133,6 +109,50 @@ Public Class JobTests
         Assert.Equal(6, gintStatus)
         Assert.Equal({"7", "00000", "?????"}, {Value("SELECT PickFlag FROM PACKCJ"), Value("SELECT PackQtyJ FROM PACKCJ"), Value("SELECT StockLctn FROM PACKCJ")})
         Assert.Equal({Nothing, "3"}, {Row("PickFlag", "912345678901A"), Stock("S00001")})
+    End Sub
+
+    ''' <summary>Zero pick of the last part of carton 00001 (its group goes on to carton 00002): the carton's label follows.</summary>
+    <Fact>
+    Public Sub J9_ZeroPickOfTheCartonsLastPartGoesOnToItsLabel()
+        Exec("UPDATE PACKCP SET ItemGr = @p0", Left(Gr, 25) & "00002")
+        Exec("UPDATE PACKCP SET ItemCode = @p0 WHERE ItemInCode = '987654321002B'", Left(Code, 20) & "00002")
+        Assert.Equal(0, Run(Exe, "HT14", Scan("J012345"), Scan("OP192168001010"), Scan("I" & Code), "{Return}", Scan("OCZEROOK"), "{Return}", Scan("OCSHUTDOWN")))
+        Assert.Equal("7", Value("SELECT PickFlag FROM PACKCJ WHERE ItemInCode = '912345678901A'"))
+        Assert.Equal({"C0MSC0001PNTTRM001010100001     PACKCP"},
+                     File.ReadAllLines(Path.Combine(Dir, "FTP", "192168001010HT14.DAT")).Select(Function(l) RTrim(l)))
+    End Sub
+
+    ''' <summary>Next location (ExportWindow): another lot of the part is reserved, and the part packs with that lot's serial.</summary>
+    <Fact>
+    Public Sub J10_NextLocationPacksAnotherLot()
+        Exec("DELETE FROM PACKCP WHERE ItemInCode = '987654321002B'")
+        Lot("912345678901A", "00010", "S00003", "A0103")
+        PlanAP()
+        Assert.Equal(0, Run(Exe, "HT14", Scan("J012345"), Scan("OP192168001010"), Scan("I" & Code), "{Return}", Scan("OCNEXTLCTN"), "{Return}",
+                            Scan("P912345678901A00010S00003"), Scan("A123459123456789"), "{Return}", Scan("OCSHUTDOWN")))
+        Assert.Equal({"3", "A0103", "S00003"}, {Row("PickFlag", "912345678901A"), Row("StockLctn", "912345678901A"), Row("SerialNo", "912345678901A")})
+        Assert.Equal({"E", "5"}, {Stock("S00001"), Stock("S00003")})
+    End Sub
+
+    ''' <summary>Next location without another lot: PickConfirmForm's Enter sets the part aside (?????), the next part follows, then the part comes back.</summary>
+    <Fact>
+    Public Sub J10_NextLocationWithoutStockSetsThePartAside()
+        PlanAP()
+        Assert.Equal(0, Run(Exe, "HT14", Scan("J012345"), Scan("OP192168001010"), Scan("I" & Code), "{Return}", Scan("OCNEXTLCTN"), "{Return}", "{Return}",
+                            Scan(Part2), Scan("A123459876543210"), "{Return}", Scan("OCZEROOK"), "{Return}", Scan("OCSHUTDOWN")))
+        Assert.Equal({"3", "S00002"}, {Row("PickFlag", "987654321002B"), Row("SerialNo", "987654321002B")})
+        Assert.Equal("?????", Value("SELECT PairLctn FROM PACKCJ WHERE ItemInCode = '912345678901A'"))
+    End Sub
+
+    ''' <summary>Not-pack (CheckForm): the group's rows are reset and their stock freed, then LabelPrintForm2 writes the not-packed label.</summary>
+    <Fact>
+    Public Sub J11_NotPackResetsTheCartonAndPrintsItsLabel()
+        Assert.Equal(0, Run(Exe, "HT14", Scan("J012345"), Scan("OP192168001010"), Scan("I" & Code), "{Return}", Scan("OCNOTPACK"), "{Return}", Scan("OCSHUTDOWN")))
+        Assert.Equal({"0", "?????", "0", "?????"}, {Row("PickFlag", "912345678901A"), Row("StockLctn", "912345678901A"),
+                     Row("PickFlag", "987654321002B"), Row("StockLctn", "987654321002B")})
+        Assert.Equal({"3", "3"}, {Stock("S00001"), Stock("S00002")})
+        Assert.Equal({"C1MSC0001PNTTRM001010100001     PACKCP"},
+                     File.ReadAllLines(Path.Combine(Dir, "FTP", "192168001010HT14.DAT")).Select(Function(l) RTrim(l)))
     End Sub
 
 End Class

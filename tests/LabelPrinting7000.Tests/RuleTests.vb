@@ -61,7 +61,7 @@ Public Class RuleTests
         End Using
     End Sub
 
-    ''' <summary>A location label of the shown shelf, OCNEXTLCTN and OCNOTPACK lead to statuses 10 and 12 (no screen).</summary>
+    ''' <summary>A location label of the shown shelf and OCNEXTLCTN lead to the stock search (10), OCNOTPACK to the not-pack check (12).</summary>
     <Fact>
     Public Sub LocationAndOperatorCodesChooseTheNextScreen()
         StartCarton()
@@ -89,6 +89,7 @@ Public Class RuleTests
     Public Sub MissingTitleEndsTheProgram()
         Clear("HTTITLE")
         Assert.Equal(0, Run("LabelPrinting7000.exe", "HT14", "{F1}"))
+        Assert.Equal("", Value("SELECT ExeName FROM HTCTRL WHERE HTNumber = @p0", "HT14"))
     End Sub
 
 End Class

@@ -1,0 +1,12 @@
+''' <summary>
+''' Screen 7E50, the not-pack check: 007's CartonLabelForm2 (5E50). When it closes, the next screen
+''' it set is turned into this program's number for the same screen (fStatus5000).
+''' </summary>
+Public Class CheckForm
+    Inherits CartonLabelForm2
+
+    Private Sub CheckForm_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        gintStatus = fStatus5000(gintStatus)
+    End Sub
+
+End Class
