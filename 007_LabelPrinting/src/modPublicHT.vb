@@ -13,6 +13,7 @@ Module modPublicHT
         Pattern3 = 3
         Pattern4 = 4
         Pattern5 = 5
+        A = Pattern1    ' 014's name for it (003's BEEP_TYPE.A): 014 shares this namespace, which is read before any import
     End Enum
 
     Public Enum BEEP_SELECTION

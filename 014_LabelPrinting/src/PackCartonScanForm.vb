@@ -132,7 +132,7 @@ Public Class PackCartonScanForm
         strCode = result
         '   ◆コードの妥当性チェック
         If Not fCheckCode(strCode) Then
-            Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+            Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
             Exit Sub
         End If
 
@@ -149,22 +149,22 @@ Public Class PackCartonScanForm
                 ' enabled.
                 Case M7025_STATUS.MENUBACK
                 Case M7025_STATUS.NOTCD
-                    Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+                    Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                     Call sOutputLog(gstrctPicsIni.strOutput_CALNOREX, "CALNOREX7E25", "P*************************", strCode)
                 Case M7025_STATUS.NONG
-                    Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+                    Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                 Case M7025_STATUS.QTYNG
-                    Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+                    Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                 Case M7025_STATUS.SRLNG
-                    Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+                    Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                 Case M7025_STATUS.SSTNG
-                    Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+                    Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                 Case M7025_STATUS.LOCNG
-                    Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+                    Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                 Case M7025_STATUS.DSCAN
-                    Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+                    Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                 Case M7025_STATUS.NOTT
-                    Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+                    Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                     Call sOutputLog(gstrctPicsIni.strOutput_CALNOREX, "CALNOREX7E40", "P*************************", strCode)
                 Case M7025_STATUS.DONE
                     '7025E20に遷移する

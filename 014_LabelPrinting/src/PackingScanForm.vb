@@ -124,7 +124,7 @@ Public Class PackingScanForm
 
                 Case M7027_STATUS.NOTCD '品番不一致
                     '----
-                    sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+                    sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                     sOutputLog(gstrctPicsIni.strOutput_CALNOREX, "CALNOREX7E96", "A***********************", strInput)
 
                     ' Detach and disable the scanner before closing so no further scan reaches
@@ -148,7 +148,7 @@ Public Class PackingScanForm
 
                 ' Over-scan only beeps. The form stays open and scanning continues.
                 Case M7027_STATUS.GHOVRSCAN '振り分け数オーバー
-                    sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+                    sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
             End Select
         End If
 

@@ -63,7 +63,7 @@ Public Class PackingScreenForm
     Private Sub btScanLib_OnScan(ByVal result As String)
         ' A code rejected by fCheckCode only beeps; fProcInput is not called.
         If fCheckCode(result) = False Then
-            Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+            Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
             Return
         End If
         Dim pstrInput As String = result
@@ -97,11 +97,11 @@ Public Class PackingScreenForm
                 gintStatus = 16
                 Me.Close()
             Case M7014_STATUS.NOTI
-                Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+                Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                 ' Scans in the wrong format are logged with the raw input.
                 Call sOutputLog(gstrctPicsIni.strOutput_CALNOREX, "CALNOREX5E15", "J******", pstrInput)
             Case M7014_STATUS.NOTEXIST
-                Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+                Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
             Case M7014_STATUS.DONE
                 RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
                 btScanLib.Disable()

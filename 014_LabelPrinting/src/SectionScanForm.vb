@@ -71,7 +71,7 @@ Public Class SectionScanForm
         '読取データのチェックデジット確認
         If fCheckCode(result2) = False Then
             'チェックデジットＮＧの場合はエラー音を鳴らして終了
-            Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+            Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
             Exit Sub
         End If
 
@@ -103,13 +103,13 @@ Public Class SectionScanForm
                     Me.Close()
 
                 Case M3010_STATUS.NOTG          'Gから始まる以外の入力
-                    Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+                    Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                     Call sOutputLog(gstrctPicsIni.strOutput_CALNOREX, "CALNOREX3E15", "G*********", result2) 'エラーログ出力
 
                 ' Covers both no matching row and a row whose values differ from the scan after
                 ' trimming.
                 Case M3010_STATUS.NOTEXIST     '倉庫棚組み合わせマスター検索結果なし
-                    Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+                    Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
 
                 Case M3010_STATUS.DONE
                     '終了

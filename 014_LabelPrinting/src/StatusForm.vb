@@ -100,7 +100,7 @@ Public Class StatusForm
         Dim intRetCode As Integer
         '' 入力チェック
         If fCheckCode(strResult) = False Then
-            Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+            Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
             Exit Sub
         End If
         '' 読込データ変換
@@ -167,7 +167,7 @@ Public Class StatusForm
                 ' The form stays open with its handler attached, so the operator can scan again
                 ' after the warning.
                 Case M7013_STATUS.NOTCD    'IPアドレス以外
-                    Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+                    Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                     Call sOutputLog(gstrctPicsIni.strOutput_CALNOREX, "CALNOREX7E13", "OP************", strResult)
                     Call fFnc_WrpMsg("E", G_CONST_MID_E7E85, "ND", 1)
             End Select

@@ -63,7 +63,7 @@ Public Class UserLoginForm
         '読取データのチェックデジット確認
         If fCheckCode(result2) = False Then
             'チェックデジットＮＧの場合はエラー音を鳴らして終了
-            Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+            Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
             Exit Sub
         End If
 
@@ -88,17 +88,17 @@ Public Class UserLoginForm
                     Me.Close()
 
                 Case M7005_STATUS.NOT7          '7桁以外の入力
-                    Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+                    Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                     Call sOutputLog(gstrctPicsIni.strOutput_CALNOREX, "CALNOREX7E05", "J******", result2) 'エラーログ出力
 
                 Case M7005_STATUS.NOTJ          'Jから始まらない入力
-                    Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+                    Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                     Call sOutputLog(gstrctPicsIni.strOutput_RALRINOR, "CALNOREX7E05", "J******", result2) 'エラーログ出力
 
                 ' A badge not in PICSUSER beeps without a log entry, and the form stays open for
                 ' another scan.
                 Case M7005_STATUS.NOTEXIST      '担当者マスター検索結果なし
-                    Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
+                    Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
 
                 Case M7005_STATUS.DONE
                     '終了
