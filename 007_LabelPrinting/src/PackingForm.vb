@@ -535,9 +535,9 @@ Public Class PackingForm
                             Dim pstrQty As String = Nothing
                             Dim pstrItemcode As String = Nothing
 
-                            ' Only the first STOCK row is used. Its Location, not the displayed
-                            ' one, builds the key for the already-packed count. The label quantity
-                            ' is added under that key in memory before PACKCP is updated.
+                            ' Only the first STOCK row is used. The carton and the part, over all
+                            ' its lots, key the already-packed count. The label quantity is added
+                            ' under that key in memory before PACKCP is updated.
                             If tmpStrSTOCK.Count > 0 Then
                                 ptmpStrKey = tmpStrSTOCK(0)
                                 If ptmpStrKey.TryGetValue("Location", pstrWorkko) Then
@@ -552,22 +552,22 @@ Public Class PackingForm
                                     pstrItemcode = RTrim(pstrWorkko)
                                 End If
 
-                                strKeyLoc = gstrctPPDisp.strCrtnNo & RTrim(pstrLoc) & RTrim(pstrItemcode)
+                                strKeyLoc = gstrctPPDisp.strCrtnNo & RTrim(pstrItemcode)
 
                                 intNumOn = gstrctPPDisp.fGetQty(strKeyLoc, 2)
                                 intStock = gstrctPPDisp.fGetQty(RTrim(gstrctPPDisp.strCrtnNo & gstrctPPDispPart.strLocation & RTrim(gstrctPPDispPart.strItemInCode)), 3)
-                                ' Remaining quantity for this location after the scan. intNumOn is
-                                ' what is already packed under the scanned stock row's key, and
-                                ' intStock is the right-hand figure on screen. Example: intStock
-                                ' 10, intNumOn 6 and label quantity 4 give 0, so the location is
-                                ' finished; label quantity 3 gives 1 and the scan ends with DONE.
+                                ' Remaining quantity of the part after the scan. intNumOn is what
+                                ' its earlier lots packed, and intStock is the right-hand figure on
+                                ' screen. Example: intStock 8, intNumOn 3 and label quantity 5 give
+                                ' 0, so the part is finished; label quantity 3 gives 2 and the scan
+                                ' ends with DONE.
                                 intQty = intStock - (intNumOn + CInt(RTrim(pstrQty)))
-                                gstrctPPDisp.fSetQty2(strKeyLoc, RTrim(pstrQty), 1)
+                                gstrctPPDisp.fSetQty2(strKeyLoc, CStr(intNumOn + CInt(RTrim(pstrQty))), 1)
                             End If
 
                             Try
 
-                                ' PACKCP receives the new cumulative count for the location, not
+                                ' PACKCP receives the new cumulative count for the part, not
                                 ' the label quantity. Later lines use strKeepLctn as the location
                                 ' for the second label or for release.
                                 If fUpdPackCP("UPD_KEY01", "UPD_KEY02", pstrctDelv.strSerial, intNumOn + CInt(RTrim(pstrQty)), strKeepLctn) = -1 Then

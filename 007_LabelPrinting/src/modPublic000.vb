@@ -310,10 +310,10 @@ Module modPublic000
     End Function
 
     ''' <summary>
-    ''' Rebuilds the display state for the carton whose ItemGr equals gstrctCALNOREX.strSearchKey.
+    ''' Rebuilds the display state for the carton whose ItemGr equals gstrctCALNOREX.strItemGr.
     ''' PACKCP rows count as packages. PACKCJ rows count as packages and as scanned. The section
-    ''' name comes last, from SECTION. Returns -1 with the state partly filled if PACKCP or PACKCJ
-    ''' has no matching rows, or if the line, carton type or section lookup fails.
+    ''' name comes last, from SECTION. Returns -1 with the state partly filled if PACKCP has no
+    ''' matching rows, or if the line, carton type or section lookup fails.
     ''' </summary>
     Public Function fMakeRecovery() As Integer
 
@@ -354,7 +354,7 @@ Module modPublic000
 
             ' The other key parts must be blank, padded to fixed widths of 30, 5, 5, 5, 30 and 6
             ' spaces.
-            strKeyValue(0) = gstrctCALNOREX.strSearchKey
+            strKeyValue(0) = gstrctCALNOREX.strItemGr
             strKeyValue(1) = Space(30)
             strKeyValue(2) = Space(5)
             strKeyValue(3) = Space(5)
@@ -418,7 +418,7 @@ Module modPublic000
                         _itemincode = RTrim(columnValue)
                     End If
 
-                    If _rec.TryGetValue("sBunkatuJ", columnValue) Then
+                    If _rec.TryGetValue("BunkatuJ", columnValue) Then
                         _bunkatu = RTrim(columnValue)
                     End If
 
@@ -565,7 +565,7 @@ Module modPublic000
                         _itemincode = RTrim(columnValue)
                     End If
 
-                    If _rec2.TryGetValue("sBunkatuJ", columnValue) Then
+                    If _rec2.TryGetValue("BunkatuJ", columnValue) Then
                         _bunkatu = RTrim(columnValue)
                     End If
 
@@ -622,9 +622,6 @@ Module modPublic000
 
                 Loop
 
-            Else
-                ' An empty PACKCJ result returns -1 after the PACKCP state has already been set.
-                Exit Function
             End If
 
             ' The number of distinct strings collected across both loops.
@@ -683,32 +680,20 @@ Module modPublic000
 
     Public Function fMakeRecovery2() As Integer
         ' Program 5000 saves the carton's ItemCode as its search key. The carton's rows still to
-        ' pack (PACKCP) and packed (PACKCJ) give its group and its counts, as in fMakeRecovery.
+        ' pack (PACKCP) give its group, ItemGr, from which fMakeRecovery rebuilds the carton.
         Dim strKeys() As String = {"ItemCode", "ItemInCode", "PlanSerial"}
         Dim strVals() As String = {gstrctCALNOREX.strSearchKey, Space(30), Space(6)}
         Dim strGr As String = ""
         fMakeRecovery2 = -1
         Try
             fOpenPackCP("", "", strKeys, strVals)
-            fOpenPackCJ("", "", strKeys, strVals)
-            For Each rec As Dictionary(Of String, String) In tmpStrCP.Concat(tmpStrCJ)
-                Dim strKey As String = Mid(RTrim(rec("ItemCode")), 21, 5) & RTrim(rec("StockLctn")) & RTrim(rec("ItemInCode"))
-                Dim intSlot As Integer = If(tmpStrCJ.Contains(rec), 1, 0)
-                If strGr = "" Then gstrctCALNOREX.strCenterCode = RTrim(rec("CenterCode")) : gstrctCALNOREX.strBhk = RTrim(rec("Bhk"))
-                strGr = RTrim(rec("ItemGr"))
-                gstrctPPDisp.intNumOfPkg += 1 : gstrctPPDisp.intNumOfScanned += intSlot
-                For intMode As Integer = 0 To intSlot
-                    gstrctPPDisp.fSetQty(strKey, RTrim(rec("BunkatuJ")), intMode) : gstrctPPDisp.fSetPkg(strKey, 1, intMode)
-                Next
-            Next
-            If strGr = "" Then Exit Function
-            gstrctCALNOREX.strItemGr = strGr
-            gstrctPPDisp.strItemCode = gstrctCALNOREX.strSearchKey
-            gstrctPPDisp.strAlratra = Mid(strGr, 1, 13) : gstrctPPDisp.strMsc = Mid(strGr, 1, 7)
-            gstrctPPDisp.strPNT = Mid(strGr, 8, 3) : gstrctPPDisp.strTRM = Mid(strGr, 11, 3)
-            gstrctPPDisp.strCaseNo = Mid(strGr, 14, 7)
-            gstrctPPDisp.strCrtnFrom = Mid(strGr, 21, 5) : gstrctPPDisp.strCrtnTo = Mid(strGr, 26, 5)
-            fMakeRecovery2 = 0
+            If tmpStrCP.Count = 0 Then
+                Exit Function
+            End If
+            If tmpStrCP(0).TryGetValue("ItemGr", strGr) Then
+                gstrctCALNOREX.strItemGr = RTrim(strGr)
+            End If
+            fMakeRecovery2 = fMakeRecovery()
         Catch ex As Exception
             sErrLog(gAppName, "fMakeRecovery2", ex.ToString)
         End Try
@@ -771,7 +756,7 @@ Module modPublic000
         strKeySearch(5) = "ItemInCode"
         strKeySearch(6) = "TempSerial"
 
-        strKeyValue(0) = gstrctCALNOREX.strSearchKey
+        strKeyValue(0) = gstrctCALNOREX.strItemGr
         strKeyValue(1) = Space(30)
         strKeyValue(2) = Space(5)
         strKeyValue(3) = Space(5)
@@ -885,7 +870,9 @@ Module modPublic000
                         gstrctPPDisp.strItemCode = RTrim(_itemcode)
                         gstrctPPDisp.intNumOfPkg += 1
                         gstrctPPDisp.fSetQty2(Mid(RTrim(_itemcode), 21, 5) & RTrim(_location) & RTrim(_itemincode), RTrim(_PackQtyP), 2)
-                        gstrctPPDisp.fSetQty2(Mid(RTrim(_itemcode), 21, 5) & RTrim(_location) & RTrim(_itemincode), RTrim(_PackQtyJ), 1)
+                        ' The packed count is kept per carton and part (PackingForm): the highest
+                        ' running total that the part's scanned lots hold.
+                        gstrctPPDisp.fSetQty2(Mid(RTrim(_itemcode), 21, 5) & RTrim(_itemincode), CStr(Math.Max(gstrctPPDisp.fGetQty(Mid(RTrim(_itemcode), 21, 5) & RTrim(_itemincode), 2), CInt(Val(_PackQtyJ)))), 1)
 
                         bFirstFlag = True
                         fMakeRecovery4Deliv = 0

@@ -4,6 +4,7 @@ Imports System.Reflection
 ''' <summary>
 ''' A group of program 5000 in the test database: cartons 1 and 2 of ALRATRA ABCDEFGHIJKLM, case 1234567. Carton 1
 ''' holds PART000001AAZ (10 pieces, stock A0101 and A0102) and PART000002BBZ (5, A0201); carton 2 PART000003CCZ (3, A0301).
+''' Each part has its SPM row (carton type K01), which a resume reads, and the center its section.
 ''' </summary>
 Module Group
 
@@ -15,7 +16,8 @@ Module Group
     Public Const Part2 As String = "P0000PART02BBZ00005000200"
 
     Public Sub Reset()
-        Clear("HTCTRL", "HTTITLE", "PICSUSER", "PACKCP", "PACKCJ", "PACKAP", "STOCK", "LOCATION", "PARTM", "PACKPLAN")
+        Clear("HTCTRL", "HTTITLE", "PICSUSER", "PACKCP", "PACKCJ", "PACKAP", "STOCK", "LOCATION", "PARTM", "PACKPLAN", "SPM", "SECTION")
+        Exec("INSERT INTO SECTION (CenterCode, SectionID, Section, Bhk) VALUES ('CT001', '1', 'SEC00001', 'B01')")
         Exec("INSERT INTO PICSUSER (EmplCode, EmplName) VALUES ('012345', 'TARO')")
         Exec("INSERT INTO HTTITLE (Country, PrgID, Title) VALUES ('001', '5000', 'LABEL')")
         Exec("INSERT INTO HTCTRL (HTNumber, Country, PackType, Cstmid, CstmCode) VALUES ('HT01', '001', 'P1', 'C', 'CST00001')")
@@ -35,6 +37,8 @@ Module Group
              "TempSerial, PartID) VALUES ('P1', 'C', 'CST00001', '0', '20261201', '2026120', '1', 'L1', '000001', 'C', @p0, @p1, " &
              "'P', @p2, @p3, @p4, @p4, 'CT001', 'B01', '?????', '?????', @p5, '1')", Gr, code, part, Left(part, 10), qty, temp)
         Exec("INSERT IGNORE INTO PARTM (PicsType, Cstmid, CstmCode, Bhk, Itemid, ItemCode, LabelKB) VALUES ('P1', 'C', 'CST00001', 'B01', 'P', @p0, 'P')", part)
+        Exec("INSERT IGNORE INTO SPM (PicsType, CstmId, CstmCode, Msc, Pnt, Trm, Gr, PartNo, PartCL, PartZnc, PartID, CartonType) " &
+             "VALUES ('P1', 'C', 'CST00001', 'ABCDEFG', 'HIJ', 'KLM', '45', @p0, @p1, @p2, '1', 'K01')", Left(part, 10), Mid(part, 11, 2), Mid(part, 13, 1))
     End Sub
 
     ''' <summary>Part 1 of carton 1 becomes a delivery part: moved stock (D row, A0101) and its part row (A0102).</summary>

@@ -1,4 +1,7 @@
-''' <summary>Issue 6, job 3: a part whose PARTM code is D also gets its moved stock (STOCK Itemid D) at the carton scan.</summary>
+''' <summary>
+''' Carton scan: a part whose PARTM code is D also gets its moved stock (STOCK Itemid D). Delivery packing and its resume
+''' on that stock, one D label a stock row.
+''' </summary>
 Public Class MovedStockTests
 
     ''' <summary>Part 1 of carton 1 is moved (PARTM D).</summary>
@@ -40,6 +43,36 @@ Public Class MovedStockTests
         Assert.Equal({"0", "?????"}, {Value("SELECT PickFlag FROM PACKCP WHERE ItemInCode = 'PART000001AAZ'"),
                                      Value("SELECT StockLctn FROM PACKCP WHERE ItemInCode = 'PART000001AAZ'")})
         Assert.Equal({"3", "5"}, {Status("000124"), Status("000200")})
+    End Sub
+
+    ''' <summary>From the start: each D label adds to the part's packed count; the last completes the part and the carton goes on.</summary>
+    <Fact>
+    Public Sub MovedStockOnTwoRowsIsPackedLabelByLabel()
+        MovedStock(True)
+        Assert.Equal(0, Run("LabelPrinting.exe", "HT01", Scan("J012345"), Scan("I" & Crtn1), "{Return}", Scan("D0000PART01AAZ00004000123"),
+                            Scan("D0000PART01AAZ00006000125"), Scan("OP192168001011"), Scan(Part2), Scan("OP192168001010"), Scan("C" & Crtn1), Scan("OCSHUTDOWN")))
+        Assert.Equal("7", Value("SELECT GROUP_CONCAT(PickFlag) FROM PACKCJ WHERE ItemInCode = 'PART000001AAZ'"))
+        Assert.Equal({"0", "0,0"}, {Value("SELECT COUNT(*) FROM STOCK WHERE SerialNo IN ('000123', '000125')"),
+                                   Value("SELECT GROUP_CONCAT(AkiKB) FROM LOCATION WHERE Location IN ('A0101', 'A0103')")})
+        Assert.Equal("0", Value("SELECT COUNT(*) FROM PACKCP WHERE ItemCode = @p0", Crtn1))
+    End Sub
+
+    ''' <summary>Stopped after the first D label: the restart resumes delivery packing, and the second label completes the part.</summary>
+    <Fact>
+    Public Sub StoppedTerminalResumesDeliveryPacking()
+        MovedStock(True)
+        ScanCarton1()
+        Using f As New PackageDisplayForm
+            Press(f, Keys.Return)
+        End Using
+        Using f As New PackingForm
+            Expect(f, "D0000PART01AAZ00004000123", PackingForm.M5027_STATUS.DONE)
+        End Using
+        Exec("UPDATE HTCTRL SET EmplCode = '012345'")
+        Assert.Equal(0, Run("LabelPrinting.exe", "HT01", Scan("D0000PART01AAZ00006000125"), Scan("OP192168001011"), Scan(Part2),
+                            Scan("OP192168001010"), Scan("C" & Crtn1), Scan("OCSHUTDOWN")))
+        Assert.Equal("7", Value("SELECT GROUP_CONCAT(PickFlag) FROM PACKCJ WHERE ItemInCode = 'PART000001AAZ'"))
+        Assert.Equal("0", Value("SELECT COUNT(*) FROM PACKCP WHERE ItemCode = @p0", Crtn1))
     End Sub
 
 End Class
