@@ -934,12 +934,12 @@ OK_EXIT:
                         ' Moving the row from status 3 to 5 is the reservation. Neither this
                         ' search nor fSearchStock3 will return it again. The key now holds the
                         ' found row's date, time and serial, so only that row is reserved.
-                        skey3 = sKey(0) & " = '" & fSqlText(sOpe(0)) & "'"
+                        skey3 = sKey(0) & " = @p0"
                         For iCount = 1 To 12
-                            skey3 = skey3 & " and " & sKey(iCount) & " = '" & fSqlText(sOpe(iCount)) & "'"
+                            skey3 = skey3 & " and " & sKey(iCount) & " = @p" & iCount
                         Next
                         strSQL = "UPDATE STOCK SET ZaikoStatus='5' WHERE " & skey3
-                        affected_rows = dbClient.Execute(strSQL)
+                        affected_rows = dbClient.Execute(strSQL, sOpe)
                         If affected_rows = 0 Then
                             Exit Function
                         End If
