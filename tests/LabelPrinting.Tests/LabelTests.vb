@@ -1,6 +1,6 @@
 Imports System.IO
 
-''' <summary>Issue 7: re-count and rescan, carton labels and their check, stock search, plan skip, not-pack, cancel, zero pick, part labels.</summary>
+''' <summary>Re-count and rescan, carton labels and their check, stock search, plan skip, not-pack, cancel, zero pick, part labels.</summary>
 Public Class LabelTests
 
     Private ReadOnly mstrFile As String = Path.GetTempFileName()

@@ -1,4 +1,4 @@
-''' <summary>Issue 7 from the start: the next carton's label screen, and zero pick of a part that got no stock.</summary>
+''' <summary>From the start: the next carton's label screen after the parts label, and zero pick of a part that got no stock.</summary>
 Public Class NextCartonTests
 
     Public Sub New()

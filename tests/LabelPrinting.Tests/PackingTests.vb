@@ -1,6 +1,6 @@
 Imports System.IO
 
-''' <summary>Issue 6: start and log-in, carton scan and stock reservation, first parts, carton packing, resume, delivery.</summary>
+''' <summary>Start and log-in, carton scan and stock reservation, first parts, carton packing, resume, delivery packing.</summary>
 Public Class PackingTests
 
     Private ReadOnly mstrDir As String = AppDomain.CurrentDomain.BaseDirectory
