@@ -310,12 +310,13 @@ Module modPublic000
     End Function
 
     ''' <summary>
-    ''' Rebuilds the display state for the carton whose ItemGr equals gstrctCALNOREX.strItemGr.
+    ''' Rebuilds the display state for the carton whose ItemGr equals gstrctCALNOREX.strSearchKey,
+    ''' as programs 2000 and 3000 save it (fUpdateHTCTRL), or the group handed in (fMakeRecovery2).
     ''' PACKCP rows count as packages. PACKCJ rows count as packages and as scanned. The section
     ''' name comes last, from SECTION. Returns -1 with the state partly filled if PACKCP has no
     ''' matching rows, or if the line, carton type or section lookup fails.
     ''' </summary>
-    Public Function fMakeRecovery() As Integer
+    Public Function fMakeRecovery(Optional ByVal pstrItemGr As String = Nothing) As Integer
 
         Dim strKeySearch(6) As String
         Dim strKeyValue(6) As String
@@ -354,7 +355,10 @@ Module modPublic000
 
             ' The other key parts must be blank, padded to fixed widths of 30, 5, 5, 5, 30 and 6
             ' spaces.
-            strKeyValue(0) = gstrctCALNOREX.strItemGr
+            strKeyValue(0) = gstrctCALNOREX.strSearchKey
+            If pstrItemGr IsNot Nothing Then
+                strKeyValue(0) = pstrItemGr
+            End If
             strKeyValue(1) = Space(30)
             strKeyValue(2) = Space(5)
             strKeyValue(3) = Space(5)
@@ -683,17 +687,13 @@ Module modPublic000
         ' pack (PACKCP) give its group, ItemGr, from which fMakeRecovery rebuilds the carton.
         Dim strKeys() As String = {"ItemCode", "ItemInCode", "PlanSerial"}
         Dim strVals() As String = {gstrctCALNOREX.strSearchKey, Space(30), Space(6)}
-        Dim strGr As String = ""
         fMakeRecovery2 = -1
         Try
             fOpenPackCP("", "", strKeys, strVals)
             If tmpStrCP.Count = 0 Then
                 Exit Function
             End If
-            If tmpStrCP(0).TryGetValue("ItemGr", strGr) Then
-                gstrctCALNOREX.strItemGr = RTrim(strGr)
-            End If
-            fMakeRecovery2 = fMakeRecovery()
+            fMakeRecovery2 = fMakeRecovery(RTrim(tmpStrCP(0)("ItemGr")))
         Catch ex As Exception
             sErrLog(gAppName, "fMakeRecovery2", ex.ToString)
         End Try
