@@ -38,11 +38,18 @@ Module Module1
         Dim f7 As frm2025
         Dim f72 As DeliveryScanForm
         Dim f14 As CartonLabelForm2
+        Dim f15 As frm2040
         Dim f16 As PackingForm
+        Dim f2 As frm2050
+        Dim f4 As frm2055
         Dim f8 As PackLabelScanForm
 
         Dim f9 As StockSearchForm
         Dim f10 As CartonLabelForm3
+        Dim f11 As frm2E55
+        Dim f12 As frm2E65
+        Dim f13 As frm2E75
+        Dim f17 As frm2E80
         Dim f18 As ScanInputForm
         Dim f19 As ReturnConfirmForm
         Dim f20 As UserInfoForm
@@ -98,7 +105,7 @@ Module Module1
         Try
 
             ' Each pass opens the screen for the current gintStatus modally and reads the status
-            ' again once that screen closes. Status 24 leaves the loop.
+            ' again once that screen closes. Only status 24 leaves the loop.
             Do
                 Select Case gintStatus
                     Case 0
@@ -129,14 +136,34 @@ Module Module1
                         f72 = New DeliveryScanForm()
                         f72.ShowDialog()
                         Call f72.Dispose()
+                    Case 13
+                        f2 = New frm2050()
+                        f2.ShowDialog()
+                        Call f2.Dispose()
+                    Case 9
+                        f4 = New frm2055()
+                        f4.ShowDialog()
+                        Call f4.Dispose()
                     Case 21
                         f8 = New PackLabelScanForm()
                         f8.ShowDialog()
                         Call f8.Dispose()
+                    Case 17
+                        f11 = New frm2E55()
+                        f11.ShowDialog()
+                        Call f11.Dispose()
+                    Case 18
+                        f12 = New frm2E65()
+                        f12.ShowDialog()
+                        Call f12.Dispose()
                     Case 10
                         f14 = New CartonLabelForm2()
                         f14.ShowDialog()
                         Call f14.Dispose()
+                    Case 11
+                        f15 = New frm2040()
+                        f15.ShowDialog()
+                        Call f15.Dispose()
                     Case 12
                         f16 = New PackingForm()
                         f16.ShowDialog()
@@ -149,6 +176,14 @@ Module Module1
                         f10 = New CartonLabelForm3()
                         f10.ShowDialog()
                         Call f10.Dispose()
+                    Case 15
+                        f13 = New frm2E75()
+                        f13.ShowDialog()
+                        Call f13.Dispose()
+                    Case 19
+                        f17 = New frm2E80()
+                        f17.ShowDialog()
+                        Call f17.Dispose()
                     Case 22
                         f18 = New ScanInputForm()
                         f18.ShowDialog()
@@ -161,9 +196,7 @@ Module Module1
                         f20 = New UserInfoForm()
                         f20.ShowDialog()
                         Call f20.Dispose()
-                    ' 9, 11, 13, 15, 17, 18 and 19 led to screens this program does not have (see README): they end
-                    ' it as 24 does.
-                    Case 24, 9, 11, 13, 15, 17, 18, 19
+                    Case 24
                         Exit Do
                 End Select
             Loop
@@ -219,6 +252,32 @@ Module Module1
 
         Return blnRtn
     End Function
+
+    '---------------------------------------------------------------------------
+    '   機能      : 007の画面(5xxx)が設定したステータスを、同じ画面(2xxx)の本プログラムのステータスにする
+    '---------------------------------------------------------------------------
+    Friend Sub sStatusOf5000()
+        ' frm2040, frm2050, frm2055, frm2E55, frm2E65, frm2E75 and frm2E80 are 007's screens; they
+        ' set 007's numbers, which are these. 007's 2 (the next carton) is this loop's 4 (frm2015).
+        Select Case gintStatus
+            Case 2
+                gintStatus = 4      '5010 → 2015
+            Case 4
+                gintStatus = 7      '5025 → 2025
+            Case 6
+                gintStatus = 10     '5035 → 2035
+            Case 7
+                gintStatus = 11     '5040 → 2040
+            Case 8
+                gintStatus = 12     '5045 → 2045
+            Case 9
+                gintStatus = 13     '5050 → 2050
+            Case 10
+                gintStatus = 9      '5055 → 2055
+            Case 20
+                gintStatus = 24     '終了
+        End Select
+    End Sub
 
     '---------------------------------------------------------------------------
     '   機能      : アプリケーションを終了する

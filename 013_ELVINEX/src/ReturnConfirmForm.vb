@@ -13,7 +13,7 @@ Public Class ReturnConfirmForm
 
 
     ''' <summary>
-    ''' A load failure sets gintStatus 24 and closes the form.
+    ''' A load failure sets gintStatus 18 and closes the form.
     ''' </summary>
     Private Sub frm2E95_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Screen.PrimaryScreen.Bounds.Width = 240 Then
@@ -31,7 +31,7 @@ Public Class ReturnConfirmForm
 
         Catch ex As Exception
 
-            gintStatus = 24
+            gintStatus = 18
 
             Call modPublic.sErrLog(modConst.gAppName, cFuncName, ex.ToString)
 

@@ -41,7 +41,8 @@ Public Class UserInfoForm
 
         Catch ex As Exception
 
-            gintStatus = 24
+            ' A load failure gives 18, which differs from the 24 set by F2.
+            gintStatus = 18
 
             Call modPublic.sErrLog(modConst.gAppName, cFuncName, ex.ToString)
 
