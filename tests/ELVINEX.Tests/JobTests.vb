@@ -28,7 +28,6 @@ Public Class JobTests
     <Fact>
     Public Sub Job4PackInstructionIsBuilt()
         Plan() : InProcess()
-        Exec("INSERT INTO HTCTRL (HTNumber) VALUES ('HT01')")
         Using f As New frm2015
             Assert.Equal(6, Press(f, Keys.Return))
         End Using
@@ -126,30 +125,96 @@ Public Class JobTests
 
     <Fact>
     Public Sub Job10ConfirmAndNoticeScreens()
-        Parts() : InProcess()
-        Using f As New frm2020
-            Press(f, Keys.Return)
-        End Using
-        Exec("INSERT INTO PACKAP (ItemGr, ItemCode, ItemInCode, PlanSerial) SELECT ItemGr, ItemCode, ItemInCode, PlanSerial FROM PACKCP")
+        InProcess()
         Using f As New StockSearchForm
             Assert.Equal(7, Press(f, Keys.F1))
-            Assert.Equal(15, Press(f, Keys.Return))
         End Using
         Using f As New CartonLabelForm3
             Assert.Equal(7, Press(f, Keys.F1))
-            Assert.Equal(19, Press(f, Keys.Return))
-        End Using
-        Assert.Equal("?????0,?????0", Value("SELECT GROUP_CONCAT(StockLctn, PickFlag) FROM PACKCP"))
-        Assert.Equal("33", Value("SELECT GROUP_CONCAT(ZaikoStatus SEPARATOR '') FROM STOCK"))
-        Using f As New ReturnConfirmForm
-            Assert.Equal(4, Press(f, Keys.Return))
         End Using
         Using f As New UserInfoForm
             Assert.Equal(24, Press(f, Keys.F2))
         End Using
-        Using f As New CartonLabelForm
-            Assert.Equal(-1, Press(f, Keys.Return))
-        End Using
+    End Sub
+
+    ''' <summary>The carton's last part opens frm2050 (a short printer code refused), its label file, frm2055 (a wrong tag refused), then the next pack (frm2015).</summary>
+    <Fact>
+    Public Sub Job11CartonLabelIsPrintedAndItsTagChecked()
+        Plan()
+        Dim dir As String = EmptyLabelDir()
+        Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("P9000000001AB100010S00001"),
+                            Scan("P9000000002AB100010S00002"), Scan("OP1921680010"), "{F1}", Scan("OP192168001010"), Scan("C" & Left(Carton, 24) & "2"), "{F1}",
+                            Scan("C" & Carton), Scan("OCSHUTDOWN")))
+        Assert.Equal({"B0" & Carton, "53" & Carton}, File.ReadAllLines(dir & "192168001010HT01.DAT").Select(Function(l) Left(l, 27)))
+        Assert.Equal("", Value("SELECT SearchKey FROM HTCTRL"))
+    End Sub
+
+    ''' <summary>OCALLCAN opens frm2E55; Enter deletes the group's rows and the next pack starts.</summary>
+    <Fact>
+    Public Sub Job12CancelAllDeletesTheGroup()
+        Plan()
+        Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("P9000000001AB100010S00001"),
+                            Scan("OCALLCAN"), "{Return}", Scan("OCSHUTDOWN")))
+        Assert.Equal("0,0", Value("SELECT CONCAT((SELECT COUNT(*) FROM PACKCP), ',', (SELECT COUNT(*) FROM PACKCJ))"))
+    End Sub
+
+    ''' <summary>OCZEROOK opens frm2E65; Enter writes an empty row and frees the stock, the next part follows, then frm2050 (F2 ends).</summary>
+    <Fact>
+    Public Sub Job13ZeroPickFreesTheStock()
+        Plan()
+        Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("OCZEROOK"), "{Return}",
+                            Scan("P9000000002AB100010S00002"), "{F2}"))
+        Assert.Equal("?????00000,A010200010", Value("SELECT GROUP_CONCAT(StockLctn, PackQtyJ ORDER BY StockLctn) FROM PACKCJ"))
+        Assert.Equal("3", Value("SELECT ZaikoStatus FROM STOCK WHERE SerialNo = 'S00001'"))
+    End Sub
+
+    ''' <summary>A carton of seven after a refused label: CartonLabelForm2 opens frm2040 until fewer than six are left, then PackingForm.</summary>
+    <Fact>
+    Public Sub Job14SixOrMorePackagesAreScannedAgainOnFrm2040()
+        Plan("9000000001,9000000002,9000000003,9000000004,9000000005,9000000006,9000000007")
+        Dim labels = Enumerable.Range(1, 7).Select(Function(i) Scan("P900000000" & i & "AB100010S0000" & i))
+        Assert.Equal(0, Run("ELVINEX.exe", "HT01", {Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("P9000000001AB100011S00001"), "{F1}"}.
+                            Concat(labels).Concat({"{Return}"}).Concat(labels).Concat({"{F2}"}).ToArray()))
+        Assert.Equal("7777777", Value("SELECT GROUP_CONCAT(PickFlag SEPARATOR '') FROM PACKCJ"))
+    End Sub
+
+    ''' <summary>OCNOTPACK, then CartonLabelForm3's Enter opens frm2E80, which writes the not-packed label.</summary>
+    <Fact>
+    Public Sub Job15NotPackedLabelIsPrinted()
+        Plan()
+        Dim dir As String = EmptyLabelDir()
+        Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("OCNOTPACK"), "{Return}",
+                            Scan("OP192168001012"), "{F2}"))
+        Assert.Equal({"B1" & Carton}, File.ReadAllLines(dir & "192168001012HT01.DAT").Select(Function(l) Left(l, 27)))
+        Assert.Equal("?????0,?????0", Value("SELECT GROUP_CONCAT(StockLctn, PickFlag) FROM PACKCP"))
+    End Sub
+
+    ''' <summary>OCNEXTLCTN with no other lot opens frm2E75; its Enter leaves the part at ????? and shows the next one.</summary>
+    <Fact>
+    Public Sub Job16NextLocationWithNoOtherLot()
+        Plan()
+        Exec("INSERT INTO PACKAP (ItemGr, ItemCode, ItemInCode, PlanSerial) VALUES (@p0, @p1, '9000000001AB1', 'S00001')", Group, Carton)
+        Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("OCNEXTLCTN"), "{Return}", "{Return}",
+                            Scan("P9000000002AB100010S00002"), Scan("OCZEROOK"), "{Return}", "{F2}"))
+        Assert.Equal("?????00000,A010200010", Value("SELECT GROUP_CONCAT(StockLctn, PackQtyJ ORDER BY StockLctn) FROM PACKCJ"))
+    End Sub
+
+    ''' <summary>The next carton of the group first shows its label screen (CartonLabelForm), closed with Enter.</summary>
+    <Fact>
+    Public Sub Job17NextCartonShowsItsLabelScreen()
+        Plan(cartons:=2)
+        Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("P9000000001AB100010S00001"),
+                            Scan("P9000000002AB100010S00002"), "{Return}", Scan("P9000000001AB100010S00011"), Scan("P9000000002AB100010S00012"), "{F2}"))
+        Assert.Equal("S00011,S00012", Value("SELECT GROUP_CONCAT(PlanSerial ORDER BY PlanSerial) FROM PACKCJ WHERE ItemCode LIKE '%00002'"))
+    End Sub
+
+    ''' <summary>A plan whose carton is already in PACKCP: ReturnConfirmForm, then the pack screen again.</summary>
+    <Fact>
+    Public Sub Job18PackedPlanShowsTheReturnScreen()
+        Plan()
+        Exec("INSERT INTO PACKCP (ItemGr, ItemCode) VALUES (@p0, @p1)", Group, Carton)
+        Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("OCSHUTDOWN")))
+        Assert.Equal("1", Value("SELECT COUNT(*) FROM PACKCP"))
     End Sub
 
 End Class

@@ -37,24 +37,33 @@ Module Pack
         Part("9000000002AB1", "A0102", "S00002")
     End Sub
 
-    ''' <summary>The section's plan as the host leaves it for fMakePackCP: both parts of carton 00001 in stock, reserved (status 3).</summary>
-    Public Sub Plan(Optional ByVal parts As String = "9000000001,9000000002")
+    ''' <summary>
+    ''' The section's plan as the host leaves it for fMakePackCP, and the terminal's row (HTCTRL PackType, Cstmid and CstmCode,
+    ''' which frm2015 needs): the parts in each carton from 00001, in stock (status 3) at A0c0n with serial S000(c-1)n.
+    ''' </summary>
+    Public Sub Plan(Optional ByVal parts As String = "9000000001,9000000002", Optional ByVal cartons As Integer = 1)
+        Dim last As String = CStr(cartons).PadLeft(5, "0"c)
         Exec("UPDATE SECTION SET Hinmei = 'MSC0001PNTTRMLOT0101', YYYYMMDD = '20240101', YYYYMMDDS = '202401011', CartonFrom = '00001', " &
-             "CartonTo = '00001', Line = 'L1', OffDate = '0101', OffTime = '0800', Seq = 'PK0001'")
-        Exec("INSERT INTO TRANS VALUES ('20240101', 'A', 'S01', 'A', 'MSC000101', '', 'MSC0001010000100001', 'Z')")
+             "CartonTo = @p0, Line = 'L1', OffDate = '0101', OffTime = '0800', Seq = 'PK0001'", last)
+        Exec("INSERT INTO TRANS VALUES ('20240101', 'A', 'S01', 'A', 'MSC000101', '', @p0, 'Z')", "MSC00010100001" & last)
+        Exec("INSERT INTO HTCTRL (HTNumber, Country, PackType, Cstmid, CstmCode) VALUES ('HT01', '001', 'P1', 'C', 'CST01')")
         Exec("INSERT INTO PLAN (PicsType, CstmId, CstmCode, Line, Msc, Pnt, Trm, Lot, Gr, Seq, YYYYMMDD, YYYYMMDDS, OffDate, OffTime, PackSeq, " &
              "CenterCode) VALUES ('P1', 'C', 'CST01', 'L1', 'MSC0001', 'PNT', 'TRM', 'LOT', '01', '01', '20240101', '202401011', '0101', '0800', 'PK0001', 'C0001')")
         For Each p In parts.Split(","c)
             For Each t In {"SPM", "SUBSPM"}
                 Exec("INSERT INTO " & t & " (YYYYMMDD, PicsType, CstmId, CstmCode, Msc, Pnt, Trm, Gr, CartonFrom, CartonTo, PartNo, PartID, PartCL, " &
                      "PartZnc, CenterCode, CartonTume, CartonType) VALUES ('20240101', 'P1', 'C', 'CST01', 'MSC0001', 'PNT', 'TRM', '01', '00001', " &
-                     "'00001', @p0, 'P1', 'AB', '1', 'C0001', '00010', 'T01')", p)
+                     "@p1, @p0, 'P1', 'AB', '1', 'C0001', '00010', 'T01')", p, last)
             Next
-            Exec("INSERT INTO PACKPLAN (PicsType, Cstmid, CstmCode, CenterCode, Date, Line, Alratra, CaseNo, CartonNo, ItemID, ItemCode, Bhk, " &
-                 "Product, Tume, CaseType, PartID, BunkatuJ) VALUES ('P1', 'C', 'CST01', 'C0001', '202401011', 'L1', 'MSC0001PNTTRM', 'LOT0101', " &
-                 "'00001', 'P', @p0, 'B01', '20240101', '00010', 'T01', 'P1', '00010')", p & "AB1")
-            Exec("INSERT INTO STOCK (PicsType, Cstmid, CstmCode, CenterCode, Bhk, Location, SerialNo, Itemid, ItemCode, Qty, ZaikoStatus, CartonType) " &
-                 "VALUES ('P1', 'C', 'CST01', 'C0001', 'B01', @p0, @p1, 'P', @p2, '00010', '3', 'T01')", "A010" & Right(p, 1), "S0000" & Right(p, 1), p & "AB1")
+            Exec("INSERT IGNORE INTO PARTM VALUES ('P1', 'C', 'CST01', 'B01', 'P', @p0, 'P')", p & "AB1")
+            For c As Integer = 1 To cartons
+                Exec("INSERT INTO PACKPLAN (PicsType, Cstmid, CstmCode, CenterCode, Date, Line, Alratra, CaseNo, CartonNo, ItemID, ItemCode, Bhk, " &
+                     "Product, Tume, CaseType, PartID, BunkatuJ) VALUES ('P1', 'C', 'CST01', 'C0001', '202401011', 'L1', 'MSC0001PNTTRM', 'LOT0101', " &
+                     "@p1, 'P', @p0, 'B01', '20240101', '00010', 'T01', 'P1', '00010')", p & "AB1", CStr(c).PadLeft(5, "0"c))
+                Exec("INSERT INTO STOCK (PicsType, Cstmid, CstmCode, CenterCode, Bhk, Location, SerialNo, Itemid, ItemCode, Qty, ZaikoStatus, CartonType) " &
+                     "VALUES ('P1', 'C', 'CST01', 'C0001', 'B01', @p0, @p1, 'P', @p2, '00010', '3', 'T01')", "A0" & c & "0" & Right(p, 1),
+                     "S000" & (c - 1) & Right(p, 1), p & "AB1")
+            Next
         Next
     End Sub
 
@@ -62,7 +71,6 @@ Module Pack
     Public Sub Delivery()
         Plan("9000000001")
         Exec("UPDATE PARTM SET LabelKB = 'D' WHERE ItemCode = '9000000001AB1'")
-        Exec("INSERT INTO HTCTRL (HTNumber, Country, PackType, Cstmid, CstmCode) VALUES ('HT01', '001', 'P1', 'C', 'CST01')")
         Exec("INSERT INTO STOCK (PicsType, Cstmid, CstmCode, CenterCode, Bhk, Location, SerialNo, Itemid, ItemCode, Qty, ZaikoStatus) " &
              "VALUES ('P1', 'C', 'CST01', 'C0001', 'B01', 'D0101', 'D00001', 'D', '9000000001AB1', '00010', '3')")
         Exec("INSERT INTO LOCATION (CenterCode, Bhk, Location, Product, Qty) VALUES ('C0001', 'B01', 'D0101', '202401', '00012')")
