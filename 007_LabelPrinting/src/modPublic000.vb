@@ -313,8 +313,9 @@ Module modPublic000
     ''' Rebuilds the display state for the carton whose ItemGr equals gstrctCALNOREX.strSearchKey,
     ''' as programs 2000 and 3000 save it (fUpdateHTCTRL), or the group handed in (fMakeRecovery2).
     ''' PACKCP rows count as packages. PACKCJ rows count as packages and as scanned. The section
-    ''' name comes last, from SECTION. Returns -1 with the state partly filled if PACKCP has no
-    ''' matching rows, or if the line, carton type or section lookup fails.
+    ''' name comes last, from SECTION. A carton whose parts are all packed is rebuilt from PACKCJ alone.
+    ''' Returns -1 if neither table has matching rows, or with the state partly filled if the line,
+    ''' carton type or section lookup fails.
     ''' </summary>
     Public Function fMakeRecovery(Optional ByVal pstrItemGr As String = Nothing) As Integer
 
@@ -511,9 +512,6 @@ Module modPublic000
 
                 Loop
 
-            Else
-                ' No PACKCP rows: returns -1 before any display state is changed.
-                Exit Function
             End If
 
             keyword_ = ""
@@ -626,6 +624,9 @@ Module modPublic000
 
                 Loop
 
+            ElseIf Not bFirstFlag Then
+                ' Neither PACKCP nor PACKCJ holds the group: -1 before any display state is changed.
+                Exit Function
             End If
 
             ' The number of distinct strings collected across both loops.

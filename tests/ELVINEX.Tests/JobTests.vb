@@ -217,4 +217,14 @@ Public Class JobTests
         Assert.Equal("1", Value("SELECT COUNT(*) FROM PACKCP"))
     End Sub
 
+    ''' <summary>A terminal stopped at the print of a packed carton resumes there (route 13): frm2050 prints its label.</summary>
+    <Fact>
+    Public Sub Job19ResumeOfAPackedCartonGoesToItsPrint()
+        Plan()
+        Dim dir As String = EmptyLabelDir()
+        Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("P9000000001AB100010S00001"), Scan("P9000000002AB100010S00002"), "{F2}")
+        Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan("OP192168001010"), Scan("C" & Carton), Scan("OCSHUTDOWN")))
+        Assert.True(File.Exists(dir & "192168001010HT01.DAT"))
+    End Sub
+
 End Class
