@@ -319,7 +319,7 @@ Public Class PackingLabelCheckForm
                     strData(2) = "P"                                             ''3CategoryHyj
                     strData(3) = Mid(pstrInput, 2, 13).PadRight(30)              ''4ItemCode
                     strData(4) = gstrctAlratraCase.AlratraCaseNo & "00000" & Space(5)    ''5Grp0
-                    strData(5) = "C"                                             ''6ItemID
+                    strData(5) = Space(1)                                        ''6ItemID (open: a part of either kind, B or C)
                     If intSearchLen = 1 Then                                     ''7SerialNo
                         strData(6) = Mid(pstrInput, 20, 6)                       ''      Lot
                     ElseIf intSearchLen = 2 Then

@@ -641,8 +641,8 @@ CLEAR_HT:
             End If
 
             ' Flag "1" marks the row as packed. Each value is padded to its column width so it
-            ' equals the fixed-length stored value. ItemID is "C" for carton labels and "B" for
-            ' any other scan type.
+            ' equals the fixed-length stored value. ItemID is "C" for carton labels and left open
+            ' for a part, whose row is B (with a SUBSPM row) or C (without); fOpenPackAP tells them apart.
             struUpdName(0) = "Flag" : strUpdValue(0) = "1"
             struUpdName(1) = "PaletteID" : strUpdValue(1) = "A"
             struUpdName(2) = "ItemGr" : strUpdValue(2) = gstrctAlratraCase.AlratraCaseNo + gstrctAlratraCase.YYYYMMDD + Space(2)
@@ -651,7 +651,7 @@ CLEAR_HT:
             If tmpScan = -1 Then
                 strUpdValue(3) = "C"
             Else
-                strUpdValue(3) = "B"
+                strUpdValue(3) = Space(1)
             End If
 
             ' With a 20-character case number and a 5-character carton, case number + carton +

@@ -665,8 +665,7 @@ Module modPublic030
         Dim JREC_SerialNo As String                 'シリアル番号
         Dim rsPackAP As New Dictionary(Of String, String)
 
-        ' Returns 1 when a row is accepted and 0 when the examined row is rejected outright. -1 is
-        ' left for no rows, an exception, or a loop that ends without accepting any row.
+        ' Returns 1 when a row is accepted and 0 when no row is. -1 is left for an exception.
         fOpenPackAP = -1
         Try
             strSql = ""
@@ -683,6 +682,7 @@ Module modPublic030
             Next i
 
             tmpStr = dbClient.Query("SELECT * FROM PACKAP WHERE " & strSql)
+            fOpenPackAP = 0
 
             'レコードの存在チェック
             rsPackAP = New Dictionary(Of String, String)

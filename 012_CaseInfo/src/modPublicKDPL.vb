@@ -730,9 +730,10 @@ Module modPublicKDPL
 
                             ' For rows where the first four values match, the row's ItemInCode
                             ' picks the rule. "C" needs ItemInID equal to the fifth value. "B"
-                            ' needs ItemInCode equal to the sixth value. Any other code ends the
-                            ' search with 0. A "C" or "B" row that is not accepted moves on to the
-                            ' next row, and running out of rows leaves the result at 0.
+                            ' needs ItemInCode equal to the sixth value, or that value open (a part
+                            ' of either kind). Any other code ends the search with 0. A "C" or "B"
+                            ' row that is not accepted moves on to the next row, and running out of
+                            ' rows leaves the result at 0.
                             Select Case RTrim(lstr_ItemInCode)
 
                                 Case "C"
@@ -757,7 +758,7 @@ Module modPublicKDPL
                                     End If
 
                                 Case "B"
-                                    If RTrim(pstrKeyValue(5)) = RTrim(lstr_ItemInCode) Then
+                                    If RTrim(pstrKeyValue(5)) = "" OrElse RTrim(pstrKeyValue(5)) = RTrim(lstr_ItemInCode) Then
 
                                         ' A blank seventh value accepts any "B" row that matches.
                                         ' Otherwise TempSerial must match it.
