@@ -225,8 +225,8 @@ Module modPublic030
             strScanTime = fgetDefaultTime("")
             strUserNo = gstrctKDHT.strUserNo
 
-            ' Only the first PACKAP row that the key condition selects is copied.
-            tmpStr = dbClient.Query("SELECT * FROM PACKAP WHERE " & pstrKey)
+            ' Only the PACKAP row of the key (fRowKey) is copied.
+            tmpStr = dbClient.Query("SELECT * FROM PACKAP WHERE " & ROW_KEY, Split(pstrKey, vbTab))
 
             strHandyNo = ""
             strPicsType = ""
@@ -1042,13 +1042,15 @@ Module modPublic030
             End If
         End Try
     End Function
+    ''' <summary>The WHERE of key 0 of PACKAP/PACKAJ; its values, fRowKey split at the tabs, go as the client's parameters.</summary>
+    Public Const ROW_KEY As String = "PaletteID = @p0 and ItemGr = @p1 and ItemID = @p2 and ItemCode = @p3 and ItemInID = @p4 and ItemInCode = @p5 and TempSerial = @p6"
     ''' <summary>
-    ''' The key 0 condition of one PACKAP/PACKAJ row, e.g. "PaletteID = 'A' and ItemGr = '...' and ...".
+    ''' The key 0 of one PACKAP/PACKAJ row: its values in the order of ROW_KEY, joined by tabs.
     ''' </summary>
     Function fRowKey(ByVal prow As Dictionary(Of String, String)) As String
-        fRowKey = "PaletteID = '" & fSqlValue(prow("PaletteID")) & "'"
+        fRowKey = prow("PaletteID")
         For Each strField As String In New String() {"ItemGr", "ItemID", "ItemCode", "ItemInID", "ItemInCode", "TempSerial"}
-            fRowKey = fRowKey & " and " & strField & " = '" & fSqlValue(prow(strField)) & "'"
+            fRowKey = fRowKey & vbTab & prow(strField)
         Next
     End Function
     'SQL文字列リテラル用に引用符を二重化する

@@ -169,7 +169,7 @@ Module modPublicKDPL
     '
     'Overview       : Delete record from PackAP table
     '
-    'Argument       : ByVal pstrKey    (IN) Key condition of the rows to delete
+    'Argument       : ByVal pstrKey    (IN) Key of the row to delete (fRowKey)
     '
     'Return value   :  0 : Success
     '                 -1 : Error         <Error Code>
@@ -179,8 +179,8 @@ Module modPublicKDPL
         Dim lint_retValue As Integer = -1
 
         Try
-            ' Removes every row the key selects. Finding no rows still returns 0.
-            affected_rows = dbClient.Execute("DELETE FROM PACKAP WHERE " & pstrKey)
+            ' Removes the row of the key. Finding no row still returns 0.
+            affected_rows = dbClient.Execute("DELETE FROM PACKAP WHERE " & ROW_KEY, Split(pstrKey, vbTab))
 
             lint_retValue = 0
 
@@ -196,7 +196,7 @@ Module modPublicKDPL
     '
     'Overview       : Delete record from PackAJ table
     '
-    'Argument       : ByVal pstrKey    (IN) Key condition of the rows to delete
+    'Argument       : ByVal pstrKey    (IN) Key of the row to delete (fRowKey)
     '
     'Return value   :  0 : Success
     '                 -1 : Error         <Error Code>
@@ -206,8 +206,8 @@ Module modPublicKDPL
         Dim lint_retValue As Integer = -1
 
         Try
-            ' Removes every row the key selects. Finding no rows still returns 0.
-            affected_rows = dbClient.Execute("DELETE FROM PACKAJ WHERE " & pstrKey)
+            ' Removes the row of the key. Finding no row still returns 0.
+            affected_rows = dbClient.Execute("DELETE FROM PACKAJ WHERE " & ROW_KEY, Split(pstrKey, vbTab))
 
             lint_retValue = 0
 
