@@ -218,7 +218,7 @@ Module Module1
             ' Returns False here, because the function result has not been assigned yet.
             Exit Function
         End If
-        fGetCreateAPFlag()
+        Ralrinor.Terminal.modPublic.fGetCreateAPFlag()
         ' True only when fGetIniData succeeded. The result of fGetCreateAPFlag is not checked.
         sGetIni = True
     End Function

@@ -628,7 +628,7 @@ Partial Module modPublic015
 
                                     Dim intRtn3 As Integer = -1
                                     Try
-                                        intRtn3 = fMakePackAP(strctPlan2, False)
+                                        intRtn3 = CaseInfo.modPublicMakeAP.fMakePackAP(strctPlan2)
                                         If intRtn3 <> 1 Then
                                             GoTo ExitProc
                                         End If
@@ -725,11 +725,13 @@ ExitProc:
         fSearchData2 = -1
         intMode = 0
 
-        pstrctTrans.SubWKItemId = "Z"
+        pstrctTrans.SubWKItemId = Space(1)
 
-        ' The first transfer search uses SubWKItemId "Z". A result of 0 means the transfer row did
-        ' not match. fSearchPlan then runs with pblnLoad False and rebuilds the transfer keys from
-        ' the plan, and the loop searches again with them. The loop ends only on 1 or on an error.
+        ' The first transfer search leaves SubWKItemId open, so it takes the pallet item's row of
+        ' either kind (B or C), as the engine's search from "Z" over a blank SubWKItem did. A result
+        ' of 0 means the transfer row did not match. fSearchPlan then runs with pblnLoad False and
+        ' rebuilds the transfer keys from the plan, and the loop searches again with them. The loop
+        ' ends only on 1 or on an error.
         Do While intMode = 0
             intMode = fSearchTrans(pstrctHinmei, pstrctTrans, strctSpm, strctPackCp)
             If intMode = -1 Then

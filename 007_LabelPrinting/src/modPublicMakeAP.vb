@@ -1780,7 +1780,7 @@ Module modPublicMakeAP
                             strItemGr = RTrim(valstr)
                         End If
 
-                        If strItemGr = pstrItemGr Then
+                        If strItemGr = RTrim(atmpstrData2(1)) Then
 
                             '追加するキーを作成しておく
                             'Aickey
@@ -1865,7 +1865,7 @@ Module modPublicMakeAP
                                 max = CLng(Mid(pstrItemGr, 26, 5))
 
                                 For lngCnt = start To max
-                                    If cnt <> -1 Then
+                                    If cnt = -1 Then
                                         cnt = -1
                                         'データセット
                                         atmpstrData4(0) = Mid(pstrItemGr, 1, 20) & CStr(lngCnt).PadLeft(5, "0"c)
@@ -1943,7 +1943,7 @@ Module modPublicMakeAP
                                                         atmpstrData3(6) = strTempSerial
 
                                                         strWhere = ""
-                                                        strWhere = atmpstrWhere2(0) & " = '" & atmpstrData1(0) & "'"
+                                                        strWhere = atmpstrWhere2(0) & " = '" & atmpstrData3(0) & "'"
                                                         strWhere &= " and " & atmpstrWhere2(1) & " = '" & atmpstrData3(1) & "'"
                                                         strWhere &= " and " & atmpstrWhere2(2) & " = '" & atmpstrData3(2) & "'"
                                                         strWhere &= " and " & atmpstrWhere2(3) & " = '" & atmpstrData3(3) & "'"
@@ -1978,9 +1978,6 @@ Module modPublicMakeAP
                                                 End If
                                             End While
 
-                                        Else
-                                            fUpdateAP = -1
-                                            Exit Function
                                         End If
 
                                     End If

@@ -400,7 +400,7 @@ Public Class PaletteScanForm
 
         Dim intCnt As Int32
         intCnt = -1
-        fUpdCryOutSection = -1
+        fUpdCryOutSection = 0
         ' Blank-filled values of fixed width (1, 30, 1, 30, 6 characters) select the rows whose
         ' item fields are still empty.
         strField(0) = "PaletteID" : strValue(0) = "A"
@@ -498,8 +498,8 @@ Public Class PaletteScanForm
                                     gstrctPLDispHead.intNumOfPkg = gstrctPLDispHead.intNumOfPkg + 1
 
                                     ' The result becomes 1 only when at least one row was updated.
-                                    ' If rows match but all already have a section, the result
-                                    ' stays -1.
+                                    ' If rows match but all already have a section (the pallet was
+                                    ' taken before), it stays 0 and the caller goes on to the cartons.
                                     fUpdCryOutSection = 1
                                 End If
                             Else
@@ -510,7 +510,7 @@ Public Class PaletteScanForm
                                 Exit Do
                             End If
                         Loop
-                        If fSetPlan("3", CStr(gstrctPLDispHead.intNumOfPkg).PadLeft(4, "0"c), 0) = -1 Then
+                        If fUpdCryOutSection = 1 AndAlso fSetPlan("3", CStr(gstrctPLDispHead.intNumOfPkg).PadLeft(4, "0"c), 0) = -1 Then
                             fUpdCryOutSection = -1
                         End If
 

@@ -775,6 +775,9 @@ Module modPublic030
                         If rsPackAP.TryGetValue(Keys(7), fieldvalue) Then
                             JREC_WKSumDate = fieldvalue
                         End If
+                        If rsPackAP.TryGetValue("SerialNo", fieldvalue) Then
+                            JREC_SerialNo = fieldvalue
+                        End If
 
                         ' A row that differs in the first three keys ends the search with 0 at
                         ' once instead of moving on to the next row.

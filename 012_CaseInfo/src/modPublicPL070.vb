@@ -116,7 +116,7 @@ Module modPublicPL070
                 strPlanKey(12) = "TempSerial"
 
                 Do
-                    dic = tmpStr(i2)
+                    dic = tmpStr_KEY00(i2)
                     Dim val As String = Nothing
                     If dic.TryGetValue("PaletteID", val) Then strPaletteID = RTrim(val)
                     If dic.TryGetValue("ItemGr", val) Then strItemGr = RTrim(val)
@@ -159,6 +159,7 @@ Module modPublicPL070
                             strSQL = strSQL & " and " & strPackKey(1) & " = '" & strPackKeyValue(1) & "'"
                             strSQL = strSQL & " and " & strPackKey(2) & " = '" & strPackKeyValue(2) & "'"
                             tmpStr = dbClient.Query("SELECT * FROM PACKCJ WHERE " & strSQL)
+                            tmpStr_KEYCJ00 = tmpStr
 
                             Dim dic2 As New Dictionary(Of String, String)
 
@@ -188,7 +189,7 @@ Module modPublicPL070
                             '●存在する時、キーが一致するパレットＩＤｶｰﾄﾝＮＯの品コード一致変換
                             If tmpStr.Count > 0 Then
                                 Do
-                                    dic = tmpStr(i2)
+                                    dic = tmpStr_KEYCJ00(i3)
                                     Dim val2 As String = Nothing
                                     If dic.TryGetValue("PaletteID", val2) Then strCJPaletteID = RTrim(val2)
                                     If dic.TryGetValue("ItemGr", val2) Then strCJItemGr = RTrim(val2)
@@ -261,6 +262,7 @@ Module modPublicPL070
                                                             strSQL = strSQL & " and " & strPlanKey(11) & " = '" & strPlanKeyValue(11) & "'"
                                                             strSQL = strSQL & " and " & strPlanKey(12) & " = '" & strPlanKeyValue(12) & "'"
                                                             tmpStr = dbClient.Query("SELECT * FROM PACKPLAN WHERE " & strSQL)
+                                                            Dim lstPlan As List(Of Dictionary(Of String, String)) = tmpStr
 
                                                             Dim dicPln As New Dictionary(Of String, String)
                                                             Dim strPlnPicsType As String = ""
@@ -281,7 +283,7 @@ Module modPublicPL070
                                                             intPackPlanCnt = tmpStr.Count
                                                             If tmpStr.Count > 0 Then
                                                                 Do
-                                                                    dic = tmpStr(i2)
+                                                                    dic = lstPlan(i4)
                                                                     Dim valPln As String = Nothing
                                                                     If dic.TryGetValue("PicsType", val) Then strPlnPicsType = RTrim(val)
                                                                     If dic.TryGetValue("Cstmid", val) Then strPlnCstmid = RTrim(val)
@@ -300,7 +302,7 @@ Module modPublicPL070
 
                                                                     If Mid(RTrim(strItemCode), 21, 5) = "00000" OrElse RTrim(strItemID) = "B" Then
                                                                         If intOK = 0 Then
-                                                                            If fSearchStock("KEYCJ00") = 1 Then
+                                                                            If fSearchStock("KEYCJ00") <> -1 Then
                                                                                 If RTrim(strItemID) = RTrim(strCJItemID) AndAlso _
                                                                                    RTrim(strItemCode) = RTrim(strCJItemCode) AndAlso _
                                                                                    RTrim(strItemInID) = RTrim(strCJItemInID) AndAlso _
@@ -537,6 +539,7 @@ Module modPublicPL070
                                                             End If
                                                         End If
                                                     End If
+                                                    Exit Do
                                                 Loop
                                             End If
                                         End If
@@ -588,9 +591,9 @@ Module modPublicPL070
         Dim strSerialNo As String = ""
 
         If tmpStr.Count > 0 Then
-            dic = tmpStr(0)
-            strHeaderValue(6) = RTrim(strItemCode)
-            strHeaderValue(7) = RTrim(strSerialNo)
+            dic = tmpStr_KEYCJ00(0)
+            strHeaderValue(6) = RTrim(dic("ItemInCode"))
+            strHeaderValue(7) = RTrim(dic("SerialNo"))
         End If
 
         Try

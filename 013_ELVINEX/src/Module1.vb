@@ -198,7 +198,7 @@ Module Module1
             fFnc_WrpMsg("E", G_CONST_MID_E0010, "081", 1)
         Else
             ' 取得した設定を元に、動作設定を初期化する
-            Call fGetCreateAPFlag()
+            Call Ralrinor.Terminal.modPublic.fGetCreateAPFlag()
             blnRtn = True
         End If
 

@@ -159,7 +159,7 @@ Public Class PackLabelScanForm
 
                             'AP登録
                             If gstrctKDHT.bLinkFlag Then
-                                If fUpdateAP(gstrctCALNOREX.strItemGr) = -1 Then
+                                If LabelPrinting.modPublicMakeAP.fUpdateAP(gstrctCALNOREX.strItemGr) = -1 Then
                                     fFnc_WrpMsg("E", G_CONST_MID_E2E94, "ND", 1)
                                     Exit Sub
                                 End If

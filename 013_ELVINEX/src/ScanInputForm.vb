@@ -204,7 +204,7 @@ Public Class ScanInputForm
                             If gstrctKDHT.bLinkFlag = True Then
 
                                 'アプリパラメータ更新 
-                                If fUpdateAP(gstrctCALNOREX.strItemGr) = -1 Then
+                                If LabelPrinting.modPublicMakeAP.fUpdateAP(gstrctCALNOREX.strItemGr) = -1 Then
                                     Call fFnc_WrpMsg("E", G_CONST_MID_E2E94, "ND", 1)
 
                                 End If
