@@ -9,6 +9,8 @@ Public Class PrintCountForm
     Private affected_rows As Integer
 
     Public mint5050status As Integer
+    ' Cartons printed and then checked: this carton (1), or every carton of the group (0) where a program prints once the group is packed.
+    Protected mintLabelFlag As Integer = gLABEL_FLAG_ONE
 
     'formのサイズ調整用のため、追加をする必要あり
 
@@ -70,7 +72,7 @@ Public Class PrintCountForm
                     Case M5050_STATUS.DONE
                         '初期化！
                         gstrctChkItemCode.initialize()
-                        Call fInitItemCode(gstrctChkItemCode, 1)
+                        Call fInitItemCode(gstrctChkItemCode, mintLabelFlag)
                         ' The scanner is a shared instance. The handler is detached before Close
                         ' so later scans do not reach this closed form.
                         RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
@@ -134,7 +136,7 @@ Public Class PrintCountForm
                         If fUpdateAP(gstrctCALNOREX.strItemGr) = -1 Then
                             fFnc_WrpMsg("E", G_CONST_MID_E5E94, "ND", 1)
                         End If
-                        tmpInt = fMakeLabelData(gstrctCALNOREX.strItemGr, strExportPath, 1)
+                        tmpInt = fMakeLabelData(gstrctCALNOREX.strItemGr, strExportPath, mintLabelFlag)
 
                         If tmpInt = 0 Then
                             ' Only this branch sets DONE, which is the only status that closes the

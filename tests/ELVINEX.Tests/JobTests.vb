@@ -208,6 +208,19 @@ Public Class JobTests
         Assert.Equal("S00011,S00012", Value("SELECT GROUP_CONCAT(PlanSerial ORDER BY PlanSerial) FROM PACKCJ WHERE ItemCode LIKE '%00002'"))
     End Sub
 
+    ''' <summary>A group of two cartons is printed once both are packed: frm2050 writes the labels of both, frm2055 takes both tags.</summary>
+    <Fact>
+    Public Sub Job17BothCartonsOfTheGroupArePrintedAndChecked()
+        Plan(cartons:=2)
+        Dim dir As String = EmptyLabelDir()
+        Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("P9000000001AB100010S00001"),
+                            Scan("P9000000002AB100010S00002"), "{Return}", Scan("P9000000001AB100010S00011"), Scan("P9000000002AB100010S00012"),
+                            Scan("OP192168001010"), Scan("C" & Carton), Scan("C" & Left(Carton, 24) & "2"), Scan("OCSHUTDOWN")))
+        Assert.Equal({"B0" & Carton, "53" & Carton, "B0" & Left(Carton, 24) & "2", "53" & Left(Carton, 24) & "2"},
+                     File.ReadAllLines(dir & "192168001010HT01.DAT").Select(Function(l) Left(l, 27)))
+        Assert.Equal("", Value("SELECT SearchKey FROM HTCTRL"))
+    End Sub
+
     ''' <summary>A plan whose carton is already in PACKCP: ReturnConfirmForm, then the pack screen again.</summary>
     <Fact>
     Public Sub Job18PackedPlanShowsTheReturnScreen()
