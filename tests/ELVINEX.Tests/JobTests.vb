@@ -199,16 +199,7 @@ Public Class JobTests
         Assert.Equal("?????00000,A010200010", Value("SELECT GROUP_CONCAT(StockLctn, PackQtyJ ORDER BY StockLctn) FROM PACKCJ"))
     End Sub
 
-    ''' <summary>The next carton of the group first shows its label screen (CartonLabelForm), closed with Enter.</summary>
-    <Fact>
-    Public Sub Job17NextCartonShowsItsLabelScreen()
-        Plan(cartons:=2)
-        Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("P9000000001AB100010S00001"),
-                            Scan("P9000000002AB100010S00002"), "{Return}", Scan("P9000000001AB100010S00011"), Scan("P9000000002AB100010S00012"), "{F2}"))
-        Assert.Equal("S00011,S00012", Value("SELECT GROUP_CONCAT(PlanSerial ORDER BY PlanSerial) FROM PACKCJ WHERE ItemCode LIKE '%00002'"))
-    End Sub
-
-    ''' <summary>A group of two cartons is printed once both are packed: frm2050 writes the labels of both, frm2055 takes both tags.</summary>
+    ''' <summary>A group of two cartons: the next carton first shows its label screen (CartonLabelForm, Enter); once both are packed frm2050 writes the labels of both, frm2055 takes both tags.</summary>
     <Fact>
     Public Sub Job17BothCartonsOfTheGroupArePrintedAndChecked()
         Plan(cartons:=2)
