@@ -61,4 +61,18 @@ Public Class LinkTests
         Assert.Equal("1S00001A0101,1S00002A0102", Value("SELECT GROUP_CONCAT(Flag, SerialNo, StockLctn ORDER BY ItemInCode) FROM PACKAP"))
     End Sub
 
+    ''' <summary>
+    ''' No pick section (PICKSEC2) for the plan's line: the pallet rows can't be built, fMakePackCP gives -6 and resets the
+    ''' plan, frm2015 opens UserInfoForm, and its F2 ends the program.
+    ''' </summary>
+    <Fact>
+    Public Sub PalletRowsThatCannotBeBuiltShowTheNoticeScreen()
+        Plan()
+        Clear("PICKSEC2")
+        Exec("UPDATE PLAN SET Kukuri = '20240101', Flag = '0'")
+        Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{F2}"))
+        Assert.Equal("0000099999999", Value("SELECT CONCAT(Flag, CheckQty, DateStartJ) FROM PLAN"))
+        Assert.Equal("0", Value("SELECT COUNT(*) FROM PACKAP"))
+    End Sub
+
 End Class
