@@ -1,17 +1,13 @@
-Imports System.IO
-
 ''' <summary>Link mode (APLINK.INI [Main] CreateAP=ON beside the program): pallets whose rows the packing program built.</summary>
 Public Class LinkTests
     Implements IDisposable
 
-    Private ReadOnly mstrIni As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "APLINK.INI")
-
     Public Sub New()
-        File.WriteAllText(mstrIni, "[Main]" & vbCrLf & "CreateAP=ON" & vbCrLf)
+        LinkMode("ON")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        File.WriteAllText(mstrIni, "[Main]" & vbCrLf & "CreateAP=OFF" & vbCrLf)
+        LinkMode("OFF")
     End Sub
 
     ''' <summary>

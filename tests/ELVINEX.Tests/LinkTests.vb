@@ -1,18 +1,14 @@
-Imports System.IO
-
 ''' <summary>Link mode (APLINK.INI [Main] CreateAP=ON beside the program): the pack instruction builds the pallet rows, the label prints mark them.</summary>
 Public Class LinkTests
     Implements IDisposable
 
-    Private ReadOnly mstrIni As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "APLINK.INI")
-
     Public Sub New()
         Pack.Reset()
-        File.WriteAllText(mstrIni, "[Main]" & vbCrLf & "CreateAP=ON" & vbCrLf)
+        LinkMode("ON")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        File.WriteAllText(mstrIni, "[Main]" & vbCrLf & "CreateAP=OFF" & vbCrLf)
+        LinkMode("OFF")
         gstrctKDHT.bLinkFlag = False
     End Sub
 

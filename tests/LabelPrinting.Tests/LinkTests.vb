@@ -1,18 +1,14 @@
-Imports System.IO
-
 ''' <summary>Link mode (APLINK.INI [Main] CreateAP=ON beside the program): the carton-label print marks the pallet rows.</summary>
 Public Class LinkTests
     Implements IDisposable
 
-    Private ReadOnly mstrIni As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "APLINK.INI")
-
     Public Sub New()
         Group.Reset()
-        File.WriteAllText(mstrIni, "[Main]" & vbCrLf & "CreateAP=ON" & vbCrLf)
+        LinkMode("ON")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        File.WriteAllText(mstrIni, "[Main]" & vbCrLf & "CreateAP=OFF" & vbCrLf)
+        LinkMode("OFF")
     End Sub
 
     ''' <summary>The pallet rows of carton 1's parts (as the linked pack instruction leaves them) get the packed serial and location.</summary>

@@ -45,6 +45,11 @@ Public Module Kit
         Next
     End Sub
 
+    ''' <summary>Link mode beside the program: APLINK.INI [Main] CreateAP=ON or OFF.</summary>
+    Public Sub LinkMode(ByVal setting As String)
+        File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "APLINK.INI"), "[Main]" & vbCrLf & "CreateAP=" & setting & vbCrLf)
+    End Sub
+
     ''' <summary>A scan as the scanner reads it: lead character, data, mod-43 check character.</summary>
     Public Function Scan(ByVal data As String) As String
         Const chars As String = "0123456789ABCDEFGHIJKLMNOPQRSTUVWXYZ-. $/+%"
