@@ -660,6 +660,9 @@ Module modPublic025
                 If dicRtn.TryGetValue("CaseQty", o) Then
                     strQtyS = RTrim(o)
                 End If
+                If dicRtn.TryGetValue("CenterCode", o) Then
+                    strCenterCode = RTrim(o)
+                End If
                 'bhk
                 If dicRtn.TryGetValue("Bhk", o) Then
                     strBhk = RTrim(o)

@@ -756,6 +756,9 @@ Module modPublic025
                 If recData1.TryGetValue("CaseQty", strValue) Then
                     sCaseQty = RTrim(strValue)
                 End If
+                If recData1.TryGetValue("CenterCode", strValue) Then
+                    sCenterCode = RTrim(strValue)
+                End If
                 If recData1.TryGetValue("Bhk", strValue) Then
                     sBhk = RTrim(strValue)
                 End If

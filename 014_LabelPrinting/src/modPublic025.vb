@@ -503,6 +503,7 @@ Module modPublic025
                 If dt_PACKCP.TryGetValue("ItemInCode", strWk) = True Then strItemInCode = RTrim(strWk)
                 If dt_PACKCP.TryGetValue("PackQtyP", strWk) = True Then strPackQtyP = RTrim(strWk)
                 If dt_PACKCP.TryGetValue("CaseQty", strWk) = True Then strCaseQty = RTrim(strWk)
+                If dt_PACKCP.TryGetValue("CenterCode", strWk) = True Then strCenterCode = RTrim(strWk)
                 If dt_PACKCP.TryGetValue("Bhk", strWk) = True Then strBhk = RTrim(strWk)
                 If dt_PACKCP.TryGetValue("SortLctn1", strWk) = True Then strSortLctn1 = RTrim(strWk)
                 If dt_PACKCP.TryGetValue("SortLctn2", strWk) = True Then strSortLctn2 = RTrim(strWk)

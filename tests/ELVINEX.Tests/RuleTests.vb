@@ -82,4 +82,13 @@ Public Class RuleTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TagScreenClosedWithoutAChoiceOpensAgain()
+        gintStatus = 9
+        Using f As New frm2055
+            f.Show() : f.Close()
+        End Using
+        Assert.Equal(9, gintStatus)
+    End Sub
+
 End Class

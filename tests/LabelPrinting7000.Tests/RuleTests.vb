@@ -86,6 +86,15 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub CheckFormClosedWithoutAChoiceOpensAgain()
+        gintStatus = 12
+        Using f As New CheckForm
+            f.Show() : f.Close()
+        End Using
+        Assert.Equal(12, gintStatus)
+    End Sub
+
+    <Fact>
     Public Sub MissingTitleEndsTheProgram()
         Clear("HTTITLE")
         Assert.Equal(0, Run("LabelPrinting7000.exe", "HT14", "{F1}"))
