@@ -211,7 +211,7 @@ Module modPublicPL070
                                     If dic.TryGetValue("UserNo", val2) Then strSUser = RTrim(val2)
                                     If dic.TryGetValue("StockLctn", val2) Then strSLoct = RTrim(val2)
                                     If dic.TryGetValue("SerialNo", val2) Then strSrlNo = RTrim(val2)
-                                    If dic.TryGetValue("CarryOutSectioniId", val2) Then strCarryOutSectionI = RTrim(val2)
+                                    If dic.TryGetValue("CarryOutSectionId", val2) Then strCarryOutSectionI = RTrim(val2)
                                     If dic.TryGetValue("CarryOutSection", val2) Then strCarryOutSection = RTrim(val2)
 
                                     If Mid(RTrim(strCJItemCode), 21, 5) = "00000" OrElse RTrim(strCJItemID) = "B" Then
@@ -778,7 +778,7 @@ Module modPublicPL070
                                                                 If dicAJ.TryGetValue("ScanDate", valAJ) Then scanDateKEY = RTrim(valAJ)
                                                                 If dicAJ.TryGetValue("ScanTime", valAJ) Then scanTimeKEY = RTrim(valAJ)
                                                                 If dicAJ.TryGetValue("UserNo", valAJ) Then userKEY = RTrim(valAJ)
-                                                                If dicAJ.TryGetValue("CarryOutSectioniId", valAJ) Then carryOutSectionId = RTrim(valAJ)
+                                                                If dicAJ.TryGetValue("CarryOutSectionId", valAJ) Then carryOutSectionId = RTrim(valAJ)
                                                                 If dicAJ.TryGetValue("CarryOutSection", valAJ) Then carryOutSection = RTrim(valAJ)
 
                                                                 '補充済ではない場合
