@@ -207,6 +207,8 @@ namespace BtLib
 		public unsafe bool MoveFirst()
 		{
 			m_nCurrentIndex = 0;
+			if( m_sResultCount <= 0 )
+				return false;
 			// Offset 8 skips the 2-byte count and the first record's 2-byte length and 4-byte
 			// position.
 			buildCollection( (m_lpData + 8) );
@@ -271,8 +273,9 @@ namespace BtLib
 
 		unsafe public bool MoveLast()
 		{
-			// With zero results this is -1, the loop does not run and record 0's slot is read
-			// anyway.
+			// With zero results there is no record slot to read.
+			if( m_sResultCount <= 0 )
+				return false;
 			m_nCurrentIndex = m_sResultCount-1;
 			sbyte * dataBuf;
 			dataBuf = m_lpData + 2;
@@ -289,10 +292,9 @@ namespace BtLib
 		unsafe public void GetData( IntPtr pStructure )
 		{
 			sbyte * dataBuf;
-			// The copy length is always the first record's length, even when the current record
-			// differs.
-			short cb = *(short*)(m_lpData + 2);
-
+			// With zero results there is no record to copy.
+			if( m_sResultCount <= 0 )
+				return;
 			dataBuf = m_lpData + 2;
 			for( int i=0; i<m_nCurrentIndex; i++ )
 			{
@@ -300,6 +302,8 @@ namespace BtLib
 				dataBuf += 6;
 				dataBuf += iCB;
 			}
+			// The copy length is taken from the current record's own header.
+			short cb = *(short *)dataBuf;
 			Module.memcpy( pStructure.ToPointer(), dataBuf+6, (uint)cb );
 		}
 

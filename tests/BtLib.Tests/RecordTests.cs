@@ -84,6 +84,12 @@ public class RecordTests
         Assert.Equal("HT01", ext["HTNumber"]);
         ext.MoveLast();
         Assert.Equal("HT03", ext["HTNumber"]);
+        ext.SearchCond = "@Country = '003'";
+        Assert.Equal(0, rec.Read(Operation.GetFirst));
+        Assert.Equal(9, ext.Read(Operation.GetNextExtended));
+        Assert.Equal(0, ext.ResultCount);
+        Assert.False(ext.MoveFirst());
+        Assert.False(ext.MoveLast());
         Assert.Throws<BtLib.Exception>(() => { ext.SearchCond = "@Nothing = 1"; ext.Read(Operation.GetNextExtended); });
     }
 
