@@ -115,8 +115,8 @@ internal partial class Module
 	public unsafe static extern sbyte* strcat(sbyte* result, sbyte* src);
 
 	/// <summary>
-	/// Returns a BSTR of strlen characters that the caller must free. The converter gets x as the
-	/// buffer size, so the terminator is not counted within the limit. The BSTR allocation itself
+	/// Returns a BSTR of strlen characters that the caller must free. The converter gets x + 1 as
+	/// the buffer size, so the terminator is counted within the limit. The BSTR allocation itself
 	/// already holds a terminator slot.
 	/// </summary>
 	public static unsafe ushort* AnsiToBstr(sbyte* __unnamed000)
@@ -124,7 +124,7 @@ internal partial class Module
 		ushort* ptr2;
 		int x = (int)strlen(__unnamed000);
 		ushort* ptr = (ushort*)(ptr2 = SysAllocStringLen(null, (uint)x));
-		MultiByteToWideChar(0u, 0u, __unnamed000, -1, ptr, x);
+		MultiByteToWideChar(0u, 0u, __unnamed000, -1, ptr, x + 1);
 		ushort* result = ptr2;
 		return result;
 	}
