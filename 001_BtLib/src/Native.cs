@@ -120,9 +120,8 @@ namespace BtLib
 			second = b[ offset + 1 ];
 			minute = b[ offset + 2 ];
 			hour = b[ offset + 3 ];
-			// The first byte becomes milliseconds, so only 0-99 hundredths map directly and no
-			// scaling is done.
-			dt = new DateTime( dt.Year, dt.Month, dt.Day, hour, minute, second, hun );
+			// The first byte holds hundredths of a second and is scaled to milliseconds.
+			dt = new DateTime( dt.Year, dt.Month, dt.Day, hour, minute, second, hun * 10 );
 			return dt;
 		}
 
@@ -147,8 +146,8 @@ namespace BtLib
 
 		public static unsafe void SetTime( System.DateTime dt, byte[] b, int offset )
 		{
-			// Millisecond values above 255 wrap when cast to a byte.
-			b[ offset ] = (byte)dt.Millisecond;
+			// Milliseconds are stored as hundredths of a second (0-99).
+			b[ offset ] = (byte)( dt.Millisecond / 10 );
 			b[ offset + 1 ] = (byte)dt.Second;
 			b[ offset + 2 ] = (byte)dt.Minute;
 			b[ offset + 3 ] = (byte)dt.Hour;
