@@ -158,8 +158,8 @@ namespace BtLib
 			{
 				unsafe
 				{
-					// m_pTable is dereferenced without a null check, unlike GetData and SetData.
-					if( m_pTable->__OpenFlag != 0 )
+					// m_pTable is checked for null, as in GetData and SetData.
+					if( m_pTable != null && m_pTable->__OpenFlag != 0 )
 						return true;
 				
 					return false;
