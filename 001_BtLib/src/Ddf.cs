@@ -99,28 +99,28 @@ namespace BtLib
 		{
 			set
 			{
-				Module.kg( value );
+				Module.SetFillSpace( value );
 			}
 		}
 		unsafe public short DateType
 		{
             set
 			{
-				Module.kf( value );
+				Module.SetDateType( value );
 			}
 		}
 		unsafe public short SignNibble
 		{
             set
 			{
-				Module.ke( value );
+				Module.SetSignNibble( value );
 			}
 		}
 		unsafe public short FloatSize
 		{
             set
 			{
-				Module.kd( value );
+				Module.SetFloatSize( value );
 			}
 		}
 

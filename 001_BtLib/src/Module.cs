@@ -598,24 +598,24 @@ internal partial class Module
 		}
 	}
 
-	public static void SetEzValue(int n)
+	public static void SetDateType(int n)
 	{
-		ez = n;
+		dateType = n;
 	}
 
-	public static void SetEyValue(int n)
+	public static void SetSignNibble(int n)
 	{
-		ey = n;
+		signNibble = n;
 	}
 
-	public static void SetEvValue(short s)
+	public static void SetFloatSize(short s)
 	{
-		ev = s;
+		floatSize = s;
 	}
 
-	public static void SetEuFlag([MarshalAs(UnmanagedType.U1)] bool b)
+	public static void SetFillSpace([MarshalAs(UnmanagedType.U1)] bool b)
 	{
-		eu = b;
+		fillSpace = b;
 	}
 
 	public unsafe static int GetIndexFieldOffset(BtLib._FIELD_INFO* pFieldInfo, BtLib._INDEX_INFO* pIndexInfo, int iNumOfFields)

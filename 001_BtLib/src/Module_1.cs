@@ -4,30 +4,10 @@ using System.Runtime.InteropServices;
 internal partial class Module
 {
 	// The Ddf options: DateType, SignNibble, FloatSize and FillSpace.
-	private static int ez;
-	private static int ey;
-	private static short ev;
-	private static bool eu;
-
-	public static void kg(bool b)
-	{
-		SetEuFlag(b);
-	}
-
-	public static void kf(short s)
-	{
-		SetEzValue(s);
-	}
-
-	public static void ke(short s)
-	{
-		SetEyValue(s);
-	}
-
-	public static void kd(short s)
-	{
-		SetEvValue(s);
-	}
+	private static int dateType;
+	private static int signNibble;
+	private static short floatSize;
+	private static bool fillSpace;
 
 	/// <summary>
 	/// The DataColumn type of a field.
