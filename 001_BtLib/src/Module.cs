@@ -119,12 +119,12 @@ internal partial class Module
 	/// the buffer size, so the terminator is counted within the limit. The BSTR allocation itself
 	/// already holds a terminator slot.
 	/// </summary>
-	public static unsafe ushort* AnsiToBstr(sbyte* __unnamed000)
+	public static unsafe ushort* AnsiToBstr(sbyte* lpStr)
 	{
 		ushort* ptr2;
-		int x = (int)strlen(__unnamed000);
+		int x = (int)strlen(lpStr);
 		ushort* ptr = (ushort*)(ptr2 = SysAllocStringLen(null, (uint)x));
-		MultiByteToWideChar(0u, 0u, __unnamed000, -1, ptr, x + 1);
+		MultiByteToWideChar(0u, 0u, lpStr, -1, ptr, x + 1);
 		ushort* result = ptr2;
 		return result;
 	}
