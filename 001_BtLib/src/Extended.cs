@@ -181,7 +181,7 @@ namespace BtLib
 				throw new BtLib.Exception { ErrorCode = BtLib.Exception.Errors.OutOfMemroy };
 			}
 	
-			dc.DataType = Module.iv( pField );
+			dc.DataType = Module.GetFieldType( pField );
             dc.ColumnName = new string((sbyte*)pField);
             dc.Caption = new string((sbyte*)pField);
 			return dc;

@@ -12,7 +12,7 @@ internal partial class Module
 	/// <summary>
 	/// The DataColumn type of a field.
 	/// </summary>
-	public unsafe static Type iv(BtLib._VBM_FIELD* pField)
+	public unsafe static Type GetFieldType(BtLib._VBM_FIELD* pField)
 	{
 		switch ((BtLib.BtrieveTypes)pField->nDataType)
 		{
@@ -32,11 +32,6 @@ internal partial class Module
 		default:
 			return typeof(string);
 		}
-	}
-
-	public unsafe static void iu(sbyte* lpStr, ushort* szW)
-	{
-		AnsiToWide(lpStr, szW);
 	}
 
 	/// <summary>

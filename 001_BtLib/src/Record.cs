@@ -85,7 +85,7 @@ namespace BtLib
 			}
 
 			dc = new DataColumn();
-			dc.DataType = Module.iv( (_VBM_FIELD*)((sbyte*)m_pTable->tFields.pField + index * 64) );
+			dc.DataType = Module.GetFieldType( (_VBM_FIELD*)((sbyte*)m_pTable->tFields.pField + index * 64) );
             dc.ColumnName = new string((sbyte*)m_pTable->tFields.pField + index * 64);
             dc.Caption = new string((sbyte*)m_pTable->tFields.pField + index * 64);
 			return dc;
@@ -183,7 +183,7 @@ namespace BtLib
 				{
 					throw new BtLib.Exception { ErrorCode = Exception.Errors.OutOfMemroy };
 				}
-				Module.iu( m_pTable->_filename, tmp );
+				Module.AnsiToWide( m_pTable->_filename, tmp );
 				string result = new string( (char*)tmp );
 				Module.free( tmp );
 				return result;
