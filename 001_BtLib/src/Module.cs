@@ -121,12 +121,10 @@ internal partial class Module
 	/// </summary>
 	public static unsafe ushort* AnsiToBstr(sbyte* lpStr)
 	{
-		ushort* ptr2;
 		int x = (int)strlen(lpStr);
-		ushort* ptr = (ushort*)(ptr2 = SysAllocStringLen(null, (uint)x));
+		ushort* ptr = SysAllocStringLen(null, (uint)x);
 		MultiByteToWideChar(0u, 0u, lpStr, -1, ptr, x + 1);
-		ushort* result = ptr2;
-		return result;
+		return ptr;
 	}
 
 	[DllImport("msvcrt.dll", CallingConvention = CallingConvention.Cdecl, PreserveSig = true)]
@@ -238,7 +236,7 @@ internal partial class Module
 		{
 			try
 			{
-				sbyte* ptr = (sbyte*)(void*)intPtr2;
+				sbyte* ptr = (sbyte*)intPtr2;
 				if (strlen(ptr) < (uint)bufSize)
 				{
 					strcpy(result, ptr);
@@ -295,7 +293,7 @@ internal partial class Module
 	{
 		int num = (int)strlen(lpsz);
 		int num2 = num - iDec;
-		memmove((void*)(lpsz + num2 + 1), (void*)(lpsz + num2), (uint)iDec);
+		memmove(lpsz + num2 + 1, lpsz + num2, (uint)iDec);
 		*(lpsz + num2) = 46;
 		*(lpsz + (num + 1)) = 0;
 	}
