@@ -5,8 +5,7 @@ Public Class ScanForm
     Dim btScanLib As BtScan2.BtScanLib
     Dim scanHandler As Boolean = False
     ''' <summary>
-    ''' Values follow declaration order, INIT 0 to DONE 5. fProcInput assigns 2 and 3 as plain
-    ''' numbers, so reordering the members changes what those assignments mean.
+    ''' Values follow declaration order, INIT 0 to DONE 5.
     ''' </summary>
     Public Enum M6005_STATUS
         INIT        '初期状態
@@ -171,7 +170,7 @@ Public Class ScanForm
                     If w_lenth <> 7 Then
                         '2005/07/14
                         'Enter or waitの不具合を修正
-                        mint6005status = 3
+                        mint6005status = M6005_STATUS.NOT7
                         intRtn = 0
                         Exit Function
                     End If
@@ -181,7 +180,7 @@ Public Class ScanForm
                     'エラーチェックは行っておきたい
                     '2005/07/14
                     'Enter or waitの不具合を修正
-                    mint6005status = 2
+                    mint6005status = M6005_STATUS.NotJBarcode
                     intRtn = 0
                     Exit Function
                 End If
