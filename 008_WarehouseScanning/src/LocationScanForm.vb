@@ -43,7 +43,7 @@ Public Class LocationScanForm
             Case "F1"
             Case "F2"
                 ' Leaving with F2 uses the same result code as a load failure.
-                gintStatus = 4
+                gintStatus = M0000_STATUS.CLOSE
                 Me.Close()
             Case Else
         End Select
@@ -74,7 +74,7 @@ Public Class LocationScanForm
 
 
         Catch oExcept As Exception
-            gintStatus = 4           '処理結果
+            gintStatus = M0000_STATUS.CLOSE           '処理結果
             Call sErrLog(gAppName, "frm1015_Load", oExcept.ToString())
             Me.Close()
         End Try

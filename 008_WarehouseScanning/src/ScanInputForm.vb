@@ -57,7 +57,7 @@ Public Class ScanInputForm
             sMain()
 
         Catch ex As Exception
-            gintStatus = 4
+            gintStatus = M0000_STATUS.CLOSE
             sErrLog(gAppName, "frm1005_Load", ex.ToString)
             Me.Close()
         End Try
@@ -97,7 +97,7 @@ Public Class ScanInputForm
                 Case M1005_STATUS.MENUBACK
                     ' The menu-back code closes this screen with status 4 after sFinishApp.
                     sFinishApp()
-                    gintStatus = 4
+                    gintStatus = M0000_STATUS.CLOSE
                     Me.Close()
 
                 Case M1005_STATUS.NOT7
@@ -311,7 +311,7 @@ Public Class ScanInputForm
             Case Keys.F1.ToString
 
             Case Keys.F2.ToString
-                gintStatus = 4
+                gintStatus = M0000_STATUS.CLOSE
                 Me.Close()
 
             Case Else

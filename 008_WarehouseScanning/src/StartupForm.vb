@@ -56,7 +56,7 @@ Public Class StartupForm
                                 MessageBoxButtons.OK, MessageBoxIcon.Exclamation, _
                                 MessageBoxDefaultButton.Button1)
 
-                gintStatus = 4
+                gintStatus = M0000_STATUS.CLOSE
                 Me.Close()
                 Exit Sub
             End If
@@ -76,7 +76,7 @@ Public Class StartupForm
                 MessageBox.Show("Push 1        to return", "DB Error", _
                                 MessageBoxButtons.OK, MessageBoxIcon.Exclamation, _
                                 MessageBoxDefaultButton.Button1)
-                gintStatus = 4
+                gintStatus = M0000_STATUS.CLOSE
                 Me.Close()
                 Exit Sub
             End If
@@ -94,7 +94,7 @@ Public Class StartupForm
                     MessageBox.Show("Push 1        to return", "DB Error", _
                                     MessageBoxButtons.OK, MessageBoxIcon.Exclamation, _
                                     MessageBoxDefaultButton.Button1)
-                    gintStatus = 4
+                    gintStatus = M0000_STATUS.CLOSE
                     Me.Close()
                     Exit Sub
                 ElseIf wRtnCd = -2 Then
@@ -110,7 +110,7 @@ Public Class StartupForm
 
             End If
         Catch ex As Exception
-            gintStatus = 4
+            gintStatus = M0000_STATUS.CLOSE
             sErrLog(gAppName, "frm1000_Load", ex.ToString)
             Me.Close()
         End Try
@@ -480,7 +480,7 @@ Public Class StartupForm
             Case Keys.F1.ToString
 
             Case Keys.F2.ToString
-                gintStatus = 4
+                gintStatus = M0000_STATUS.CLOSE
                 Me.Close()
 
             Case Else
