@@ -23,7 +23,7 @@ Module Module1
         ' Status 0 makes the first pass of the loop show the start menu.
         gintStatus = 0
         gstrctKDHT.initialize()
-        gstrctKDHT.strPrgID = CStr(G_CONST_PGID_6000)
+        gstrctKDHT.strPrgID = G_CONST_PGID_6000
 
         Dim f3 As ScanForm
         Dim f4 As CartonForm

@@ -496,7 +496,7 @@ Partial Public Class frm3010
             '対象データ無し
             sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
             'ﾒｯｾｰｼﾞ出力
-            fFnc_WrpMsg("E", CStr(G_CONST_MID_E3E15), "ND", 1)
+            fFnc_WrpMsg("E", G_CONST_MID_E3E15, "ND", 1)
 
         Else
             ' fProcInput runs only for codes that pass fCheckCode. A return of 0 means
@@ -538,7 +538,7 @@ Partial Public Class frm3010
                         '項目コードエラー
                         sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                         'ﾒｯｾｰｼﾞ出力
-                        fFnc_WrpMsg("E", CStr(G_CONST_MID_E3E15), "ND", 1)
+                        fFnc_WrpMsg("E", G_CONST_MID_E3E15, "ND", 1)
 
                         Exit Sub
 
@@ -546,7 +546,7 @@ Partial Public Class frm3010
                         '場所コードが存在しない
                         sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                         'ﾒｯｾｰｼﾞ出力
-                        fFnc_WrpMsg("E", CStr(G_CONST_MID_E3E20), "ND", 1)
+                        fFnc_WrpMsg("E", G_CONST_MID_E3E20, "ND", 1)
 
                         Exit Sub
 
@@ -554,7 +554,7 @@ Partial Public Class frm3010
                         'アイテムが存在しない
                         sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                         'ﾒｯｾｰｼﾞ出力
-                        fFnc_WrpMsg("E", CStr(G_CONST_MID_E3E25), "ND", 1)
+                        fFnc_WrpMsg("E", G_CONST_MID_E3E25, "ND", 1)
 
                         Exit Sub
 
