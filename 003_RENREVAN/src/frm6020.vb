@@ -22,7 +22,7 @@ Public Class frm6020
     Private Sub frm6020_KeyDown(ByVal sender As Object, _
     ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
 
-        Select Case CType(e.KeyCode, System.Windows.Forms.Keys).ToString
+        Select Case e.KeyCode.ToString
             Case "F1"
 
             Case "F2"

@@ -615,7 +615,7 @@ Public Class frmPMMV1005
 
     Private Sub frmPMMV1005_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         ' Only F2 does anything. Return and F1 are accepted but ignored.
-        Select Case CType(e.KeyCode, System.Windows.Forms.Keys).ToString
+        Select Case e.KeyCode.ToString
 
             Case "Return"
 

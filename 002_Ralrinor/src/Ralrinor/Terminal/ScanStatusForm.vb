@@ -309,7 +309,7 @@ Public Class ScanStatusForm
 
 
     Private Sub frm4010_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
-        Dim aStr = CType(e.KeyCode, System.Windows.Forms.Keys).ToString()
+        Dim aStr = e.KeyCode.ToString()
         Select Case aStr
             Case "F1"
             Case "F2"

@@ -477,7 +477,7 @@ Public Class frmWrpMsg
 
         ' Keys are matched by their enum name as a string, so each Case must spell the exact name
         ' that ToString returns.
-        Select Case CType(e.KeyCode, System.Windows.Forms.Keys).ToString
+        Select Case e.KeyCode.ToString
 
             ' Enter confirms a two-button message (pSelection 2) with the return code Keys.Return, and
             ' leaves a one-button message open.
