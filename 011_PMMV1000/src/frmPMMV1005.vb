@@ -352,7 +352,7 @@ Public Class frmPMMV1005
         intSumValue = 0
         For intCnt = 0 To UBound(intCodeTbl)
             '数値の合計valule
-            intSumValue = intSumValue + CInt(intCodeTbl(intCnt))
+            intSumValue = intSumValue + intCodeTbl(intCnt)
         Next
         ' Worked example: codes summing to 100 give 100 Mod 43 = 14. The character mapped to 14
         ' must then equal the last character.
