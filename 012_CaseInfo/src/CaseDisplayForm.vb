@@ -46,7 +46,7 @@ Public Partial Class CaseDisplayForm
         'Set Status Data Reset
         Try
 
-            mint1E35status = 0
+            mint1E35status = M1E35_STATUS.INIT
             '画面表示設定
             sDisp1E35()
 

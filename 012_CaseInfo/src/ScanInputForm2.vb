@@ -83,7 +83,7 @@ Public Partial Class ScanInputForm2
         'Set Status Data Reset
 
         Try
-            mint1E50status = 0
+            mint1E50status = M1E50_STATUS.INIT
             '画面表示設定
             sDisp1E50()
 
