@@ -39,7 +39,7 @@ Public Class LabelPrintForm
 
         Try
 
-            mint7050status = 0             'ステータスフラグに0をセット
+            mint7050status = M7050_STATUS.INIT             'ステータスフラグに0をセット
 
             sDisp7050()
 

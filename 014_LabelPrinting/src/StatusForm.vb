@@ -71,7 +71,7 @@ Public Class StatusForm
         End If
         Try
             ''共通処理
-            mint7013status = 0
+            mint7013status = M7013_STATUS.INIT
             ' Exceptions from the title and name display are caught here, so the form still opens
             ' if they fail.
             Call Me.sDisp7013()
