@@ -49,9 +49,7 @@ Public Class CartonLabelForm2
     Private Sub frm2035_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Dim intRetCod As Integer
         Dim intNumOfPkg As Integer
-        Dim EvtArg As [Enum]
-        EvtArg = e.KeyCode
-        Select Case EvtArg.ToString
+        Select Case e.KeyCode.ToString
             Case Keys.Return.ToString()
                 intRetCod = fDemotePackCJ(intNumOfPkg)
                 If intRetCod = -1 Then
