@@ -185,7 +185,7 @@ Public Class CancelPackForm
     Private Sub frm7E55_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 
         ' The key is matched by its Keys enum name; Enter is Keys.Return.ToString().
-        Dim key As String = CType(e.KeyCode, Keys).ToString()
+        Dim key As String = e.KeyCode.ToString()
         Dim intChk As Integer
 
         Select Case key

@@ -34,7 +34,7 @@ Public Class LabelPrintForm
         ' The layout is drawn for a 478-pixel-wide client area; a 240-pixel-wide screen gets
         ' VGAtoQVGA before anything is shown.
         If (System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width = 240) Then
-            VGAtoQVGA(CType(Me, Control))
+            VGAtoQVGA(Me)
         End If
 
         Try
