@@ -126,7 +126,7 @@ Public Class PaletteCancelForm
             ' with the next table.
             Try
                 Do
-                    oneRecord = CType(tmpStr(intRecNo), Dictionary(Of String, String))
+                    oneRecord = tmpStr(intRecNo)
                     Dim strItemGrVal As String
                     strItemGrVal = Nothing
 
@@ -173,7 +173,7 @@ Public Class PaletteCancelForm
         If tmpStr.Count > 0 Then
             Try
                 Do
-                    oneRecord = CType(tmpStr(intRecNo2), Dictionary(Of String, String))
+                    oneRecord = tmpStr(intRecNo2)
                     Dim strItemGrVal As String
                     strItemGrVal = Nothing
 
