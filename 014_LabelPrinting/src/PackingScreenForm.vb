@@ -118,7 +118,7 @@ Public Class PackingScreenForm
     Private Function fProcInput(ByVal pstrInput As String) As Integer
         Dim blComplete As Boolean
         Dim efcCnt As Integer
-        Dim interations As Integer
+        Dim intRet As Integer
         Dim counter As Integer
         Dim strKey(2) As String
         Dim strWKKey(2) As String
@@ -278,10 +278,10 @@ Public Class PackingScreenForm
 
                                 'Stockから取得
                                 mintRow = i
-                                interations = fSearchStock2("PKCP1")
+                                intRet = fSearchStock2("PKCP1")
                                 ' One failing line stops the scan with result -1. Lines processed
                                 ' earlier in this loop keep their database updates.
-                                If interations = -1 Then
+                                If intRet = -1 Then
                                     Exit Try
                                 End If
 
@@ -327,8 +327,8 @@ Public Class PackingScreenForm
             ' fUpdateHTCTRL fails. That failure only shows a message.
             If blComplete = True Then
                 Me.mint7014status = M7014_STATUS.DONE
-                interations = fUpdateHTCTRL()
-                If interations = -1 Then
+                intRet = fUpdateHTCTRL()
+                If intRet = -1 Then
                     MessageBox.Show("    Push 1", "DB Error", _
                 MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
                 End If
