@@ -79,11 +79,7 @@ Public Class frmPMMV2010
 
     Private Sub btScanLib_OnScan(ByVal result As String)
 
-        Dim strInp As String
-
-        strInp = result
-
-        wfBarcodeMain(strInp)
+        wfBarcodeMain(result)
 
     End Sub
 

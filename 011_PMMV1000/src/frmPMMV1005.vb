@@ -91,12 +91,9 @@ Public Class frmPMMV1005
     ' 作成：2010/8/12
     '========================================================================================
     Private Sub btScanLib_OnScan(ByVal result As String)
-        Dim strResult As String
-        '検出スレッドからの値をトップのスレッドにコピー
-        strResult = result
         ' The Boolean result is dropped. Every outcome is carried by mintStatus and gintStatus
         ' instead.
-        wfBarcodeMain(strResult)
+        wfBarcodeMain(result)
 
     End Sub
     '=========================================================================================

@@ -86,8 +86,7 @@ Public Class frmPMMV1010
 
 #Region "メイン"
     Private Sub btScanLib_OnScan(ByVal result As String)
-        Dim Str As String = result
-        wfBarcodeMain(Str)
+        wfBarcodeMain(result)
 
     End Sub
 

@@ -137,11 +137,9 @@ Public Class frmPMMV1015
     '*************************************************************
     '
     Private Sub btScanLib_OnScan(ByVal result As String)
-        Dim strTmp As String
-        strTmp = result
         ' The Boolean result of wfBarcodeMain is not used here. The outcome travels through
         ' mintStatus and gintStatus.
-        Call wfBarcodeMain(strTmp)          'btScanLibから返ってくる
+        Call wfBarcodeMain(result)          'btScanLibから返ってくる
     End Sub
 
     '

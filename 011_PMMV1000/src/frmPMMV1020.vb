@@ -113,10 +113,8 @@ Public Class frmPMMV1020
     ''' <param name="result"></param>
     ''' <remarks></remarks>
     Private Sub btScanLib_OnScan(ByVal result As String)
-        Dim strResult As String
-        strResult = result
         '入力値チェック処理
-        If Not wfBarcodeMain(strResult) Then
+        If Not wfBarcodeMain(result) Then
             Exit Sub
         End If
 
