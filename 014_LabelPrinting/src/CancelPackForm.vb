@@ -103,23 +103,23 @@ Public Class CancelPackForm
             '*** ﾊﾟﾚｯﾄ管理テーブルを読込む ***
             tmpStr = dbClient.Query("SELECT * FROM PACKCP WHERE " & strWhere)
 
-            Dim toStr As New Dictionary(Of String, String)
-            Dim variable As String = ""         '文字列変数
+            Dim tmpDic As New Dictionary(Of String, String)
+            Dim strRowItemGr As String = ""         '文字列変数
             Dim i1 As Integer = 0
             ' Without this check an empty result would make tmpStr(0) throw.
             If tmpStr.Count > 0 Then
                 Do
-                    toStr = tmpStr(i1)
+                    tmpDic = tmpStr(i1)
 
                     Dim strItemGr As String = Nothing
 
-                    If toStr.TryGetValue("ItemGr", strItemGr) Then
-                        variable = RTrim(strItemGr)
+                    If tmpDic.TryGetValue("ItemGr", strItemGr) Then
+                        strRowItemGr = RTrim(strItemGr)
                     End If
 
                     ' A row is deleted only when its right-trimmed group equals strItemGr exactly;
                     ' the first mismatch ends the pass.
-                    If marrColumnsData(0) = RTrim(variable) Then
+                    If marrColumnsData(0) = RTrim(strRowItemGr) Then
                         ' Each call gets the whole strWhere, not a key for this row.
                         retInt = modPublicCALNOREX.fDeletePackCP("DEL01", strWhere)
                     Else
@@ -142,21 +142,21 @@ Public Class CancelPackForm
             tmpStr = dbClient.Query("SELECT * FROM PACKCJ WHERE " & strWhere)
 
             ' The same strWhere is reused, so PACKCJ must have the same column names as PACKCP.
-            toStr = New Dictionary(Of String, String)
-            variable = ""
+            tmpDic = New Dictionary(Of String, String)
+            strRowItemGr = ""
             i1 = 0
 
             If tmpStr.Count > 0 Then
                 Do
-                    toStr = tmpStr(i1)
+                    tmpDic = tmpStr(i1)
 
                     Dim strItemGr As String = Nothing
 
-                    If toStr.TryGetValue("ItemGr", strItemGr) Then
-                        variable = RTrim(strItemGr)
+                    If tmpDic.TryGetValue("ItemGr", strItemGr) Then
+                        strRowItemGr = RTrim(strItemGr)
                     End If
 
-                    If marrColumnsData(0) = RTrim(variable) Then
+                    If marrColumnsData(0) = RTrim(strRowItemGr) Then
                         retInt = modPublicCALNOREX.fDeletePackCJ("DEL02", strWhere)
                     Else
                         Exit Do
