@@ -928,7 +928,7 @@ Module modPublicMakeAP
         Dim dbPartID As String
         Dim dbCItemCode As String
         Dim dbLctn As String
-        Dim dbD01 As String
+        Dim dbDisplayItem As String
         Dim dbBunkatuJ As String
         Dim intSerial As Integer
         Dim tmpLng As Long
@@ -973,7 +973,7 @@ Module modPublicMakeAP
         dbCartonNo = "" : dbItemID = "" : dbItemCode = "" : dbLctn = ""
         dbPartID = "" : dbMsc = ""
         dbPnt = "" : dbTrm = "" : dbCartonFrom = ""
-        dbCItemCode = "" : dbD01 = "" : dbBunkatuJ = ""
+        dbCItemCode = "" : dbDisplayItem = "" : dbBunkatuJ = ""
 
 
         intPackPlanCnt = 0
@@ -1063,7 +1063,7 @@ Module modPublicMakeAP
                     End If
 
                     If workDictPack.TryGetValue("DisplayItem", ValuePack) Then
-                        dbD01 = RTrim(ValuePack)
+                        dbDisplayItem = RTrim(ValuePack)
                     End If
 
                     If workDictPack.TryGetValue("BunkatuJ", ValuePack) Then
@@ -1109,7 +1109,7 @@ Module modPublicMakeAP
                                 pstrctPackAP(intPackAPCnt).Serial = CStr(intSerial).PadLeft(6, "0")
                                 pstrctPackAP(intPackAPCnt).TempSerial = CStr(intSerial).PadLeft(6, "0")
                                 pstrctPackAP(intPackAPCnt).ItemInCode = RTrim(dbCItemCode)
-                                pstrctPackAP(intPackAPCnt).ItemInCodeDisp = RTrim(dbD01)
+                                pstrctPackAP(intPackAPCnt).ItemInCodeDisp = RTrim(dbDisplayItem)
 
                                 pstrctPackAP(intPackAPCnt).PackQtyP = pstrctPackPlan(intPackPlanCnt).SPM_PackQtyP
                                 pstrctPackAP(intPackAPCnt).CartonType = pstrctPackPlan(intPackPlanCnt).SPM_CartonType
