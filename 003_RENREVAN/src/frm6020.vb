@@ -66,12 +66,9 @@ Public Class frm6020
             Exit Sub
         End If
 
-        Dim strDB As String
-        strDB = tmpCode
-
         ' fProcInput returns 0 for every handled outcome, rejected labels included, and
         ' mint6020status says which one; only a nonzero result means the record step failed.
-        retcode = fProcInput(RTrim(strDB))
+        retcode = fProcInput(RTrim(tmpCode))
 
         '処理
         If retcode = 0 Then

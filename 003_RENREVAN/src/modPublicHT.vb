@@ -207,9 +207,7 @@ Module modPublicHT
             CutAto = pstrData.Substring(pintCut)
 
             ' For example, pintCut 3 and "ABCDEF" give "ABC-DEF".
-            Dim test As String = CutMae & "-" & CutAto
-
-            fstrDivision = test
+            fstrDivision = CutMae & "-" & CutAto
 
         Catch ex As Exception
             sErrLog(gAppName, "fstrDivision", ex.ToString)

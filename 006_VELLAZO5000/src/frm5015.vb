@@ -177,11 +177,9 @@ exitFunction:
     Private Function fProcInput(ByVal pstrInput As String) As Integer
         fProcInput = -1
         If pstrInput.StartsWith("P") Then
-            Dim tmp As String = ""
             ' Only characters 2 to 11 are converted; the first character and everything from
             ' position 12 on are kept as scanned.
-            tmp = Mid(pstrInput, 1, 1) & fBackDispItem(Mid(pstrInput, 2, 10), True) & Mid(pstrInput, 12)
-            pstrInput = tmp
+            pstrInput = Mid(pstrInput, 1, 1) & fBackDispItem(Mid(pstrInput, 2, 10), True) & Mid(pstrInput, 12)
 
             If fUpdateStock("3", pstrInput) <> -1 Then
                 mint5015status = M5015_STATUS.DONE

@@ -201,9 +201,7 @@ Module modPublicHT
             Dim strBuff1, strBuff2 As String
             strBuff1 = pstrData.Substring(0, pintCut)
             strBuff2 = pstrData.Substring(pintCut)
-            Dim wstr As String = strBuff1 + "-" + strBuff2
-
-            Work = wstr
+            Work = strBuff1 + "-" + strBuff2
 
         Catch ex As System.Exception
             Call sErrLog(gAppName, "fstrDivision", ex.ToString())
