@@ -43,7 +43,7 @@ Public Class clsReg
         Dim pscName As String
         ' The reader opens before Try, so a missing or unreadable file throws to the caller
         ' instead of returning an empty string.
-        Dim IN_SAMPLE As System.IO.StreamReader = New StreamReader(pProFile)
+        Dim srIni As System.IO.StreamReader = New StreamReader(pProFile)
         Dim Param() As String
 
 
@@ -58,7 +58,7 @@ Public Class clsReg
 
             Do
 
-                lstrTmp = IN_SAMPLE.ReadLine()
+                lstrTmp = srIni.ReadLine()
                 ' At end of file ReadLine returns Nothing, which VB treats as equal to an
                 ' empty string, so Continue Do jumps to the loop test and the loop ends there.
                 If lstrTmp = String.Empty Then
@@ -79,12 +79,12 @@ Public Class clsReg
                     Continue Do
                 End If
                 If Param(0) = pKey And lblnFlg = True Then
-                    IN_SAMPLE.Close()
+                    srIni.Close()
                     Return Param(1)
                 End If
             Loop While lstrTmp IsNot Nothing
 
-            IN_SAMPLE.Close()
+            srIni.Close()
             ' Reached only when no matching key was found; lszKey is still empty here.
             Return lszKey
         Catch ex As Exception
