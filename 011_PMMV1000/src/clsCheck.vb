@@ -216,16 +216,16 @@ Public Class clsCheck
 
                 ' The result of fParamShow is zero-padded to three characters, so "7" becomes
                 ' "007". PadLeft does not truncate longer results.
-                strCountry = gclsPub.fParamShow(strCountry_value.ToString(), clsPublic.SHOW_PARAM.Num, 0, 0).PadLeft(3, "0")
+                strCountry = gclsPub.fParamShow(strCountry_value, clsPublic.SHOW_PARAM.Num, 0, 0).PadLeft(3, "0")
                 Dim strUser As String
-                strUser = strWorkEmplCode_value.ToString()
+                strUser = strWorkEmplCode_value
                 ' These fields are copied whenever a row exists, before the country is examined.
-                clsPublicHT.PPHT_STR.strSectionID = SectionID_value.ToString()
-                clsPublicHT.PPHT_STR.strSection = Section_value.ToString()
-                clsPublicHT.PPHT_STR.strCstmid = Cstmid_value.ToString()
-                clsPublicHT.PPHT_STR.strCstmCode = CstmCode_value.ToString()
-                clsPublicHT.PPHT_STR.strPackType = PackType_value.ToString()
-                clsPublicHT.PPHT_STR.strIP = HTIP_value.ToString()
+                clsPublicHT.PPHT_STR.strSectionID = SectionID_value
+                clsPublicHT.PPHT_STR.strSection = Section_value
+                clsPublicHT.PPHT_STR.strCstmid = Cstmid_value
+                clsPublicHT.PPHT_STR.strCstmCode = CstmCode_value
+                clsPublicHT.PPHT_STR.strPackType = PackType_value
+                clsPublicHT.PPHT_STR.strIP = HTIP_value
 
 
                 '読み込んだデータより国コードをセット
@@ -447,7 +447,7 @@ Public Class clsCheck
                 End If
                 ' The title is stored even when the Title column is absent, in which case it is
                 ' empty.
-                clsPublicHT.PPHT_STR.strTitle = Title_value.ToString()
+                clsPublicHT.PPHT_STR.strTitle = Title_value
             Else
                 Exit Function
             End If
@@ -573,7 +573,7 @@ Public Class clsCheck
                 If value.TryGetValue("EmplName", _temp) Then
                     EmplName_value = RTrim(_temp)
                 End If
-                clsPublicHT.PPHT_STR.strUserName = EmplName_value.ToString()
+                clsPublicHT.PPHT_STR.strUserName = EmplName_value
                 blnUser = True
             End If
 
