@@ -146,7 +146,7 @@ Module Module1
     '===================================================================================
     Private Function sGetIni() As Boolean
 
-        Dim intRet As Boolean = False
+        Dim blnRet As Boolean = False
         Dim ret As String = Nothing
 
         '◆プログラムIDを取得する
@@ -157,9 +157,9 @@ Module Module1
 
         End If
 
-        intRet = True
+        blnRet = True
 
-        Return intRet
+        Return blnRet
 
     End Function
 

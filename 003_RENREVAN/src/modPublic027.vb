@@ -625,7 +625,7 @@ Module modPublic027
 
         wintRecCnt = 1
 
-        Dim intEndFlag As Boolean = False
+        Dim blnEndFlag As Boolean = False
 
         Try
             'Write a values of each LABEL fields from obtained values above.
@@ -773,7 +773,7 @@ Module modPublic027
                                             ' the serial shown is the plan serial.
                                             gstrctPPDispPart.strSerial = RTrim(strPlanSerial)
                                             fSearchPackCP4Delv = 0
-                                            intEndFlag = True
+                                            blnEndFlag = True
                                         End If
 
                                     End If

@@ -169,17 +169,17 @@ Public Class LocationScanForm
     ''' <remarks></remarks>
     Private Sub sDisp1015()
 
-        Dim lngScanCnt As String
+        Dim strScanCnt As String
 
         ' The declaration is a String, so with Option Strict Off the count is converted here and
         ' compared numerically below.
-        lngScanCnt = gstrctS1000.lngCntItem 'SCAN数
+        strScanCnt = gstrctS1000.lngCntItem 'SCAN数
 
         '**場所出し**
         '場所
         wfLocation.Text = fstrDivision(2, gstrctS1000.strLocation)
 
-        If lngScanCnt = 0 Then
+        If strScanCnt = 0 Then
             wfPart.Text = ""
         Else
             'PartNo
@@ -193,7 +193,7 @@ Public Class LocationScanForm
         '通番
         wfSerial.Text = gstrctS1000.strSerialNo
         'SCAN数（実数）
-        wfPut.Text = lngScanCnt.PadLeft(5)
+        wfPut.Text = strScanCnt.PadLeft(5)
 
     End Sub
 

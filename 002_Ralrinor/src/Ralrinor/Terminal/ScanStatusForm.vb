@@ -174,7 +174,7 @@ Public Class ScanStatusForm
         ' 0 means the scan was handled and mint4010status holds the outcome; -1 stays only if an
         ' exception is caught before the first status is set, and the caller then shows the DB
         ' Error box.
-        Dim blnRet As Integer = -1 'False
+        Dim intRet As Integer = -1 'False
 
         Dim strDB() As String = New String(3) {}
         Dim strValue() As String = New String(3) {}
@@ -186,11 +186,11 @@ Public Class ScanStatusForm
             ' but not for OCSHUTDOWN.
             If RTrim(pstrInput) = "OCMENUBACK" Then
                 mint4010status = M4010_STATUS.MENUBACK
-                blnRet = 0
+                intRet = 0
                 Exit Try
             ElseIf pstrInput = "OCSHUTDOWN" Then
                 mint4010status = M4010_STATUS.SHUTDOWN
-                blnRet = 0
+                intRet = 0
                 Exit Try
             End If
 
@@ -199,12 +199,12 @@ Public Class ScanStatusForm
                 ' first letter is reported as NOTT rather than as an error.
                 If pstrInput.Length <> 9 Then
                     mint4010status = M4010_STATUS.NOTT
-                    blnRet = 0
+                    intRet = 0
                     Exit Try
                 End If
             Else
                 mint4010status = M4010_STATUS.NOTT
-                blnRet = 0
+                intRet = 0
                 Exit Try
             End If
 
@@ -234,14 +234,14 @@ Public Class ScanStatusForm
                 gstrctP4000.strLctnStart = tmpLctn
             ElseIf tmpStr.Count = 0 Then
                 mint4010status = M4010_STATUS.NOTEXIST
-                blnRet = 0
+                intRet = 0
                 Exit Try
             Else
                 Exit Try
             End If
 
             mint4010status = M4010_STATUS.DONE
-            blnRet = 0
+            intRet = 0
 
             strDB(0) = "CenterCode"
             strDB(1) = "Bhk"
@@ -293,7 +293,7 @@ Public Class ScanStatusForm
 
             ElseIf tmpStr.Count = 0 Then
                 mint4010status = M4010_STATUS.NOTEXIST
-                blnRet = 0
+                intRet = 0
                 Exit Try
             Else
                 Exit Try
@@ -302,7 +302,7 @@ Public Class ScanStatusForm
         Catch ex As System.Exception
             sErrLog(gAppName, "fProcInput", ex.ToString)
         End Try
-        Return blnRet
+        Return intRet
 
     End Function
 

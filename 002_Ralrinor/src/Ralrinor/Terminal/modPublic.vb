@@ -642,7 +642,7 @@ ErrCatch:
     End Function
 
     Public Function fchk_HanZenString(ByVal PIstrChkstr As String, ByVal PIintChktype As Integer) As Integer
-        Dim strChk As Integer
+        Dim intChk As Integer
         Dim strSjis As System.Text.Encoding
         Dim intLen As Integer
         Dim intByte As Integer
@@ -657,19 +657,19 @@ ErrCatch:
         Select Case PIintChktype
             Case 0
                 If intByte = intLen Then
-                    strChk = 0
+                    intChk = 0
                 Else
-                    strChk = 1
+                    intChk = 1
                 End If
             Case 1
                 If intByte = intLen * 2 Then
-                    strChk = 0
+                    intChk = 0
                 Else
-                    strChk = 1
+                    intChk = 1
                 End If
         End Select
 
-        fchk_HanZenString = strChk
+        fchk_HanZenString = intChk
 
     End Function
 
