@@ -56,7 +56,7 @@ namespace BtLib
 		unsafe private static void * grow( void * p, int count, int size )
 		{
 			p = Module.realloc( p, (uint)( ( count + 1 ) * size ) );
-			if( p == (void*)0 )
+			if( p == null )
 				throw new BtLib.Exception( Exception.Errors.OutOfMemroy );
 			Module.memset( (sbyte*)p + count * size, 0, (uint)size );
 			return p;
