@@ -205,7 +205,7 @@ JUMP_fOpenDB:
 
             If mIntStatus <> 0 Then
                 ' Covers not-found and end-of-file too; ErrNo stays 0 for these.
-                mBtriveStatus = CInt(mIntStatus)
+                mBtriveStatus = mIntStatus
                 mErrFile = pstrTbl
             End If
 
@@ -265,7 +265,7 @@ Jump_fOpenRecord:
             mIntStatus = mRecord2.Read(pintMode)
 
             If mIntStatus <> 0 Then
-                mBtriveStatus = CInt(mIntStatus)
+                mBtriveStatus = mIntStatus
                 mErrFile = pstrTbl
             End If
 
@@ -325,7 +325,7 @@ Jump_fOpenRecord:
             If mIntStatus <> 0 Then
                 mRecord.Close()
                 mRecord = Nothing
-                mBtriveStatus = CInt(mIntStatus)
+                mBtriveStatus = mIntStatus
                 mErrFile = pstrTbl
                 Exit Function
             End If
@@ -376,7 +376,7 @@ Jump_fInsRecord:
             If mIntStatus <> 0 Then
                 mRecord.Close()
                 mRecord = Nothing
-                mBtriveStatus = CInt(mIntStatus)
+                mBtriveStatus = mIntStatus
                 mErrFile = pstrTbl
                 Exit Function
             End If
@@ -457,7 +457,7 @@ Jump_fInsRecord:
                 mIntStatus = mRecord.Write(Operation.Update)
                 ' The raw status is kept before mapping, so callers can tell which failure
                 ' occurred.
-                mBtriveStatus = CInt(mIntStatus)
+                mBtriveStatus = mIntStatus
 
                 ' 80, 84 and 85 end the same way as any other nonzero status: 84, for example,
                 ' returns DB_ERROR with BtriveStatus "84".
@@ -542,7 +542,7 @@ Jump_fUpdRecords:
 
                 'レコード更新
                 mIntStatus = mRecord.Write(Operation.Update)
-                mBtriveStatus = CInt(mIntStatus)
+                mBtriveStatus = mIntStatus
 
                 If mIntStatus = 80 OrElse mIntStatus = 84 OrElse mIntStatus = 85 Then
                     mIntStatus = -1
@@ -642,11 +642,11 @@ Jump_fUpdRecords:
             If mIntStatusLast <> 9 Then mIntStatus = mRecord.Delete
             ' If the read returned 9, mIntStatus still holds the Open status and nothing is
             ' deleted.
-            mBtriveStatus = CInt(mIntStatus)
+            mBtriveStatus = mIntStatus
 
             If mIntStatus <> 0 Then
                 ' Unlike the other calls, a failed delete also puts the raw status in ErrNo.
-                mErrNo = CInt(mIntStatus)
+                mErrNo = mIntStatus
                 mIntStatus = -1
                 mErrFile = pstrTbl
             End If
