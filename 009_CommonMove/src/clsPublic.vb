@@ -870,8 +870,8 @@ Public Class clsPublic
                 Dim lngText As Long
                 Dim strText As String
                 ' "0042" becomes "42".
-                lngText = CType(Convert.ToInt64(CType(obj, Windows.Forms.TextBox).Text), Long)
-                strText = CType(Convert.ToString(lngText), String)
+                lngText = Convert.ToInt64(CType(obj, Windows.Forms.TextBox).Text)
+                strText = Convert.ToString(lngText)
                 CType(obj, Windows.Forms.TextBox).Text = strText
             Else
                 fCheckIntZeroSupless = False
@@ -901,8 +901,8 @@ Public Class clsPublic
             If fCheckInt(obj, min, max) = True Then
                 Dim lngText As Long
                 Dim strText As String
-                lngText = CType(Convert.ToInt64(CType(obj, Windows.Forms.TextBox).Text), Long)
-                strText = CType(Convert.ToString(lngText), String)
+                lngText = Convert.ToInt64(CType(obj, Windows.Forms.TextBox).Text)
+                strText = Convert.ToString(lngText)
                 ' A zero value leaves the box empty instead of showing "0".
                 If strText = "0" Then
                     CType(obj, Windows.Forms.TextBox).Text = ""
