@@ -101,7 +101,7 @@ Public Class CaseScanForm
         'まず、禁則文字のPチェック
         If Not (fCheckCode(strRead)) Then
             sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
-            fFnc_WrpMsg("E", CStr(G_CONST_MID_E5E86), "ND", 1)
+            fFnc_WrpMsg("E", G_CONST_MID_E5E86, "ND", 1)
             Exit Sub
         End If
 
@@ -118,12 +118,12 @@ Public Class CaseScanForm
                         "CALNOREX5E86", _
                         "C***********************", _
                         strRead)
-                    fFnc_WrpMsg("E", CStr(G_CONST_MID_E5E86), "ND", 1)
+                    fFnc_WrpMsg("E", G_CONST_MID_E5E86, "ND", 1)
                     Exit Sub
 
                 Case M5055_STATUS.DBLSCN
                     sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
-                    fFnc_WrpMsg("E", CStr(G_CONST_MID_E5E35), "ND", 1)
+                    fFnc_WrpMsg("E", G_CONST_MID_E5E35, "ND", 1)
                     Exit Sub
 
                 ' A match that still leaves cartons unscanned closes the screen with status 10.

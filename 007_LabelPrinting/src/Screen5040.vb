@@ -75,7 +75,7 @@ Public Class Screen5040
         ' A code that fails its check digit is refused with this warning.
         If fCheckCode(strScan) = False Then
             sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
-            fFnc_WrpMsg("E", CStr(G_CONST_MID_E5E25), "ND", 1)      'Txt E
+            fFnc_WrpMsg("E", G_CONST_MID_E5E25, "ND", 1)      'Txt E
             Exit Sub
         End If
 
@@ -89,15 +89,15 @@ Public Class Screen5040
                 Case M5040_STATUS.NOTCD
                     sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
                     sOutputLog(gstrctPicsIni.strOutput_CALNOREX, "CALNOREX5E25", "P*************************", strScan)
-                    fFnc_WrpMsg("E", CStr(G_CONST_MID_E5E25), "ND", 1)      'Txt E
+                    fFnc_WrpMsg("E", G_CONST_MID_E5E25, "ND", 1)      'Txt E
                 Case M5040_STATUS.NOTEXIST
                     sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
                     sOutputLog(gstrctPicsIni.strOutput_CALNOREX, "CALNOREX5E30", "P*************************", strScan)
-                    fFnc_WrpMsg("E", CStr(G_CONST_MID_E5E30), "ND", 1)      'Txt E
+                    fFnc_WrpMsg("E", G_CONST_MID_E5E30, "ND", 1)      'Txt E
                 Case M5040_STATUS.DSCAN
                     sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)
                     sOutputLog(gstrctPicsIni.strOutput_CALNOREX, "CALNOREX5E35", "P*************************", strScan)
-                    fFnc_WrpMsg("E", CStr(G_CONST_MID_E5E35), "ND", 1)      'Txt E
+                    fFnc_WrpMsg("E", G_CONST_MID_E5E35, "ND", 1)      'Txt E
                 Case M5040_STATUS.DONE
 
                     ' Unhook and disable the scanner before closing, so no later scan reaches this
@@ -223,7 +223,7 @@ Public Class Screen5040
 
             End Select
 
-            gstrctPPDisp.intNumOfScanned = CInt(scan_count)
+            gstrctPPDisp.intNumOfScanned = scan_count
 
             'Check package
             If gstrctPPDisp.intNumOfPkg - gstrctPPDisp.intNumOfScanned < 6 Then

@@ -2309,7 +2309,7 @@ Err_chk:
         End If
 
         ' Days are 1-based and the table is 0-based, hence the minus one.
-        fDayToShorten = strShort(CType(intDate, Integer) - 1)
+        fDayToShorten = strShort(intDate - 1)
 
     End Function
 

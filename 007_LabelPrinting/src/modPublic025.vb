@@ -1740,7 +1740,7 @@ Module modPublic025
             End If
             ' The result is padded to 6 digits, e.g. 11 becomes "000011". PadLeft does not cut, so
             ' a value above 999999 stays 7 digits.
-            strWKQty = CType(strWKQty, String).PadLeft(6, "0")
+            strWKQty = strWKQty.PadLeft(6, "0")
 
 
             '検索テンポラリーの初期化

@@ -187,7 +187,7 @@ Module modPublicHT
             where = "HTNumber = '" & Replace(gstrctKDHT.strHdNo, "'", "''") & "'"
             tmpStr = dbClient.Query("SELECT * FROM HTCTRL WHERE " & where)
             If tmpStr.Count <= 0 Then
-                Call fFnc_WrpMsg("S", CStr(G_CONST_MID_S0010), "001")   '登録されていません。
+                Call fFnc_WrpMsg("S", G_CONST_MID_S0010, "001")   '登録されていません。
                 Exit Sub
             End If
 
