@@ -23,7 +23,7 @@ Public Class CartonDisplayForm
 
         Catch ex As Exception
             ' Status 20 marks a load failure, apart from the 7 and 8 set on Enter.
-            gintStatus = 20
+            gintStatus = G_STATUS_END
             sErrLog(gAppName, "CartonDisplayForm_Load", ex.ToString())
             Me.Close()
         End Try

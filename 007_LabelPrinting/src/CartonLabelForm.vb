@@ -16,7 +16,7 @@ Public Class CartonLabelForm
             sDisp5026()
             sMain()
         Catch ex As Exception
-            gintStatus = 20
+            gintStatus = G_STATUS_END
             modPublic.sErrLog(gAppName, "frm5026_Load", ex.ToString)
             Me.Close()
         End Try

@@ -14,7 +14,7 @@ Public Class CartonLabelForm2
             sMain()
         Catch ex As Exception
             ' Sets the failure status before closing so the caller sees it.
-            gintStatus = 20
+            gintStatus = G_STATUS_END
             Call sErrLog(gAppName, "frm5E50_Load", ex.ToString)
             Me.Close()
         End Try

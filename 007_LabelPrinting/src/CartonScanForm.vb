@@ -30,7 +30,7 @@ Public Class CartonScanForm
             Case "F1"
             Case "F2"
                 ' F2 closes with status 20, the same value set for the shutdown code.
-                gintStatus = 20
+                gintStatus = G_STATUS_END
                 Me.Close()
                 Exit Sub
         End Select
@@ -97,7 +97,7 @@ Public Class CartonScanForm
                     Me.Close()
                 Case M5010_STATUS.SHUTDOWN ' * シャットダウン
                     sFinishApp()
-                    gintStatus = 20
+                    gintStatus = G_STATUS_END
                     Me.Close()
                 Case M5010_STATUS.NOTI ' * 中味・Ｚ事前検品
                     Call sBeepSound(BEEP_TYPE.Pattern1, BEEP_SELECTION.NG)

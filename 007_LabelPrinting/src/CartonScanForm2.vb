@@ -24,7 +24,7 @@ Public Class CartonScanForm2
 
             Case "F1"
             Case "F2"
-                gintStatus = 20
+                gintStatus = G_STATUS_END
                 Me.Close()
         End Select
     End Sub
@@ -44,7 +44,7 @@ Public Class CartonScanForm2
 
         Catch ex As System.Exception
 
-            gintStatus = 20
+            gintStatus = G_STATUS_END
 
             sErrLog(modConst.gAppName, _
                     Reflection.MethodInfo.GetCurrentMethod.Name, _

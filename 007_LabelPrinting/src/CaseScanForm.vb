@@ -47,7 +47,7 @@ Public Class CaseScanForm
         Select Case e.KeyCode.ToString
             Case "F1"
             Case "F2"
-                gintStatus = 20
+                gintStatus = G_STATUS_END
                 Me.Close()
         End Select
 
@@ -70,7 +70,7 @@ Public Class CaseScanForm
 
         Catch ex As Exception
             ' Any failure while loading closes the screen with status 20, the same status F2 sets.
-            gintStatus = 20
+            gintStatus = G_STATUS_END
             sErrLog(gAppName, "frm5055_Load", ex.ToString)
             Me.Close()
         End Try

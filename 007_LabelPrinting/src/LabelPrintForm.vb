@@ -44,7 +44,7 @@ Public Class LabelPrintForm
             Case "F2"
 
                 ' F2 leaves with status 20, the same value a failed load sets.
-                gintStatus = 20
+                gintStatus = G_STATUS_END
                 Me.Close()
 
             Case Else
@@ -69,7 +69,7 @@ Public Class LabelPrintForm
             '
 
         Catch ex As Exception
-            gintStatus = 20
+            gintStatus = G_STATUS_END
             Call sErrLog(gAppName, "LabelPrintForm_Load", ex.ToString)
             Me.Close()
             Exit Sub

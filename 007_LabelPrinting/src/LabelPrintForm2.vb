@@ -37,7 +37,7 @@ Public Class LabelPrintForm2
 
             Case "F2"
                 'MENU
-                gintStatus = 20
+                gintStatus = G_STATUS_END
                 Me.Close()
 
             Case Else
@@ -63,7 +63,7 @@ Public Class LabelPrintForm2
         Catch ex As Exception
 
             ' The same status as the F2 menu key, so a load failure returns to the menu.
-            gintStatus = 20
+            gintStatus = G_STATUS_END
 
             sErrLog(gAppName, _
                     "frm2E80_Load", _

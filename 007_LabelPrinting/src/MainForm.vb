@@ -24,7 +24,7 @@ Public Class MainForm
 
         Catch ex As Exception
             ' Any failure while loading is logged, sets status 20 and closes the form.
-            gintStatus = 20
+            gintStatus = G_STATUS_END
 
             sErrLog(gAppName, "MainForm_Load", ex.ToString)
             Me.Close()

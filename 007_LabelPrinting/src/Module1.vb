@@ -181,7 +181,7 @@ Module Module1
                         cfrm5E85.ShowDialog()
                         cfrm5E85.Dispose()
 
-                    Case 20
+                    Case G_STATUS_END
                         ' 20 is the only value that leaves the loop.
                         Exit Do
 

@@ -64,7 +64,7 @@ Public Class PackLabelForm
         Select Case e.KeyCode.ToString
             Case "F1"
             Case "F2" '初期画面へ
-                gintStatus = 20
+                gintStatus = G_STATUS_END
                 Close()
         End Select
     End Sub
@@ -82,7 +82,7 @@ Public Class PackLabelForm
 
             Call sMain()
         Catch ex As Exception
-            gintStatus = 20
+            gintStatus = G_STATUS_END
             sErrLog(gAppName, "PackLabelForm_Load", ex.ToString)
             Me.Close()
         End Try

@@ -39,7 +39,7 @@ Public Class PackPlanEntryForm
             '
         Catch ex As Exception
             ' A failure during load is logged, and the screen closes with status 20.
-            gintStatus = 20
+            gintStatus = G_STATUS_END
             Call sErrLog(gAppName, "PackPlanEntryForm_Load", ex.ToString)
             Me.Close()
             Exit Sub

@@ -28,7 +28,7 @@ Public Class PackageDisplayForm
 
         Catch exp As Exception
             ' Status 20 tells the caller that the screen failed while loading.
-            gintStatus = 20
+            gintStatus = G_STATUS_END
             Call sErrLog(gAppName, "frm5015_Load", exp.ToString)
             Me.Close()
         End Try

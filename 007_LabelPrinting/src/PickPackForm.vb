@@ -15,7 +15,7 @@ Public Class PickPackForm
             sMain()
         Catch ex
             ' Any load failure is logged and closes the form with status 20.
-            gintStatus = 20
+            gintStatus = G_STATUS_END
             sErrLog(gAppName, "PickPackForm_Load", ex.ToString)
             Me.Close()
         End Try

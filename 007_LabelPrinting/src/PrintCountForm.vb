@@ -26,7 +26,7 @@ Public Class PrintCountForm
         Select Case e.KeyCode.ToString
             Case "F1"
             Case "F2"
-                gintStatus = 20
+                gintStatus = G_STATUS_END
                 Call Me.Close()
                 Exit Sub
         End Select
@@ -42,7 +42,7 @@ Public Class PrintCountForm
             Call sMain()
 
         Catch ex As Exception
-            gintStatus = 20
+            gintStatus = G_STATUS_END
             Call sErrLog(gAppName, "frm5050_Load", ex.ToString)
             Call Me.Close()
         End Try

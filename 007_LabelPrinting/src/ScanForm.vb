@@ -114,7 +114,7 @@ Public Class ScanForm
                     sFinishApp()
 
                     ''オペレートシステムへ
-                    gintStatus = 20
+                    gintStatus = G_STATUS_END
                     Me.Close()
 
 
@@ -313,7 +313,7 @@ Proc_EXIT:
 
             Case "F2"
 
-                gintStatus = 20
+                gintStatus = G_STATUS_END
                 Me.Close()
 
         End Select

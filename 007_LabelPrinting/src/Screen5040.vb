@@ -39,7 +39,7 @@ Public Class Screen5040
             Case "F1"
             Case "F2"
                 ' F2 leaves with status 20, the same status used when loading fails.
-                gintStatus = 20
+                gintStatus = G_STATUS_END
                 Me.Close()
         End Select
     End Sub
@@ -59,7 +59,7 @@ Public Class Screen5040
             sMain()
 
         Catch oExcept As Exception
-            gintStatus = 20
+            gintStatus = G_STATUS_END
             Call sErrLog(gAppName, "Screen5040_Load", oExcept.ToString)
             Close()
         End Try

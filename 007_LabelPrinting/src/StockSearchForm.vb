@@ -26,7 +26,7 @@ Public Class StockSearchForm
         Try
             Call sMain()
         Catch ex As Exception
-            gintStatus = 20
+            gintStatus = G_STATUS_END
             sErrLog(gAppName, "StockSearchForm_Load", ex.ToString)
             Me.Close()
         End Try
