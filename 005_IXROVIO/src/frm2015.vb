@@ -7,9 +7,8 @@ Public Class frm2015
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' The handlers set and test mint2015status with integer literals equal to these members'
-    ''' positions (INIT = 0 through DONE = 14). Adding or reordering members breaks every Select
-    ''' Case and assignment unless the literals change with them.
+    ''' Outcome of the last scan, which btScanLib_OnScan reads from mint2015status after fProcInput
+    ''' returns 0.
     ''' </summary>
     Enum M2015_STATUS
         INIT
@@ -85,7 +84,7 @@ Public Class frm2015
             If fCheckCode(strReadData) = False Then
                 sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                 intRet = 0
-                mint2015status = 0
+                mint2015status = M2015_STATUS.INIT
             Else
                 intRet = fProcInput(strReadData)
             End If
@@ -94,38 +93,38 @@ Public Class frm2015
             ' passes to the startup form.
             If intRet = 0 Then
                 Select Case mint2015status
-                    Case 0 'M2015_STATUS.INIT
-                    Case 2 'M2015_STATUS.CANCEL
+                    Case M2015_STATUS.INIT
+                    Case M2015_STATUS.CANCEL
                         gintStatus = 2
                         Me.Close()
                         Return
-                    Case 4 'M2015_STATUS.NA
+                    Case M2015_STATUS.NA
                         sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                         sOutputLog(gstrctPicsIni.strOutput_RALRINOR, "RALRINOR2E30", "P*************************", strReadData)
-                    Case 5 'M2015_STATUS.NOLOC
+                    Case M2015_STATUS.NOLOC
                         sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                         sOutputLog(gstrctPicsIni.strOutput_RALRINOR, "RALRINOR2E35", gstrctP2000.strLctnStart, gstrctP2000.strLctnM)
-                    Case 6 'M2015_STATUS.NOSTATUS7
+                    Case M2015_STATUS.NOSTATUS7
                         sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                         sOutputLog(gstrctPicsIni.strOutput_RALRINOR, "RALRINOR2E37", gstrctP2000.strLctnStart, gstrctP2000.strLctnM)
-                    Case 7 'M2015_STATUS.NOSTATUS3
+                    Case M2015_STATUS.NOSTATUS3
                         sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                         sOutputLog(gstrctPicsIni.strOutput_RALRINOR, "RALRINOR2E38", gstrctP2000.strLctnStart, gstrctP2000.strLctnM)
-                    Case 8 'M2015_STATUS.NOSTATUS5
+                    Case M2015_STATUS.NOSTATUS5
                         sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                         sOutputLog(gstrctPicsIni.strOutput_RALRINOR, "RALRINOR2E39", gstrctP2000.strLctnStart, gstrctP2000.strLctnM)
                     ' Reached both after a successful save and when the start location is
                     ' rescanned with nothing counted.
-                    Case 9 'M2015_STATUS.LOCMATCHED
+                    Case M2015_STATUS.LOCMATCHED
                         gintStatus = 2
                         Me.Close()
                         Return
-                    Case 10 'M2015_STATUS.LOCUNMATCHED
+                    Case M2015_STATUS.LOCUNMATCHED
                         sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                         sOutputLog(gstrctPicsIni.strOutput_RALRINOR, "RALRINOR2E32", gstrctP2000.strLctnStart, gstrctP2000.strLctnM)
-                    Case 11 'M2015_STATUS.SECOND
+                    Case M2015_STATUS.SECOND
                         sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
-                    Case 12 'M2015_STATUS.PNOTEXIST
+                    Case M2015_STATUS.PNOTEXIST
                         sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
 
                         frmScan = New PartLabelForm
@@ -135,9 +134,9 @@ Public Class frm2015
                         frmScan.Dispose()
                         Exit Sub
 
-                    Case 13 'M2015_STATUS.SNOTEXIST
+                    Case M2015_STATUS.SNOTEXIST
                         sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
-                    Case 14 'M2015_STATUS.DONE
+                    Case M2015_STATUS.DONE
                         sUpdateScreen(strReadData)
                 End Select
             Else
@@ -178,7 +177,7 @@ Public Class frm2015
         Try
             ' RTrim lets a cancel label padded with trailing spaces still match.
             If RTrim(pstrInput) = "OCCANCEL" Then
-                mint2015status = 2
+                mint2015status = M2015_STATUS.CANCEL
                 Return 0
             End If
 
@@ -193,7 +192,7 @@ Public Class frm2015
                 ' logged as a mismatch and the scanned list is kept.
                 If gstrctP2000.strLctnStart = Mid(pstrInput, 5) Then
                     If mintCnt = 0 Then
-                        mint2015status = 9
+                        mint2015status = M2015_STATUS.LOCMATCHED
                         Return 0
                     Else
 
@@ -228,18 +227,18 @@ Public Class frm2015
 
                         Transaction.[End]()
 
-                        mint2015status = 9
+                        mint2015status = M2015_STATUS.LOCMATCHED
                         Return 0
                     End If
                 Else
-                    mint2015status = 10
+                    mint2015status = M2015_STATUS.LOCUNMATCHED
                     Return 0
                 End If
 
             ElseIf pstrInput.StartsWith("P") OrElse pstrInput.StartsWith("Z") OrElse pstrInput.StartsWith("D") Then
 
             Else
-                mint2015status = 4
+                mint2015status = M2015_STATUS.NA
                 Return 0
 
             End If
@@ -248,7 +247,7 @@ Public Class frm2015
             ' So only a label already accepted on this screen, identical in all characters, counts
             ' as a repeat.
             If CBool(mhtScanPart.Item(pstrInput)) = True Then
-                mint2015status = 11
+                mint2015status = M2015_STATUS.SECOND
                 Return 0
             End If
 
@@ -257,7 +256,7 @@ Public Class frm2015
             If pstrInput.Length() = 25 Then
                 gstrctP2000.strScanSerial = RTrim(Mid(pstrInput, 20))
             Else
-                mint2015status = 4
+                mint2015status = M2015_STATUS.NA
                 Return 0
 
             End If
@@ -273,19 +272,19 @@ Public Class frm2015
             If intRet = -1 Then
                 Exit Function
             ElseIf intRet = -2 Then
-                mint2015status = 13
+                mint2015status = M2015_STATUS.SNOTEXIST
                 Return 0
             ElseIf intRet = -3 Then
-                mint2015status = 5
+                mint2015status = M2015_STATUS.NOLOC
                 Return 0
             ElseIf intRet = -4 Then
-                mint2015status = 7
+                mint2015status = M2015_STATUS.NOSTATUS3
                 Return 0
             ElseIf intRet = -5 Then
-                mint2015status = 8
+                mint2015status = M2015_STATUS.NOSTATUS5
                 Return 0
             ElseIf intRet = -6 Then
-                mint2015status = 6
+                mint2015status = M2015_STATUS.NOSTATUS7
                 Return 0
             End If
 
@@ -296,7 +295,7 @@ Public Class frm2015
             ' Recorded only after every check passes, so a rejected label can be scanned again.
             mhtScanPart.Add(pstrInput, True)
 
-            mint2015status = 14
+            mint2015status = M2015_STATUS.DONE
             Return 0
 
         Catch ex As Exception
