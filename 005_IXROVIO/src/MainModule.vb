@@ -45,11 +45,11 @@ Module MainModule
                         Dim f2005 As New frm2005
                         f2005.ShowDialog()
                         f2005.Dispose()
-                    Case Status.LoginScan
+                    Case Status.LocationScan
                         Dim f2010 As New frm2010
                         f2010.ShowDialog()
                         f2010.Dispose()
-                    Case Status.LoginCheck
+                    Case Status.PutAwayCheck
                         Dim f2015 As New frm2015
                         f2015.ShowDialog()
                         f2015.Dispose()

@@ -25,8 +25,8 @@ Module POS
     Public Enum Status
         Initiate = 0            'frm2000
         ActivationScan = 1      'frm2005
-        LoginScan = 2           'frm2010
-        LoginCheck = 3          'frm2015
+        LocationScan = 2        'frm2010
+        PutAwayCheck = 3        'frm2015
         Registration = 4        'frm2020
         FinCurrentPrg = 5
     End Enum
