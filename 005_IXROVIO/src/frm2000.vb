@@ -49,7 +49,7 @@ Public Class frm2000
             errNumber = fGetCountry()
             If errNumber <> 0 Then
                 MessageBox.Show("Push 1        to return", "DB Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
-                gintStatus = 5
+                gintStatus = Status.FinCurrentPrg
                 Return  'プログラム終了
             End If
 
@@ -60,12 +60,12 @@ Public Class frm2000
             If errNumber = -2 Then
                 '該当するレコードがなかった場合
                 Call fFnc_WrpMsg("E", G_CONST_MID_E2E03, "ND", 1)
-                gintStatus = 5
+                gintStatus = Status.FinCurrentPrg
                 Return  'プログラム終了
             ElseIf errNumber <> 0 Then
                 'ＤＢエラーの場合
                 MessageBox.Show("Push 1        to return", "DB Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
-                gintStatus = 5
+                gintStatus = Status.FinCurrentPrg
                 Return  'プログラム終了
             End If
 
@@ -76,23 +76,23 @@ Public Class frm2000
                 ' DB error (-1) does.
                 If errNumber = 0 Then
                     'は、「プラン所作業登録[メイン]」をセットする
-                    gintStatus = 1
+                    gintStatus = Status.ActivationScan
                 ElseIf errNumber = -1 Then
                     'ＤＢエラーの場合
                     MessageBox.Show("Push 1        to return", "DB Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
-                    gintStatus = 5
+                    gintStatus = Status.FinCurrentPrg
                     Return  'プログラム終了
                 ElseIf errNumber = -2 Then
                     'レコードが見つからない場合
-                    gintStatus = 1
+                    gintStatus = Status.ActivationScan
                 End If
             Else
-                gintStatus = 1
+                gintStatus = Status.ActivationScan
             End If
 
         Catch ex As Exception
             ' Any exception during loading ends the program.
-            gintStatus = 5
+            gintStatus = Status.FinCurrentPrg
             sErrLog(gAppName, "frm2000_Load", ex.ToString)
             Exit Sub
 
@@ -433,10 +433,10 @@ Public Class frm2000
         Select Case e.KeyCode.ToString
 
             Case "ENT"
-                gintStatus = 1
+                gintStatus = Status.ActivationScan
             Case "F1"
             Case "F2"
-                gintStatus = 5
+                gintStatus = Status.FinCurrentPrg
             Case "F3"
             Case "F4"
         End Select

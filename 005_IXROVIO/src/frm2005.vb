@@ -61,7 +61,7 @@ Public Class frm2005
             End If
 
         Catch ex As Exception
-            gintStatus = 5
+            gintStatus = Status.FinCurrentPrg
             sErrLog(gAppName, "frm2005_Load", ex.ToString)
             Exit Sub
 
@@ -107,11 +107,11 @@ Public Class frm2005
             Select Case mint2005status
                 Case M2005_STATUS.INIT
                     'ﾒﾆｭｰ画面に復帰
-                    gintStatus = 2
+                    gintStatus = Status.LocationScan
                 Case M2005_STATUS.MENUBACK
                     'Finish
                     sFinishApp()
-                    gintStatus = 5
+                    gintStatus = Status.FinCurrentPrg
                 Case M2005_STATUS.NOTJ
                     'ＪＩＳ以外エラー
                     Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
@@ -126,9 +126,9 @@ Public Class frm2005
                     'マスタ未登録エラー
                     Call sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                 Case M2005_STATUS.DONE
-                    gintStatus = 2
+                    gintStatus = Status.LocationScan
             End Select
-            If gintStatus <> 1 Then Me.Close()
+            If gintStatus <> Status.ActivationScan Then Me.Close()
         Else
             'DB ERROR FRMへ
             MessageBox.Show("Push 1        to return", "DB Error", _
@@ -247,7 +247,7 @@ Public Class frm2005
             Case "F1"
             Case "F2"
                 ' F2 ends the program from the login screen.
-                gintStatus = 5
+                gintStatus = Status.FinCurrentPrg
                 Me.Close()
         End Select
     End Sub

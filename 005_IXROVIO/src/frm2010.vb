@@ -66,7 +66,7 @@ Public Class frm2010
 
         Catch Exc As Exception
             ' A load failure sets the same status value (5) as a shutdown scan.
-            gintStatus = 5
+            gintStatus = Status.FinCurrentPrg
             sErrLog(gAppName, "frm2010_Load", Exc.ToString)
         End Try
 
@@ -107,14 +107,14 @@ Public Class frm2010
                     Case M2010_STATUS.INIT
                         ' Status map: 1 returns to the menu, 2 stays on this screen, 3 goes to
                         ' quantity input, 5 ends the application.
-                        gintStatus = 2
+                        gintStatus = Status.LocationScan
 
                     Case M2010_STATUS.MENUBACK
-                        gintStatus = 1
+                        gintStatus = Status.ActivationScan
 
                     Case M2010_STATUS.SHUTDOWN
                         sFinishApp()
-                        gintStatus = 5
+                        gintStatus = Status.FinCurrentPrg
                     Case M2010_STATUS.NOTT
                         sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                         ' The log shows the expected pattern: a "T" followed by eight characters.
@@ -122,9 +122,9 @@ Public Class frm2010
                     Case M2010_STATUS.NOTEXIST
                         sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
                     Case M2010_STATUS.DONE
-                        gintStatus = 3
+                        gintStatus = Status.PutAwayCheck
                 End Select
-                If gintStatus <> 2 Then Me.Close()
+                If gintStatus <> Status.LocationScan Then Me.Close()
             Else
                 ' A nonzero result from fProcInput means a database lookup failure or an
                 ' exception.

@@ -95,7 +95,7 @@ Public Class frm2015
                 Select Case mint2015status
                     Case M2015_STATUS.INIT
                     Case M2015_STATUS.CANCEL
-                        gintStatus = 2
+                        gintStatus = Status.LocationScan
                         Me.Close()
                         Return
                     Case M2015_STATUS.NA
@@ -116,7 +116,7 @@ Public Class frm2015
                     ' Reached both after a successful save and when the start location is
                     ' rescanned with nothing counted.
                     Case M2015_STATUS.LOCMATCHED
-                        gintStatus = 2
+                        gintStatus = Status.LocationScan
                         Me.Close()
                         Return
                     Case M2015_STATUS.LOCUNMATCHED
