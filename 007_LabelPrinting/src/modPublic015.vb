@@ -57,14 +57,14 @@ Partial Module modPublic015
             strVal(0) = Replace(gstrctCALNOREX.strCenterCode, "'", "''")
             strVal(1) = Replace(gstrctCALNOREX.strSectionID, "'", "''")
             strVal(2) = Replace(gstrctCALNOREX.strSection, "'", "''")
-            Dim qClsry As String = ""
+            Dim strWhere As String = ""
 
-            qClsry = strKey(0) & " = '" & strVal(0) & "'"
-            qClsry = qClsry & " and " & strKey(1) & " = '" & strVal(1) & "'"
-            qClsry = qClsry & " and " & strKey(2) & " = '" & strVal(2) & "'"
+            strWhere = strKey(0) & " = '" & strVal(0) & "'"
+            strWhere = strWhere & " and " & strKey(1) & " = '" & strVal(1) & "'"
+            strWhere = strWhere & " and " & strKey(2) & " = '" & strVal(2) & "'"
 
 
-            tmpStr = dbClient.Query("SELECT * FROM SECTION" & " WHERE " & qClsry)
+            tmpStr = dbClient.Query("SELECT * FROM SECTION" & " WHERE " & strWhere)
 
             Dim dicStr = New Dictionary(Of String, String)
             Dim strHinmei As String = ""
@@ -337,14 +337,14 @@ Partial Module modPublic015
             strVal(2) = Replace(gstrctCALNOREX.strSection, "'", "''")
 
 
-            Dim qClsry As String = ""
+            Dim strWhere As String = ""
 
-            qClsry = strKey(0) & " = '" & strVal(0) & "'"
-            qClsry = qClsry & " and " & strKey(1) & " = '" & strVal(1) & "'"
-            qClsry = qClsry & " and " & strKey(2) & " = '" & strVal(2) & "'"
+            strWhere = strKey(0) & " = '" & strVal(0) & "'"
+            strWhere = strWhere & " and " & strKey(1) & " = '" & strVal(1) & "'"
+            strWhere = strWhere & " and " & strKey(2) & " = '" & strVal(2) & "'"
 
 
-            tmpStr = dbClient.Query("SELECT * FROM SECTION" & " WHERE " & qClsry)
+            tmpStr = dbClient.Query("SELECT * FROM SECTION" & " WHERE " & strWhere)
             Dim dicStr = New Dictionary(Of String, String)
             Dim strAccsess As String = ""
             Dim intCnt As Integer = 0
@@ -358,11 +358,11 @@ Partial Module modPublic015
                     'ロック中で同じロック状態の場合は更新しない
                     If Not (strAccsess = "L" And strAccsess = pstrLock) Then
                         '更新クエリ実行
-                        qClsry = ""
-                        qClsry = strKey(0) & " = '" & strVal(0) & "'"
-                        qClsry = qClsry & " and " & strKey(1) & " = '" & strVal(1) & "'"
-                        qClsry = qClsry & " and " & strKey(2) & " = '" & strVal(2) & "'"
-                        strQuery = "UPDATE SECTION SET Access='" & Replace(pstrLock, "'", "''") & "' WHERE " & qClsry
+                        strWhere = ""
+                        strWhere = strKey(0) & " = '" & strVal(0) & "'"
+                        strWhere = strWhere & " and " & strKey(1) & " = '" & strVal(1) & "'"
+                        strWhere = strWhere & " and " & strKey(2) & " = '" & strVal(2) & "'"
+                        strQuery = "UPDATE SECTION SET Access='" & Replace(pstrLock, "'", "''") & "' WHERE " & strWhere
                         affected_rows = dbClient.Execute(strQuery)
                         ' The WHERE clause covers every row with this section key, so one
                         ' successful update sets all of them and the loop stops. Zero affected
@@ -411,15 +411,15 @@ Partial Module modPublic015
             strVal(1) = Replace(gstrctCALNOREX.strSectionID, "'", "''")
             strVal(2) = Replace(gstrctCALNOREX.strSection, "'", "''")
 
-            Dim qClsry As String = ""
+            Dim strWhere As String = ""
 
-            qClsry = strKey(0) & " = '" & strVal(0) & "'"
-            qClsry = qClsry & " and " & strKey(1) & " = '" & strVal(1) & "'"
-            qClsry = qClsry & " and " & strKey(2) & " = '" & strVal(2) & "'"
+            strWhere = strKey(0) & " = '" & strVal(0) & "'"
+            strWhere = strWhere & " and " & strKey(1) & " = '" & strVal(1) & "'"
+            strWhere = strWhere & " and " & strKey(2) & " = '" & strVal(2) & "'"
 
             ' The unlock writes Access='F' to SECTION rows matching the section key. Zero matched
             ' rows counts as failure and returns False.
-            strQuery = "UPDATE SECTION SET Access='F' WHERE " & qClsry
+            strQuery = "UPDATE SECTION SET Access='F' WHERE " & strWhere
             affected_rows = dbClient.Execute(strQuery)
             If (affected_rows = 0) Then
                 Exit Function
@@ -463,14 +463,14 @@ Partial Module modPublic015
             strVal(1) = Replace(gstrctCALNOREX.strSectionID, "'", "''")
             strVal(2) = Replace(gstrctCALNOREX.strSection, "'", "''")
 
-            Dim qClsry As String = ""
+            Dim strWhere As String = ""
 
-            qClsry = strKey(0) & " = '" & strVal(0) & "'"
-            qClsry = qClsry & " and " & strKey(1) & " = '" & strVal(1) & "'"
-            qClsry = qClsry & " and " & strKey(2) & " = '" & strVal(2) & "'"
+            strWhere = strKey(0) & " = '" & strVal(0) & "'"
+            strWhere = strWhere & " and " & strKey(1) & " = '" & strVal(1) & "'"
+            strWhere = strWhere & " and " & strKey(2) & " = '" & strVal(2) & "'"
 
 
-            tmpStr = dbClient.Query("SELECT * FROM SECTION" & " WHERE " & qClsry)
+            tmpStr = dbClient.Query("SELECT * FROM SECTION" & " WHERE " & strWhere)
             ' tmpStrLoc1 refers to the same list as tmpStr, so fSearchSection2 sees these SECTION
             ' rows. A later query that reassigns tmpStr does not change tmpStrLoc1.
             tmpStrLoc1 = tmpStr
@@ -496,13 +496,13 @@ Partial Module modPublic015
                     'ロック中で同じロック状態の場合は更新しない
                     If Not (strAccsess = "L" And strAccsess = pstrLock) Then
                         '更新クエリ実行
-                        qClsry = ""
-                        qClsry = strKey(0) & " = '" & strVal(0) & "'"
-                        qClsry = qClsry & " and " & strKey(1) & " = '" & strVal(1) & "'"
-                        qClsry = qClsry & " and " & strKey(2) & " = '" & strVal(2) & "'"
+                        strWhere = ""
+                        strWhere = strKey(0) & " = '" & strVal(0) & "'"
+                        strWhere = strWhere & " and " & strKey(1) & " = '" & strVal(1) & "'"
+                        strWhere = strWhere & " and " & strKey(2) & " = '" & strVal(2) & "'"
                         ' Access and HtNo are written in one update, with HtNo taken from
                         ' gstrctKDHT.strHdNo.
-                        affected_rows = dbClient.Execute("UPDATE SECTION" & " SET Access='" & Replace(pstrLock, "'", "''") & "' , HtNo='" & Replace(gstrctKDHT.strHdNo, "'", "''") & "'" & " WHERE " & qClsry)
+                        affected_rows = dbClient.Execute("UPDATE SECTION" & " SET Access='" & Replace(pstrLock, "'", "''") & "' , HtNo='" & Replace(gstrctKDHT.strHdNo, "'", "''") & "'" & " WHERE " & strWhere)
                         If (affected_rows <> 0) Then
 
 
