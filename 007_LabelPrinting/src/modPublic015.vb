@@ -3902,8 +3902,8 @@ fExit:
         ' propagates to the caller's Catch.
         fSetPackCpValue = -1
 
-        Dim xkbPack As Dictionary(Of String, String)
-        xkbPack = New Dictionary(Of String, String)
+        Dim dicPackCP As Dictionary(Of String, String)
+        dicPackCP = New Dictionary(Of String, String)
         Dim strHandyNo As String = ""
         Dim strPicsType As String = ""
         Dim strCstmid As String = ""
@@ -3951,136 +3951,136 @@ fExit:
         ' Only locations, serials, part ID and quantity come from pstrctStock. With no rows, the
         ' array keeps what it held and 0 is still returned.
         If tmpStr_KEYCP1.Count > 0 Then
-            xkbPack = tmpStr_KEYCP1.Item(0)
+            dicPackCP = tmpStr_KEYCP1.Item(0)
             Dim str As String = Nothing
             ' A key absent from the row leaves that field as an empty string.
-            If xkbPack.TryGetValue("HandyNo", str) = True Then
+            If dicPackCP.TryGetValue("HandyNo", str) = True Then
                 strHandyNo = RTrim(str)
             End If
-            If xkbPack.TryGetValue("PicsType", str) = True Then
+            If dicPackCP.TryGetValue("PicsType", str) = True Then
                 strPicsType = RTrim(str)
             End If
-            If xkbPack.TryGetValue("Cstmid", str) = True Then
+            If dicPackCP.TryGetValue("Cstmid", str) = True Then
                 strCstmid = RTrim(str)
             End If
-            If xkbPack.TryGetValue("CstmCode", str) = True Then
+            If dicPackCP.TryGetValue("CstmCode", str) = True Then
                 strCstmCode = RTrim(str)
             End If
-            If xkbPack.TryGetValue("TrSectionId", str) = True Then
+            If dicPackCP.TryGetValue("TrSectionId", str) = True Then
                 strTrSectionId = RTrim(str)
             End If
-            If xkbPack.TryGetValue("TrSection", str) = True Then
+            If dicPackCP.TryGetValue("TrSection", str) = True Then
                 strTrSection = RTrim(str)
             End If
-            If xkbPack.TryGetValue("WKSumDate", str) = True Then
+            If dicPackCP.TryGetValue("WKSumDate", str) = True Then
                 strWKSumDate = RTrim(str)
             End If
-            If xkbPack.TryGetValue("ProductDate", str) = True Then
+            If dicPackCP.TryGetValue("ProductDate", str) = True Then
                 strProductDate = RTrim(str)
             End If
-            If xkbPack.TryGetValue("Shift", str) = True Then
+            If dicPackCP.TryGetValue("Shift", str) = True Then
                 strShift = RTrim(str)
             End If
-            If xkbPack.TryGetValue("Line", str) = True Then
+            If dicPackCP.TryGetValue("Line", str) = True Then
                 strLine = RTrim(str)
             End If
-            If xkbPack.TryGetValue("PackNo", str) = True Then
+            If dicPackCP.TryGetValue("PackNo", str) = True Then
                 strPackNo = RTrim(str)
             End If
-            If xkbPack.TryGetValue("ItemID", str) = True Then
+            If dicPackCP.TryGetValue("ItemID", str) = True Then
                 strItemID = RTrim(str)
             End If
-            If xkbPack.TryGetValue("ItemGr", str) = True Then
+            If dicPackCP.TryGetValue("ItemGr", str) = True Then
                 strItemGr = RTrim(str)
             End If
-            If xkbPack.TryGetValue("ItemCode", str) = True Then
+            If dicPackCP.TryGetValue("ItemCode", str) = True Then
                 strItemCode = RTrim(str)
             End If
-            If xkbPack.TryGetValue("ItemMCode", str) = True Then
+            If dicPackCP.TryGetValue("ItemMCode", str) = True Then
                 strItemMCode = RTrim(str)
             End If
-            If xkbPack.TryGetValue("ItemCodeDisp", str) = True Then
+            If dicPackCP.TryGetValue("ItemCodeDisp", str) = True Then
                 strItemCodeDisp = RTrim(str)
             End If
-            If xkbPack.TryGetValue("ItemInCode", str) = True Then
+            If dicPackCP.TryGetValue("ItemInCode", str) = True Then
                 strItemInCode = RTrim(str)
             End If
-            If xkbPack.TryGetValue("ItemInCodeDisp", str) = True Then
+            If dicPackCP.TryGetValue("ItemInCodeDisp", str) = True Then
                 strItemInCodeDisp = RTrim(str)
             End If
-            If xkbPack.TryGetValue("PackQtyJ", str) = True Then
+            If dicPackCP.TryGetValue("PackQtyJ", str) = True Then
                 strPackQtyJ = RTrim(str)
             End If
-            If xkbPack.TryGetValue("CaseQty", str) = True Then
+            If dicPackCP.TryGetValue("CaseQty", str) = True Then
                 strCaseQty = RTrim(str)
             End If
-            If xkbPack.TryGetValue("CenterCode", str) = True Then
+            If dicPackCP.TryGetValue("CenterCode", str) = True Then
                 strCenterCode = RTrim(str)
             End If
-            If xkbPack.TryGetValue("Bhk", str) = True Then
+            If dicPackCP.TryGetValue("Bhk", str) = True Then
                 strBhk = RTrim(str)
             End If
-            If xkbPack.TryGetValue("SortLctn1", str) = True Then
+            If dicPackCP.TryGetValue("SortLctn1", str) = True Then
                 strSortLctn1 = RTrim(str)
             End If
-            If xkbPack.TryGetValue("SortLctn2", str) = True Then
+            If dicPackCP.TryGetValue("SortLctn2", str) = True Then
                 strSortLctn2 = RTrim(str)
             End If
-            If xkbPack.TryGetValue("SortLctn3", str) = True Then
+            If dicPackCP.TryGetValue("SortLctn3", str) = True Then
                 strSortLctn3 = RTrim(str)
             End If
-            If xkbPack.TryGetValue("ScanDate", str) = True Then
+            If dicPackCP.TryGetValue("ScanDate", str) = True Then
                 strScanDate = RTrim(str)
             End If
-            If xkbPack.TryGetValue("ScanTime", str) = True Then
+            If dicPackCP.TryGetValue("ScanTime", str) = True Then
                 strScanTime = RTrim(str)
             End If
-            If xkbPack.TryGetValue("UserNo", str) = True Then
+            If dicPackCP.TryGetValue("UserNo", str) = True Then
                 strUserNo = RTrim(str)
             End If
-            If xkbPack.TryGetValue("StartDate", str) = True Then
+            If dicPackCP.TryGetValue("StartDate", str) = True Then
                 strStartDate = RTrim(str)
             End If
-            If xkbPack.TryGetValue("StartTime", str) = True Then
+            If dicPackCP.TryGetValue("StartTime", str) = True Then
                 strStartTime = RTrim(str)
             End If
-            If xkbPack.TryGetValue("EndDate", str) = True Then
+            If dicPackCP.TryGetValue("EndDate", str) = True Then
                 strEndDate = RTrim(str)
             End If
-            If xkbPack.TryGetValue("EndTime", str) = True Then
+            If dicPackCP.TryGetValue("EndTime", str) = True Then
                 strEndTime = RTrim(str)
             End If
-            If xkbPack.TryGetValue("HosoYou", str) = True Then
+            If dicPackCP.TryGetValue("HosoYou", str) = True Then
                 strHosoYou = RTrim(str)
             End If
-            If xkbPack.TryGetValue("HosoTan", str) = True Then
+            If dicPackCP.TryGetValue("HosoTan", str) = True Then
                 strHosoTan = RTrim(str)
             End If
-            If xkbPack.TryGetValue("HosoZai", str) = True Then
+            If dicPackCP.TryGetValue("HosoZai", str) = True Then
                 strHosoZai = RTrim(str)
             End If
-            If xkbPack.TryGetValue("Inz", str) = True Then
+            If dicPackCP.TryGetValue("Inz", str) = True Then
                 strInz = RTrim(str)
             End If
-            If xkbPack.TryGetValue("SetDaisu", str) = True Then
+            If dicPackCP.TryGetValue("SetDaisu", str) = True Then
                 strSetDaisu = RTrim(str)
             End If
-            If xkbPack.TryGetValue("PalLctn", str) = True Then
+            If dicPackCP.TryGetValue("PalLctn", str) = True Then
                 strPalLctn = RTrim(str)
             End If
-            If xkbPack.TryGetValue("OffDate", str) = True Then
+            If dicPackCP.TryGetValue("OffDate", str) = True Then
                 strOffDate = RTrim(str)
             End If
-            If xkbPack.TryGetValue("OffTime", str) = True Then
+            If dicPackCP.TryGetValue("OffTime", str) = True Then
                 strOffTime = RTrim(str)
             End If
-            If xkbPack.TryGetValue("S6030", str) = True Then
+            If dicPackCP.TryGetValue("S6030", str) = True Then
                 strS6030 = RTrim(str)
             End If
-            If xkbPack.TryGetValue("PartName", str) = True Then
+            If dicPackCP.TryGetValue("PartName", str) = True Then
                 strPartName = RTrim(str)
             End If
-            If xkbPack.TryGetValue("Filler", str) = True Then
+            If dicPackCP.TryGetValue("Filler", str) = True Then
                 strFiler = RTrim(str)
             End If
             pstrKeyValue(0) = RTrim(strHandyNo)
