@@ -176,7 +176,7 @@ Public Class CartonPackForm
     Private Sub btScanLib_OnScan(ByVal result As String)
 
         Dim barcode As String = result
-        Dim fsku As Integer
+        Dim intRet As Integer
 
         ' A code rejected by fCheckCode never reaches fProcInput or the database.
         If Not (fCheckCode(barcode)) Then
@@ -186,11 +186,11 @@ Public Class CartonPackForm
         End If
 
         'CALL PROCES FUNCTION
-        fsku = fProcInput(RTrim(barcode))
+        intRet = fProcInput(RTrim(barcode))
 
         ' Only a return of 0 means mint5025status was set. Any other return shows the DB error
         ' dialog instead of a status message.
-        If fsku = 0 Then
+        If intRet = 0 Then
             Select Case mint5025status
                 Case M5025_STATUS.MENUBACK
                 Case M5025_STATUS.NOTCD
@@ -283,7 +283,7 @@ Public Class CartonPackForm
     Private Function fProcInput(ByVal pstrInput As String) As Integer
 
         'Local Variables
-        Dim abc As Integer
+        Dim intLen As Integer
         Dim intReturnCode As Integer
         Dim intReturnCodeDb As Integer
         Dim intReturnCodeFuncSearchPackCP As Integer
@@ -352,9 +352,9 @@ Public Class CartonPackForm
 
             'CHECK LOCATION LABEL
             If pstrInput.StartsWith("T") Then
-                abc = pstrInput.Length
+                intLen = pstrInput.Length
                 'CHECK NEXT LOCATION INPUT DATA
-                If abc = 9 And gstrctPPDispPart.strLocation1 & gstrctPPDispPart.strLocation2 = RTrim(Mid(pstrInput, 5)) Then
+                If intLen = 9 And gstrctPPDispPart.strLocation1 & gstrctPPDispPart.strLocation2 = RTrim(Mid(pstrInput, 5)) Then
                     mint5025status = M5025_STATUS.SEARCH
                     fProcInput = 0
                     Exit Function

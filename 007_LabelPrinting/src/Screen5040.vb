@@ -79,10 +79,10 @@ Public Class Screen5040
             Exit Sub
         End If
 
-        Dim iButtonNo As Integer
-        iButtonNo = fProcInput(RTrim(strScan))
+        Dim intRet As Integer
+        intRet = fProcInput(RTrim(strScan))
 
-        If iButtonNo = 0 Then
+        If intRet = 0 Then
             Select Case mint5040status
                 Case M5040_STATUS.INIT, M5040_STATUS.MENUBACK
 
