@@ -230,7 +230,6 @@ Module Module1
     '　備考：
     ' ************************************************************************************************
     Private Function sDBInit() As Boolean
-        Dim bRetc As Boolean = False  '結果
 
         '-----------------------------
         'AppName
@@ -238,8 +237,7 @@ Module Module1
         gAppName = fGetAppName()
 
         ' There is no failure path, so this always returns True once gAppName is set.
-        bRetc = True
-        sDBInit = bRetc 'リターンＣｏｄｅ設定
+        sDBInit = True 'リターンＣｏｄｅ設定
 
     End Function
 

@@ -159,13 +159,11 @@ Module modPublicHT
 
         Dim tmpstrTop As String
         Dim tmpstrBottom As String
-        Dim rtnDivData As String
         fstrDivision = " "
         Try
             tmpstrTop = pstrData.Substring(0, pintCut)
             tmpstrBottom = pstrData.Substring(pintCut)
-            rtnDivData = tmpstrTop & "-" & tmpstrBottom
-            fstrDivision = rtnDivData
+            fstrDivision = tmpstrTop & "-" & tmpstrBottom
         Catch ex As Exception
             sErrLog(gAppName, "fstrDivision", ex.ToString)
         End Try
