@@ -121,7 +121,7 @@ Public Class PackingForm
 
         Try
             mintRet = -1
-            mint5027status = 0
+            mint5027status = M5027_STATUS.INIT
             mstrctLocTmp = Nothing
             '//ラベル発行から戻ってきた場合
             If gstrctPPDispPart.bNextCarton Then
