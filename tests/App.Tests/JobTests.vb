@@ -28,20 +28,20 @@ Public Class JobTests
     End Function
 
     <Fact>
-    Public Sub Job1_StartRegistersANewTerminal()
+    Public Sub StartRegistersANewTerminal()
         Assert.Equal(0, Run("App.exe", "HT01", Scan("OCMENUBACK")))
         Assert.Equal("001", Value("SELECT Country FROM HTCTRL WHERE HTNumber = @p0", "HT01"))
         Assert.Equal("4000", Value("SELECT ExeName FROM HTCTRL WHERE HTNumber = @p0", "HT01"))
     End Sub
 
     <Fact>
-    Public Sub Job2_LogInStoresTheWorkerOnTheTerminal()
+    Public Sub LogInStoresTheWorkerOnTheTerminal()
         Assert.Equal(0, Run("App.exe", "HT01", Scan("J012345"), Scan("OCSHUTDOWN")))
         Assert.Equal("012345", Value("SELECT EmplCode FROM HTCTRL WHERE HTNumber = @p0", "HT01"))
     End Sub
 
     <Fact>
-    Public Sub Job3_LocationTagIsFoundInRL2RLAndLOCATION()
+    Public Sub LocationTagIsFoundInRL2RLAndLOCATION()
         gstrctP4000 = Nothing
         Dim f As New ScanStatusForm
         Assert.Equal(0, Handle(f, "fProcInput", "TA01L0001"))
@@ -50,7 +50,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job4_PartsPutAwayAtTheLocationTag()
+    Public Sub PartsPutAwayAtTheLocationTag()
         Exec("INSERT INTO HTCTRL (HTNumber, Country, Cstmid, CstmCode, PackType) VALUES ('HT01', '001', '1', 'CUST0001', '01')")
         Assert.Equal(0, Run("App.exe", "HT01", Scan("J012345"), Scan("TA01L0001"), Scan(Part19), Scan(Part25),
                             Scan("TA01L0001"), Scan("OCSHUTDOWN")))
@@ -59,7 +59,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job6_MissingTitleShowsTheMessageUntilF1()
+    Public Sub MissingTitleShowsTheMessageUntilF1()
         Clear("HTTITLE")
         Assert.Equal(0, Run("App.exe", "HT02", "{F1}"))
         Assert.Equal("001", Value("SELECT Country FROM HTCTRL WHERE HTNumber = @p0", "HT02"))

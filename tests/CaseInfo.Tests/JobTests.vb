@@ -7,7 +7,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J1_NewTerminalStartsWithCountry001()
+    Public Sub NewTerminalStartsWithCountry001()
         Clear("HTCTRL")
         Assert.Equal(0, Run("CaseInfo.exe", "HT09", "{F2}"))
         Assert.Equal("001", Value("SELECT Country FROM HTCTRL WHERE HTNumber = 'HT09'"))
@@ -15,20 +15,20 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J2_BadgeLogsIn()
+    Public Sub BadgeLogsIn()
         Assert.Equal(0, Run("CaseInfo.exe", "HT01", Badge, Shutdown))
         Assert.Equal("012345", Value("SELECT EmplCode FROM HTCTRL"))
     End Sub
 
     <Fact>
-    Public Sub J3_SectionIsChosen()
+    Public Sub SectionIsChosen()
         Assert.Equal(0, Run("CaseInfo.exe", "HT01", Badge, Sect, Shutdown))
         Assert.Equal("SEC01", Value("SELECT Section FROM HTCTRL WHERE SectionID = '1'"))
         Assert.StartsWith("END_PC", Commands())
     End Sub
 
     <Fact>
-    Public Sub J4_SectionWithoutAddressTakesThePrinterScan()
+    Public Sub SectionWithoutAddressTakesThePrinterScan()
         Exec("UPDATE SECTION SET Hinmei = ''")
         Assert.Equal(0, Run("CaseInfo.exe", "HT01", Badge, Sect, Scan("OP192168001020"), Shutdown))
         Assert.Equal("192.168.1.20", Value("SELECT Hinmei FROM SECTION"))
@@ -36,7 +36,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J5_NewPalletGetsItsCartonsAndParts()
+    Public Sub NewPalletGetsItsCartonsAndParts()
         Assert.Equal(0, Run("CaseInfo.exe", "HT01", Badge, Sect, Label, Shutdown))
         Assert.Equal("3", Value("SELECT COUNT(*) FROM PACKAP WHERE Flag = '1'"))
         Assert.Equal("900000000101A", Value("SELECT ItemInCode FROM PACKAP WHERE ItemID = 'B'"))
@@ -46,13 +46,13 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J6_PalletInfoGoesBackToThePalletScan()
+    Public Sub PalletInfoGoesBackToThePalletScan()
         Assert.Equal(0, Run("CaseInfo.exe", "HT01", Badge, Sect, Label, MenuBack, Shutdown))
         Assert.EndsWith("END_PC        HT01" & CaseNo & "L1000007", Commands().TrimEnd())
     End Sub
 
     <Fact>
-    Public Sub J7_CartonsAndPartsCompleteThePallet()
+    Public Sub CartonsAndPartsCompleteThePallet()
         Assert.Equal(0, Run("CaseInfo.exe", "HT01", Badge, Sect, Label, MenuBack, Label,
                             Carton("00001"), Carton("00001"), Part, Carton("00002"), Shutdown))
         Assert.Equal("0", Value("SELECT COUNT(*) FROM PACKAP"))
@@ -65,7 +65,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J8_PackingListStaysUntilF2()
+    Public Sub PackingListStaysUntilF2()
         Reset("3")
         Cartons()
         Assert.Equal(0, Run("CaseInfo.exe", "HT01", Badge, Sect, Label, Carton("00001"), "{Return}", "{F2}", "{F2}",
@@ -74,7 +74,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J9_NotPackedPalletResumes()
+    Public Sub NotPackedPalletResumes()
         Reset("2")
         Cartons()
         Assert.Equal(0, Run("CaseInfo.exe", "HT01", Badge, Sect, Label, "{Return}", MenuBack, Shutdown))
@@ -84,7 +84,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J10_PrintWritesAListAndCaseLabel()
+    Public Sub PrintWritesAListAndCaseLabel()
         Reset("4")
         Assert.Equal(0, Run("CaseInfo.exe", "HT01", Badge, Sect, Label, "{Return}", Scan("OP192168001010"), "{F2}"))
         Assert.Equal({"A0" & CaseNo & "20260101L1PACKAJ", "60" & CaseNo & "20260101L1PACKAJ"},
@@ -93,7 +93,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J11_ThreeLabelsEndTheCheck()
+    Public Sub ThreeLabelsEndTheCheck()
         Reset("4")
         Assert.Equal(0, Run("CaseInfo.exe", "HT01", Badge, Sect, Label, "{Return}", Scan("OP192168001010"),
                             Label, Scan("AMSC0001P01T01L01G101"), Carton("00001"), Shutdown))
@@ -102,7 +102,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J12_NotPackedPalletPrintsItsLabel()
+    Public Sub NotPackedPalletPrintsItsLabel()
         Reset("3")
         Cartons()
         Assert.Equal(0, Run("CaseInfo.exe", "HT01", Badge, Sect, Label, Scan("OCNOTPACK"), "{Return}", Scan("OP192168001010"), Shutdown))
@@ -112,7 +112,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J13_WrongCartonWaitsForReset()
+    Public Sub WrongCartonWaitsForReset()
         Reset("3")
         Cartons()
         Assert.Equal(0, Run("CaseInfo.exe", "HT01", Badge, Sect, Label, Scan("CMSC0001P01T01L01G10200001"),
@@ -123,7 +123,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J14_CancelClearsThePallet()
+    Public Sub CancelClearsThePallet()
         Reset("3")
         Cartons()
         Assert.Equal(0, Run("CaseInfo.exe", "HT01", Badge, Sect, Label, Carton("00001"), Scan("OCCANCEL"), "{Return}", Shutdown))

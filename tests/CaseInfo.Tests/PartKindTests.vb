@@ -14,7 +14,7 @@ Public Class PartKindTests
     End Sub
 
     <Fact>
-    Public Sub J7_PartsOfBothKindsCompleteThePalletAPartTwiceIsADoubleScanAndAnUnknownPartIsNotFound()
+    Public Sub PartsOfBothKindsCompleteThePalletAPartTwiceIsADoubleScanAndAnUnknownPartIsNotFound()
         Assert.Equal(0, Run("CaseInfo.exe", "HT01", Badge, Sect, Label, MenuBack, Label, Unknown, Scan("OCRESET"),
                             Carton("00001"), Carton("00002"), Part, Part, Part2, Shutdown))
         Assert.Equal("B C", Value("SELECT GROUP_CONCAT(ItemID ORDER BY ItemInCode SEPARATOR ' ') FROM PACKAJ WHERE ItemInID = 'P' AND Flag = '7'"))
@@ -25,7 +25,7 @@ Public Class PartKindTests
     End Sub
 
     <Fact>
-    Public Sub J11_PartsOfBothKindsAreCheckedAndAnUnknownPartIsNot()
+    Public Sub PartsOfBothKindsAreCheckedAndAnUnknownPartIsNot()
         Reset("4")
         Exec("INSERT INTO PACKAJ (Flag, PaletteID, ItemGr, ItemID, ItemCode, ItemInID, ItemInCode, SerialNo) VALUES " &
              "('7', 'A', @p0, 'B', @p1, 'P', '900000000101A', '000001'), ('7', 'A', @p0, 'C', @p1, 'P', '900000000201A', '000002')",

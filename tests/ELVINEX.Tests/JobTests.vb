@@ -8,25 +8,25 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job1StartAddsTheTerminalRow()
+    Public Sub StartAddsTheTerminalRow()
         Assert.Equal(0, Run("ELVINEX.exe", "HT03", "{F2}"))
         Assert.Equal("0012000", Value("SELECT CONCAT(Country, ExeName) FROM HTCTRL WHERE HTNumber = 'HT03'"))
     End Sub
 
     <Fact>
-    Public Sub Job2BadgeLogsIn()
+    Public Sub BadgeLogsIn()
         Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), "{F2}"))
         Assert.Equal("123456", Value("SELECT EmplCode FROM HTCTRL WHERE HTNumber = 'HT01'"))
     End Sub
 
     <Fact>
-    Public Sub Job3SectionIsChosen()
+    Public Sub SectionIsChosen()
         Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{F2}"))
         Assert.Equal("AS01", Value("SELECT CONCAT(SectionID, Section) FROM HTCTRL WHERE HTNumber = 'HT01'"))
     End Sub
 
     <Fact>
-    Public Sub Job4PackInstructionIsBuilt()
+    Public Sub PackInstructionIsBuilt()
         Plan() : InProcess()
         Using f As New frm2015
             Assert.Equal(6, Press(f, Keys.Return))
@@ -36,7 +36,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job5CartonShowsItsFirstPart()
+    Public Sub CartonShowsItsFirstPart()
         Parts() : InProcess()
         Using f As New frm2020
             Assert.Equal(7, Press(f, Keys.Return))
@@ -46,7 +46,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job6PartsArePickedThenPrinted()
+    Public Sub PartsArePickedThenPrinted()
         Parts() : InProcess()
         Using f As New frm2020
             Press(f, Keys.Return)
@@ -62,7 +62,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job7DeliveryScreenTakesOnlyTheShownDeliveryPart()
+    Public Sub DeliveryScreenTakesOnlyTheShownDeliveryPart()
         Parts() : InProcess()
         Using f As New frm2020
             Press(f, Keys.Return)
@@ -76,7 +76,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job7DeliveryLabelPacksThePartThenLabelsArePrinted()
+    Public Sub DeliveryLabelPacksThePartThenLabelsArePrinted()
         Delivery()
         Dim dir As String = EmptyLabelDir()
         Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("D9000000001AB100010D00001"),
@@ -88,7 +88,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job7HoldFreesTheDeliveryLotAndGoesToLabels()
+    Public Sub HoldFreesTheDeliveryLotAndGoesToLabels()
         Delivery()
         Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", "{F2}", "{Return}", "{F2}"))
         Assert.Equal("P0?????", Value("SELECT CONCAT(ItemInID, PickFlag, StockLctn) FROM PACKCP"))
@@ -96,8 +96,8 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job8CartonDoneThenPackagesAreScannedAgain()
-        Job6PartsArePickedThenPrinted()
+    Public Sub CartonDoneThenPackagesAreScannedAgain()
+        PartsArePickedThenPrinted()
         Using f As New CartonLabelForm2
             Assert.Equal(12, Press(f, Keys.Return))
         End Using
@@ -108,8 +108,8 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job9LabelsAreWrittenForThePrinter()
-        Job6PartsArePickedThenPrinted()
+    Public Sub LabelsAreWrittenForThePrinter()
+        PartsArePickedThenPrinted()
         Dim dir As String = EmptyLabelDir()
         gstrctDelvLabelData.initialize() : gstrctDelvLabelData.strItemCode = "9000000001AB1" : gstrctDelvLabelData.strPQty = "00010"
         Using f As New PackLabelScanForm
@@ -124,7 +124,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job10ConfirmAndNoticeScreens()
+    Public Sub ConfirmAndNoticeScreens()
         InProcess()
         Using f As New StockSearchForm
             Assert.Equal(7, Press(f, Keys.F1))
@@ -139,7 +139,7 @@ Public Class JobTests
 
     ''' <summary>The carton's last part opens frm2050 (a short printer code refused), its label file, frm2055 (a wrong tag refused), then the next pack (frm2015).</summary>
     <Fact>
-    Public Sub Job11CartonLabelIsPrintedAndItsTagChecked()
+    Public Sub CartonLabelIsPrintedAndItsTagChecked()
         Plan()
         Dim dir As String = EmptyLabelDir()
         Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("P9000000001AB100010S00001"),
@@ -151,7 +151,7 @@ Public Class JobTests
 
     ''' <summary>OCALLCAN opens frm2E55; Enter deletes the group's rows and the next pack starts.</summary>
     <Fact>
-    Public Sub Job12CancelAllDeletesTheGroup()
+    Public Sub CancelAllDeletesTheGroup()
         Plan()
         Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("P9000000001AB100010S00001"),
                             Scan("OCALLCAN"), "{Return}", Scan("OCSHUTDOWN")))
@@ -160,7 +160,7 @@ Public Class JobTests
 
     ''' <summary>OCZEROOK opens frm2E65; Enter writes an empty row and frees the stock, the next part follows, then frm2050 (F2 ends).</summary>
     <Fact>
-    Public Sub Job13ZeroPickFreesTheStock()
+    Public Sub ZeroPickFreesTheStock()
         Plan()
         Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("OCZEROOK"), "{Return}",
                             Scan("P9000000002AB100010S00002"), "{F2}"))
@@ -170,7 +170,7 @@ Public Class JobTests
 
     ''' <summary>A carton of seven after a refused label: CartonLabelForm2 opens frm2040 until fewer than six are left, then PackingForm.</summary>
     <Fact>
-    Public Sub Job14SixOrMorePackagesAreScannedAgainOnFrm2040()
+    Public Sub SixOrMorePackagesAreScannedAgainOnFrm2040()
         Plan("9000000001,9000000002,9000000003,9000000004,9000000005,9000000006,9000000007")
         Dim labels = Enumerable.Range(1, 7).Select(Function(i) Scan("P900000000" & i & "AB100010S0000" & i))
         Assert.Equal(0, Run("ELVINEX.exe", "HT01", {Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("P9000000001AB100011S00001"), "{F1}"}.
@@ -180,7 +180,7 @@ Public Class JobTests
 
     ''' <summary>OCNOTPACK, then CartonLabelForm3's Enter opens frm2E80, which writes the not-packed label.</summary>
     <Fact>
-    Public Sub Job15NotPackedLabelIsPrinted()
+    Public Sub NotPackedLabelIsPrinted()
         Plan()
         Dim dir As String = EmptyLabelDir()
         Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("OCNOTPACK"), "{Return}",
@@ -191,7 +191,7 @@ Public Class JobTests
 
     ''' <summary>OCNEXTLCTN with no other lot opens frm2E75; its Enter leaves the part at ????? and shows the next one.</summary>
     <Fact>
-    Public Sub Job16NextLocationWithNoOtherLot()
+    Public Sub NextLocationWithNoOtherLot()
         Plan()
         Exec("INSERT INTO PACKAP (ItemGr, ItemCode, ItemInCode, PlanSerial) VALUES (@p0, @p1, '9000000001AB1', 'S00001')", Group, Carton)
         Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("OCNEXTLCTN"), "{Return}", "{Return}",
@@ -201,7 +201,7 @@ Public Class JobTests
 
     ''' <summary>A group of two cartons: the next carton first shows its label screen (CartonLabelForm, Enter); once both are packed frm2050 writes the labels of both, frm2055 takes both tags.</summary>
     <Fact>
-    Public Sub Job17BothCartonsOfTheGroupArePrintedAndChecked()
+    Public Sub BothCartonsOfTheGroupArePrintedAndChecked()
         Plan(cartons:=2)
         Dim dir As String = EmptyLabelDir()
         Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("P9000000001AB100010S00001"),
@@ -214,7 +214,7 @@ Public Class JobTests
 
     ''' <summary>A plan whose carton is already in PACKCP: ReturnConfirmForm, then the pack screen again.</summary>
     <Fact>
-    Public Sub Job18PackedPlanShowsTheReturnScreen()
+    Public Sub PackedPlanShowsTheReturnScreen()
         Plan()
         Exec("INSERT INTO PACKCP (ItemGr, ItemCode) VALUES (@p0, @p1)", Group, Carton)
         Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("OCSHUTDOWN")))
@@ -223,7 +223,7 @@ Public Class JobTests
 
     ''' <summary>A terminal stopped at the print of a packed carton resumes there (route 13): frm2050 prints its label.</summary>
     <Fact>
-    Public Sub Job19ResumeOfAPackedCartonGoesToItsPrint()
+    Public Sub ResumeOfAPackedCartonGoesToItsPrint()
         Plan()
         Dim dir As String = EmptyLabelDir()
         Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("P9000000001AB100010S00001"), Scan("P9000000002AB100010S00002"), "{F2}")

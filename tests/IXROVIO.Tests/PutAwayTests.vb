@@ -1,4 +1,4 @@
-''' <summary>Job 4, frm2015: part labels checked against STOCK and counted; the location tag again writes them.</summary>
+''' <summary>frm2015: part labels checked against STOCK and counted; the location tag again writes them.</summary>
 Public Class PutAwayTests
 
     <Fact>

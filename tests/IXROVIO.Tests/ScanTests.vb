@@ -1,4 +1,4 @@
-''' <summary>Jobs 2 and 3: the badge on frm2005 and the location tag on frm2010.</summary>
+''' <summary>The badge on frm2005 and the location tag on frm2010.</summary>
 Public Class ScanTests
 
     <Fact>

@@ -1,4 +1,4 @@
-''' <summary>Job 1, frm2000: the terminal's HTCTRL row read or made with country 001, the title, ExeName, the worker.</summary>
+''' <summary>frm2000: the terminal's HTCTRL row read or made with country 001, the title, ExeName, the worker.</summary>
 Public Class StartTests
 
     <Fact>

@@ -23,7 +23,7 @@ Public Class PackingTests
         Assert.Equal("", Value("SELECT EmplCode FROM HTCTRL WHERE HTNumber = 'HT01'"))
     End Sub
 
-    ''' <summary>Jobs 3 to 5 and the label print and check that follow: the whole of carton 1 as a worker does it.</summary>
+    ''' <summary>The whole of carton 1 as a worker does it, with the label print and check that follow.</summary>
     <Fact>
     Public Sub CartonIsReservedPackedPrintedAndChecked()
         Assert.Equal(0, Run("LabelPrinting.exe", "HT01", Scan("J012345"), Scan("I" & Crtn1), "{Return}",

@@ -10,20 +10,20 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J1_NewTerminalStartsWithCountry001()
+    Public Sub NewTerminalStartsWithCountry001()
         Assert.Equal(0, Run(Exe, "HT15", "{F2}"))
         Assert.Equal("001", Value("SELECT Country FROM HTCTRL WHERE HTNumber = 'HT15'"))
         Assert.Equal("7000", Value("SELECT ExeName FROM HTCTRL WHERE HTNumber = 'HT15'"))
     End Sub
 
     <Fact>
-    Public Sub J2_BadgeLogsIn()
+    Public Sub BadgeLogsIn()
         Assert.Equal(0, Run(Exe, "HT14", Scan("J012345"), Scan("OCMENUBACK"), Scan("OCMENUBACK")))
         Assert.Equal("012345", Value("SELECT EmplCode FROM HTCTRL WHERE HTNumber = 'HT14'"))
     End Sub
 
     <Fact>
-    Public Sub J3_PrinterPcIsTakenFromTheOpScan()
+    Public Sub PrinterPcIsTakenFromTheOpScan()
         InProcess()
         Using f As New StatusForm
             Expect(f, "OP192168001010", StatusForm.M7013_STATUS.DONE)
@@ -34,7 +34,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J4_CartonReservesStockAndSetsThePlan()
+    Public Sub CartonReservesStockAndSetsThePlan()
         InProcess()
         StartCarton()
         Assert.Equal({"1", "A0101", "S00001"}, {Row("PickFlag", "912345678901A"), Row("StockLctn", "912345678901A"), Row("PlanSerial", "912345678901A")})
@@ -44,7 +44,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J5_PartsListLeadsToTheFirstPart()
+    Public Sub PartsListLeadsToTheFirstPart()
         InProcess()
         StartCarton()
         Using f = Screen7000("PackageDisplayForm")
@@ -55,7 +55,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J6_PartLabelIsCheckedIntoTheCarton()
+    Public Sub PartLabelIsCheckedIntoTheCarton()
         InProcess()
         StartCarton()
         Using f As New PackCartonScanForm
@@ -66,7 +66,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J7_PackingTagsAreLoggedThenTheNextPartComes()
+    Public Sub PackingTagsAreLoggedThenTheNextPartComes()
         InProcess()
         StartCarton()
         Using f As New PackCartonScanForm
@@ -82,9 +82,9 @@ Public Class JobTests
         Assert.EndsWith("123459123456789", File.ReadAllLines(Path.Combine(Dir, "DATA", "HT14SCAN.LOG")).Single())
     End Sub
 
-    ''' <summary>Jobs 2 to 8 as a worker does them: the carton's label request is written for the printer PC.</summary>
+    ''' <summary>A carton from its label to its end as a worker does it: the carton's label request is written for the printer PC.</summary>
     <Fact>
-    Public Sub J8_PackedCartonPrintsItsLabel()
+    Public Sub PackedCartonPrintsItsLabel()
         Assert.Equal(0, Run(Exe, "HT14", Scan("J012345"), Scan("OP192168001010"), Scan("I" & Code), "{Return}", Scan(Part1),
                             Scan("A123459123456789"), "{Return}", Scan(Part2), Scan("A123459876543210"), "{Return}", Scan("OCSHUTDOWN")))
         Assert.Equal({"C0MSC0001PNTTRM001010100001     PACKCP"},
@@ -93,14 +93,14 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub J9_CancelDropsTheCarton()
+    Public Sub CancelDropsTheCarton()
         Assert.Equal(0, Run(Exe, "HT14", Scan("J012345"), Scan("OP192168001010"), Scan("I" & Code), "{Return}",
                             Scan("OCALLCAN"), "{Return}", Scan("OCSHUTDOWN")))
         Assert.Equal("0", Value("SELECT COUNT(*) FROM PACKCP"))
     End Sub
 
     <Fact>
-    Public Sub J9_ZeroPickMovesThePartWithNoQuantity()
+    Public Sub ZeroPickMovesThePartWithNoQuantity()
         InProcess()
         StartCarton()
         Using f As New PartLabelForm
@@ -113,7 +113,7 @@ Public Class JobTests
 
     ''' <summary>Zero pick of the last part of carton 00001 (its group goes on to carton 00002): the carton's label follows.</summary>
     <Fact>
-    Public Sub J9_ZeroPickOfTheCartonsLastPartGoesOnToItsLabel()
+    Public Sub ZeroPickOfTheCartonsLastPartGoesOnToItsLabel()
         Exec("UPDATE PACKCP SET ItemGr = @p0", Left(Gr, 25) & "00002")
         Exec("UPDATE PACKCP SET ItemCode = @p0 WHERE ItemInCode = '987654321002B'", Left(Code, 20) & "00002")
         Assert.Equal(0, Run(Exe, "HT14", Scan("J012345"), Scan("OP192168001010"), Scan("I" & Code), "{Return}", Scan("OCZEROOK"), "{Return}", Scan("OCSHUTDOWN")))
@@ -124,7 +124,7 @@ Public Class JobTests
 
     ''' <summary>Next location (ExportWindow): another lot of the part is reserved, and the part packs with that lot's serial.</summary>
     <Fact>
-    Public Sub J10_NextLocationPacksAnotherLot()
+    Public Sub NextLocationPacksAnotherLot()
         Exec("DELETE FROM PACKCP WHERE ItemInCode = '987654321002B'")
         Lot("912345678901A", "00010", "S00003", "A0103")
         PlanAP()
@@ -136,7 +136,7 @@ Public Class JobTests
 
     ''' <summary>Next location without another lot: PickConfirmForm's Enter sets the part aside (?????), the next part follows, then the part comes back.</summary>
     <Fact>
-    Public Sub J10_NextLocationWithoutStockSetsThePartAside()
+    Public Sub NextLocationWithoutStockSetsThePartAside()
         PlanAP()
         Assert.Equal(0, Run(Exe, "HT14", Scan("J012345"), Scan("OP192168001010"), Scan("I" & Code), "{Return}", Scan("OCNEXTLCTN"), "{Return}", "{Return}",
                             Scan(Part2), Scan("A123459876543210"), "{Return}", Scan("OCZEROOK"), "{Return}", Scan("OCSHUTDOWN")))
@@ -146,7 +146,7 @@ Public Class JobTests
 
     ''' <summary>Not-pack (CheckForm): the group's rows are reset and their stock freed, then LabelPrintForm2 writes the not-packed label.</summary>
     <Fact>
-    Public Sub J11_NotPackResetsTheCartonAndPrintsItsLabel()
+    Public Sub NotPackResetsTheCartonAndPrintsItsLabel()
         Assert.Equal(0, Run(Exe, "HT14", Scan("J012345"), Scan("OP192168001010"), Scan("I" & Code), "{Return}", Scan("OCNOTPACK"), "{Return}", Scan("OCSHUTDOWN")))
         Assert.Equal({"0", "?????", "0", "?????"}, {Row("PickFlag", "912345678901A"), Row("StockLctn", "912345678901A"),
                      Row("PickFlag", "987654321002B"), Row("StockLctn", "987654321002B")})

@@ -1,4 +1,4 @@
-''' <summary>Job 3, a carton label (frm6010): its parts go back to "to pick" (PickFlag 5) and are counted.</summary>
+''' <summary>A carton label (frm6010): its parts go back to "to pick" (PickFlag 5) and are counted.</summary>
 Public Class CartonTests
 
     Public Sub New()

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 4 and 5: parts scanned one at a time (frm6015), then the last five from a list (frm6020); a part
+''' Parts scanned one at a time (frm6015), then the last five from a list (frm6020); a part
 ''' scan sets PickFlag 7, the last one goes back to the carton screen.
 ''' </summary>
 Public Class PartTests

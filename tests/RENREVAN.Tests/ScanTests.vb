@@ -1,4 +1,4 @@
-''' <summary>Job 2, log in by badge (frm6005), and leaving through OCMENUBACK (sFinishApp).</summary>
+''' <summary>Log in by badge (frm6005), and leaving through OCMENUBACK (sFinishApp).</summary>
 Public Class ScanTests
 
     Public Sub New()

@@ -1,4 +1,4 @@
-''' <summary>Job 1, program 6000 from its start: the terminal's HTCTRL row, the title; F2 on the badge screen ends.</summary>
+''' <summary>Program 6000 from its start: the terminal's HTCTRL row, the title; F2 on the badge screen ends.</summary>
 Public Class StartupTests
 
     Public Sub New()

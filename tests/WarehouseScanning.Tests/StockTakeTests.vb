@@ -22,7 +22,7 @@ Public Class StockTakeTests
     End Function
 
     <Fact>
-    Public Sub Job1_StartupRegistersTheTerminal()
+    Public Sub StartupRegistersTheTerminal()
         Exec("INSERT INTO HTCTRL (HTNumber, Country) VALUES (@p0, @p1)", "HT82", "000")
         Assert.Equal(0, Run(Exe, "HT81", "{F2}"))
         Assert.Equal(0, Run(Exe, "HT82", "{F2}"))
@@ -33,13 +33,13 @@ Public Class StockTakeTests
     End Sub
 
     <Fact>
-    Public Sub Job2_BadgeSignsTheWorkerIn()
+    Public Sub BadgeSignsTheWorkerIn()
         Assert.Equal(0, Run(Exe, "HT81", Scan("J012345"), "{F2}"))
         Assert.Equal("012345", Value("SELECT EmplCode FROM HTCTRL WHERE HTNumber = @p0", "HT81"))
     End Sub
 
     <Fact>
-    Public Sub Job3_UploadWritesAllAndMergedRecordsAfterMenuBackIsRefused()
+    Public Sub UploadWritesAllAndMergedRecordsAfterMenuBackIsRefused()
         Assert.Equal(0, Run(Exe, "HT81", Scan("J012345"), Rack, P25, Z19, Rack, Scan("OCMENUBACK"), "{F1}",
                             Scan("OP192168001010"), Scan("OCSHUTDOWN")))
         Dim all = Lines("DATA/STOCK_ALLST.DAT")
@@ -51,7 +51,7 @@ Public Class StockTakeTests
     End Sub
 
     <Fact>
-    Public Sub Job4_LocationCountsItemsRefusesDuplicatesAndClosesOnItsTag()
+    Public Sub LocationCountsItemsRefusesDuplicatesAndClosesOnItsTag()
         Assert.Equal(0, Run(Exe, "HT81", Scan("J012345"), Rack, P25, P25, "{F1}", Scan("P12345"), "{F1}", Z19,
                             Scan("T00199999"), "{F1}", Rack, Scan("OP999999999999"), Scan("OCSHUTDOWN")))
         Assert.Equal(2, Lines("DATA/STOCK_ALLST.DAT").Length)
