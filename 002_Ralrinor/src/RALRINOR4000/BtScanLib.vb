@@ -81,7 +81,6 @@ Public Class BtScanLib
                 ScanData_once()
             End If
         End If
-        MyClass.WndProc(msg)
     End Sub
 
     ''' <summary>
@@ -205,9 +204,9 @@ Public Class BtScanLib
 
 
         Catch ex As MissingMethodException
-
+            logger.Log("ScanData_once error:" & ex.Message)
         Catch ex As System.Exception
-
+            logger.Log("ScanData_once error:" & ex.Message)
         End Try
 
     End Sub
