@@ -41,9 +41,9 @@ Namespace RALRINOR4000
                     ' A null array throws here; the outer Catch swallows it and nothing is
                     ' written.
                     For Each strEach As String In arry
-                        ' In VB "\n" is a literal backslash and n, not a newline, so {"a","b"}
-                        ' gives ["a"\n,"b"\n].
-                        strMSG &= String.Format("{0}""{1}""\n", If(isFrist, "", ","), strEach)
+                        ' Each element is quoted and followed by a line break, so {"a","b"}
+                        ' gives ["a"<newline>,"b"<newline>].
+                        strMSG &= String.Format("{0}""{1}""{2}", If(isFrist, "", ","), strEach, Environment.NewLine)
                         isFrist = False
                     Next
                     strMSG &= "]"
