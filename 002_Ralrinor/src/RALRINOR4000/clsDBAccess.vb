@@ -160,6 +160,7 @@ Public Class clsDBAccess
         Call clrErr()
 
         mDDF = New Ddf(pstrDBPath)
+        fOpenDB = True
 
         Exit Function
 
@@ -177,6 +178,7 @@ L0:
         Dim objRecord As New Record
         Dim objExtended As Extended
         Dim intRet As Integer
+        Dim bOpenflg As Boolean = False
 
         Dim objInitException As New BtLib.Exception
         '---
@@ -185,6 +187,7 @@ L0:
         Try
             objRecord = mDDF.GetRecord(pstrTbl)
             intRet = objRecord.Open()
+            bOpenflg = True
 
             '-- Values it does not design the confirmation
             objRecord.Index = pstrIndex
@@ -210,6 +213,9 @@ L0:
             mErrMsg = objException.ToString
             mErrFile = pstrTbl
             mBtriveStatus = objException.BtrieveStatus
+            If bOpenflg = True Then
+                objRecord.Close()
+            End If
         End Try
     End Function
 
@@ -221,6 +227,7 @@ L0:
         Dim objRecord As New Record
         Dim objExtended As Extended
         Dim intRet As Integer, i As Integer
+        Dim bOpenflg As Boolean = False
 
         Dim objInitException As New BtLib.Exception
         '---
@@ -229,6 +236,7 @@ L0:
         Try
             objRecord = mDDF.GetRecord(pstrTbl)
             intRet = objRecord.Open()
+            bOpenflg = True
 
             '-- Values it does not design the confirmation
             objRecord.Index = pstrIndex
@@ -257,6 +265,9 @@ L0:
             mErrMsg = objException.ToString
             mErrFile = pstrTbl
             mBtriveStatus = objException.BtrieveStatus
+            If bOpenflg = True Then
+                objRecord.Close()
+            End If
         End Try
     End Function
 
@@ -531,7 +542,7 @@ L0:
     ''' <summary>
     ''' Finds one record by the key columns with GetEqual and applies Setcolumn/SetData to it.
     ''' Returns 0 on success, -2 when the write status is 80, 84 or 85, -1 for any other nonzero
-    ''' write status, and -1 after an exception. When GetEqual gives 9, nothing is written and the
+    ''' write status, and -1 after an exception. When GetEqual gives 9 or 4, nothing is written and the
     ''' Open status left in intRet is returned.
     ''' </summary>
     Public Function fUpdRecords(ByVal pstrTbl As String, ByVal pstrIndex As String, ByVal UpdKeyClmn() As String, ByVal UpdKeyData() As String) As Integer
@@ -566,7 +577,7 @@ L0:
             intRet2 = objRecord.Read(Operation.GetEqual)
 
             '# レコードあれば
-            If intRet2 <> 9 Then
+            If intRet2 <> 9 AndAlso intRet2 <> 4 Then
                 '# Values it does not design the confirmation
                 For i = 0 To Column_Array.Length - 1
                     objRecord(Column_Array(i)) = Data_Array(i)
@@ -634,7 +645,7 @@ L0:
             intRet2 = objRecord.Read(Operation.GetEqual)
 
             '# レコードあれば
-            If intRet2 <> 9 Then
+            If intRet2 <> 9 AndAlso intRet2 <> 4 Then
                 '# Values it does not design the confirmation
                 For i = 0 To UpdSetClmn.Length - 1
                     objRecord(UpdSetClmn(i)) = UpdSetData(i)
@@ -684,7 +695,7 @@ L0:
 
     ''' <summary>
     ''' Finds one record with GetEqual and deletes it. Returns 0 on success and -1 when Delete gives
-    ''' a nonzero status, which also sets ErrNo to -1. When GetEqual gives 9, nothing is deleted and
+    ''' a nonzero status, which also sets ErrNo to -1. When GetEqual gives 9 or 4, nothing is deleted and
     ''' the Open status is returned.
     ''' </summary>
     Public Function fDleRecords(ByVal pstrTbl As String, ByVal pstrIndex As String, ByVal UpdKeyClmn() As String, ByVal UpdKeyData() As String) As Integer
@@ -703,7 +714,7 @@ L0:
                 objRecord(UpdKeyClmn(i)) = UpdKeyData(i)
             Next
             intRet2 = objRecord.Read(Operation.GetEqual)
-            If intRet2 <> 9 Then
+            If intRet2 <> 9 AndAlso intRet2 <> 4 Then
                 intRet = objRecord.Delete()
             End If
 
@@ -745,6 +756,7 @@ L0:
             Call mRecord.Item(pstrKey).Close()
             Call mExtended.Remove(pstrKey)
             Call mRecord.Remove(pstrKey)
+            fCloseRecord = True
             Exit Function
         Catch objException As BtLib.Exception
             mErrNo = 126
