@@ -59,6 +59,7 @@ Public Class MainForm
 
 				sr = New StreamReader(strPath)
 				content = sr.ReadToEnd
+				sr.Close()
 				' The file is read as one comma-separated line of address, port and database name,
 				' in that order. Fields after the third are ignored, and a non-numeric port keeps
 				' the default.
