@@ -74,6 +74,7 @@ Public Class ScanForm
 
                 sr = New StreamReader(strPath)
                 content = sr.ReadToEnd
+                sr.Close()
                 arContent = content.Split(",")
 
                 For Each ar In arContent
@@ -154,6 +155,8 @@ Public Class ScanForm
                         Me.Close()
                         Exit Sub
                     Case M4005_STATUS.MENUBACK
+                        RemoveHandler btScanLib.OnScan, AddressOf Me.btScanLib_OnScan
+                        btScanLib.Disable()
                         gintStatus = 5
                         Me.Close()
                         Exit Sub
@@ -281,6 +284,10 @@ Public Class ScanForm
 
             Case "F2"
 
+                If scanHandler = True Then
+                    RemoveHandler btScanLib.OnScan, AddressOf Me.btScanLib_OnScan
+                    btScanLib.Disable()
+                End If
                 gintStatus = 5
                 Me.Close()
             Case Else
