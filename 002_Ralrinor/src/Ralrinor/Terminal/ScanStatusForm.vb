@@ -82,6 +82,7 @@ Public Class ScanStatusForm
             If System.IO.File.Exists(iniFile) = True Then
                 Dim sr As System.IO.StreamReader = New System.IO.StreamReader(iniFile)
                 Dim ls As String = sr.ReadToEnd
+                sr.Close()
                 Dim strtmp As String
 
                 Dim cvs As String() = ls.Split(","c)
@@ -141,6 +142,8 @@ Public Class ScanStatusForm
                         gintStatus = 1
                         Me.Close()
                     Case M4010_STATUS.SHUTDOWN
+                        RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                        btScanLib.Disable()
                         gintStatus = 5
                         Me.Close()
                     Case M4010_STATUS.NOTT
@@ -171,8 +174,8 @@ Public Class ScanStatusForm
 
     Private Function fProcInput(ByVal pstrInput As String) As Integer
         Dim iniCheck As String = Nothing
-        ' 0 means the scan was handled and mint4010status holds the outcome; -1 stays only if an
-        ' exception is caught before the first status is set, and the caller then shows the DB
+        ' 0 means the scan was handled and mint4010status holds the outcome; -1 is returned
+        ' whenever an exception is caught, and the caller then shows the DB
         ' Error box.
         Dim intRet As Integer = -1 'False
 
@@ -301,6 +304,7 @@ Public Class ScanStatusForm
 
         Catch ex As System.Exception
             sErrLog(gAppName, "fProcInput", ex.ToString)
+            intRet = -1
         End Try
         Return intRet
 
@@ -314,6 +318,10 @@ Public Class ScanStatusForm
             Case "F1"
             Case "F2"
                 ' F2 sets the same exit status as the OCSHUTDOWN scan code.
+                If scanHandler = True Then
+                    RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                    btScanLib.Disable()
+                End If
                 gintStatus = 5
                 Me.Close()
             Case Else
