@@ -60,15 +60,14 @@ Public Class clsReg
                 ' Blank lines are skipped. At end of file ReadLine returns Nothing, which VB
                 ' treats as equal to String.Empty, so the loop ends at the While test.
                 If s <> String.Empty Then
-                    ' Once any line contains the section text, the flag stays set for the rest of
-                    ' the file.
-                    If s.Contains(pSection) Then
-                        flg = True
+                    ' Each section header line sets or clears the flag, depending on whether it
+                    ' names the requested section.
+                    If s.Trim().StartsWith("[") Then
+                        flg = (s.Trim() = "[" & pSection & "]") OrElse (s.Trim() = pSection)
                     End If
 
-                    ' Only lines with exactly one "=" match, so a value containing "=" is passed
-                    ' over.
-                    st = s.Split("=")
+                    ' The line is split at the first "=" only, so a value may itself contain "=".
+                    st = s.Split(New Char() {"="c}, 2)
                     If st.Length = 2 Then
                         ' Key match is exact and untrimmed: "Port=80" with key "Port" returns
                         ' "80".
@@ -91,7 +90,7 @@ Public Class clsReg
     Public Function fPutIniValue(ByVal pProFile As String, ByVal pSection As String, ByVal pKey As String, ByVal pBuf As String) As Boolean
         Dim Ret As UInt32
         Ret = WritePrivateProfileString(pSection, pKey, pBuf, pProFile) '対象ファイルにレコードを書上げ
-        Return (False)
+        Return (Ret <> 0)
     End Function
 
 
