@@ -487,11 +487,13 @@ Public Class frmWrpMsg
                     Me.Close()
                 End If
 
-            ' F1 and F2 close the form in the same way.
+            ' F1 and F2 close the form, each leaving its own return code.
             Case "F1"
+                mintRtnCode = 1
                 Me.Close()
 
             Case "F2"
+                mintRtnCode = 2
                 Me.Close()
 
             ' Every other key is ignored, so the form stays open.
