@@ -419,9 +419,9 @@ ExitRoutine:
 
         Try
             intLen = 12 - Len(pstrPGName)
-            strWork1 = Left(pstrPGName & Space(intLen), 12)
+            strWork1 = Left(pstrPGName & Space(Math.Max(intLen, 0)), 12)
             intLen = 30 - Len(pstrSubName)
-            strWork2 = Left(pstrSubName & Space(intLen), 30)
+            strWork2 = Left(pstrSubName & Space(Math.Max(intLen, 0)), 30)
             strDate1 = fgetDefaultTime(":")
             strDate = fgetDefaultDate("/")
             '精査されていない
@@ -647,10 +647,10 @@ ErrCatch:
         Dim intLen As Integer
         Dim intByte As Integer
 
-        ' Byte counts come from UTF-8. Type 0 returns 0 only when every character takes one byte,
+        ' Byte counts come from Shift_JIS. Type 0 returns 0 only when every character takes one byte,
         ' and type 1 returns 0 only when the byte count is exactly twice the character count. Any
         ' other type returns 0. Example: "AB" is 2 bytes for 2 characters, so type 0 gives 0.
-        strSjis = New System.Text.UTF8Encoding()
+        strSjis = System.Text.Encoding.GetEncoding("Shift_JIS")
 
         intLen = PIstrChkstr.Length
         intByte = strSjis.GetByteCount(PIstrChkstr)
@@ -686,7 +686,6 @@ ErrCatch:
                 bilRet = bilRet And InStr(pstrNum, "e") = 0
                 bilRet = bilRet And InStr(pstrNum, "\") = 0
                 bilRet = bilRet And InStr(pstrNum, ",") = 0
-                bilRet = True
             End If
         Catch ex As Exception
             bilRet = False
@@ -1342,8 +1341,11 @@ ExitRoutine:
 
         'Paramの場所を取得
         pstrIniName = "PICSPARAM.INI"
-        If FileExistsInAppDirectory("PICS.INI") = False Then
-            GoTo ExitRoutine
+        ' The file is read when it is there; the programs that ship without it keep no keys.
+        If FileExistsInAppDirectory("PICSPARAM.INI") = True Then
+            If fGetIniParam(pstrPrgID) = False Then
+                GoTo ExitRoutine
+            End If
         End If
 
         '初期化モードの決定(0:バーコードエラー後処理有)
@@ -2027,12 +2029,12 @@ ExitPoint:
             ' Accepts yyyymmdd followed by one start-day letter. Returns 0 for a valid value, -1
             ' for a wrong length or a date that does not exist, and -2 for a bad letter.
             If intLen = 9 Or intLen = 8 Then
-                strYear = Mid(pstrDate, 1, 4)
-                strMon = Mid(pstrDate, 5, 2)
-                strDay = Mid(pstrDate, 7, 2)
+                strYear = Mid(strWork, 1, 4)
+                strMon = Mid(strWork, 5, 2)
+                strDay = Mid(strWork, 7, 2)
                 ' On an 8-character value this is "", so the letter check below returns -2. Only a
                 ' 9-character value can return 0.
-                strD_N = Mid(pstrDate, 9, 1)
+                strD_N = Mid(strWork, 9, 1)
 
                 strDate = strYear & "/" & strMon & "/" & strDay
 
