@@ -93,7 +93,11 @@ Module modPublicHT
         End If
 
         ' Image.FromFile throws when the file is absent, and nothing here catches it.
+        Dim wOldImg As System.Drawing.Image = pWarpBox.Image
         pWarpBox.Image = System.Drawing.Image.FromFile(wPicFile)
+        If wOldImg IsNot Nothing Then
+            wOldImg.Dispose()
+        End If
 
     End Sub
 
@@ -115,7 +119,7 @@ Module modPublicHT
         fCheckCode = False
 
         ' Empty input returns False without touching pstrBarCode.
-        If Len(pstrBarCode) = 0 Then
+        If Len(pstrBarCode) < 2 Then
             Exit Function
         End If
 
