@@ -15,6 +15,8 @@ Module resolution
         ' to its parent, so halving everything keeps the layout proportional.
         Dim children() As Control = _
             GetAllControls(top)
+        ' Children are scaled before their parents, so inherited fonts are still read unscaled.
+        Array.Reverse(children)
 
         ' control‚üÂÌ°ÙÌß‚Ìðª°Ù‘à~(Width~Height)‚ª0.5‚É‚È‚é‚è‚Ü‚·B
         For Each ctrl As Control In children
@@ -52,6 +54,8 @@ Module resolution
 
         Dim children() As Control = _
             GetAllControls(top)
+        ' Children are scaled before their parents, so inherited fonts are still read unscaled.
+        Array.Reverse(children)
 
         For Each ctrl As Control In children
 
