@@ -46,7 +46,9 @@ Public Class CartonForm
 
             Case "F2"
                 ' メニュー画面へ戻る
-                gintStatus = 5
+                RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                btScanLib.Disable()
+                gintStatus = 1
                 Me.Close()
             Case Else
                 ' 処理なし
@@ -69,7 +71,7 @@ Public Class CartonForm
             ' メイン処理
             sMain()
         Catch ex As Exception
-            ' On a load failure this sets the same gintStatus value as the F2 key.
+            ' On a load failure this sets the same gintStatus value as a system shutdown.
             gintStatus = 5
             sErrLog(gAppName, "frm6010_Load", ex.ToString())
             Me.Close()
