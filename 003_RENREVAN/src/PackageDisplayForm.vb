@@ -40,6 +40,8 @@ Public Class PackageDisplayForm
             ''F1キーは動作無効
             Case "F1"     ''F1キーは動作無効にする
             Case "F2"     ''F2・・終了
+                RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+                scanLib.Disable()
                 gintStatus = 5
                 Me.Close()
         End Select
