@@ -255,6 +255,8 @@ Public Class ScanForm
             ' Return, are ignored.
             Case "F1"
             Case "F2"
+                RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                btScanLib.Disable()
                 gintStatus = 5
                 Me.Close()
             Case Else
