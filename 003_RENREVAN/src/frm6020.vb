@@ -26,6 +26,8 @@ Public Class frm6020
             Case "F1"
 
             Case "F2"
+                RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                btScanLib.Disable()
                 gintStatus = 5
                 Me.Close()
         End Select
