@@ -136,7 +136,7 @@ Module modPrint
                 lstrParam(i) = (lstrType & pstrParam(i)).PadRight(CONST_PARAMFILE_SIZE, " ")
             Next
 
-            ' A write failure is only shown in the message box, and the function still returns 0.
+            ' A write failure is shown in the message box, and the function returns -1.
             Try
                 ' True appends, creating the file if it does not exist. All lines are built before
                 ' the file is opened, so an exception in the first loop writes nothing.
@@ -147,6 +147,7 @@ Module modPrint
                 End Using
             Catch ex As Exception
                 MessageBox.Show("An error occurred while writing to the HTERRLOG.TXT file: " & ex.Message)
+                Return lintRtn
             End Try
 
             lintRtn = 0
@@ -225,6 +226,7 @@ Module modPrint
                 End Using
             Catch ex As Exception
                 MessageBox.Show("An error occurred while writing to the HTERRLOG.TXT file: " & ex.Message)
+                Return lintRtn
             End Try
 
             lintRtn = 0
