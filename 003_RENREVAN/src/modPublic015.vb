@@ -84,7 +84,7 @@ Module modPublic015
             strSelect &= " and " & strKeyName(1) & " = " & "'" & strKeyValue(1) & "'"
             strSelect &= " and " & strKeyName(2) & " = " & "'" & strKeyValue(2) & "'"
 
-            tmpStr = dbClient.Query("SELECT * FROM SPM WHERE " & strSelect)
+            tmpStr = dbClient.Query("SELECT * FROM SECTION WHERE " & strSelect)
 
             colHTSEARCH = New Dictionary(Of String, String)    '(2010/04/01)
             strHinmeiStr = ""
@@ -423,7 +423,7 @@ Module modPublic015
             strSelect &= " and " & strKeyName(1) & " = " & "'" & strKeyValue(1) & "'"
             strSelect &= " and " & strKeyName(2) & " = " & "'" & strKeyValue(2) & "'"
 
-            strUPDATE = "UPDATE PLAN SET Access='F'" & " WHERE " & strSelect
+            strUPDATE = "UPDATE SECTION SET Access='F'" & " WHERE " & strSelect
 
             affected_rows = dbClient.Execute(strUPDATE)
             If affected_rows = 0 Then
@@ -498,7 +498,7 @@ Module modPublic015
 
                     Dim tmpTxt As String = Nothing
 
-                    If colHTSECTION.TryGetValue(strKeyName(0), tmpTxt) = True Then strAccess = RTrim(tmpTxt)
+                    If colHTSECTION.TryGetValue("Access", tmpTxt) = True Then strAccess = RTrim(tmpTxt)
 
                     '************************************************************************************************************
                     'Lockする場合は、BACKOUT処理を行う。
@@ -530,11 +530,11 @@ Module modPublic015
                         End If
 
                         Threading.Thread.Sleep(1000)
+                    End If
 
-                        intCount = intCount + 1
-                        If tmpStr.Count = intCount Then
-                            Exit Do
-                        End If
+                    intCount = intCount + 1
+                    If tmpStr.Count = intCount Then
+                        Exit Do
                     End If
 
                 Loop
@@ -614,6 +614,7 @@ Module modPublic015
                                     Try
                                         intRet2 = fSetPlan("1", "", 1)
                                         If intRet2 = -1 Then
+                                            fUnLockSection()
                                             Exit Function
                                         End If
                                     Catch ex As Exception
@@ -647,6 +648,8 @@ Module modPublic015
                                             Catch ex As Exception
                                                 intRet2 = -1
                                                 Throw ex
+                                            Finally
+                                                fUnLockSection()
                                             End Try
                                         End If
                                     End Try
@@ -1225,7 +1228,7 @@ Module modPublic015
                 strValue_(8) = gstrctCALNOREX.PackSeq
                 strValue_(9) = mstrPalLctn
 
-                strUPDATE = "UPDATE VANPJ SET YYYYMMDD='" & strValue_(0) & "'" _
+                strUPDATE = "UPDATE SECTION SET YYYYMMDD='" & strValue_(0) & "'" _
                                          & " , YYYYMMDDS='" & strValue_(1) & "'" _
                                          & " , Hinmei='" & strValue_(2) & "'" _
                                          & " , OffDate='" & strValue_(3) & "'" _
@@ -1248,7 +1251,7 @@ Module modPublic015
                 strValue_(1) = gstrctCALNOREX.CartonTo
                 strValue_(2) = gstrctCALNOREX.TRANS_PalLctn
 
-                strUPDATE = "UPDATE VANPJ SET CartonFrom='" & strValue_(0) & "'" _
+                strUPDATE = "UPDATE SECTION SET CartonFrom='" & strValue_(0) & "'" _
                             & " , CartonTo='" & strValue_(1) & "'" _
                             & " , Dansa='" & strValue_(2) & "'" _
                             & " WHERE " & strSelect
@@ -3343,6 +3346,7 @@ Module modPublic015
 
             '***MAKE ARRAY ITEMS***
             intCount = 0
+            intKUnit = 0
             If tmpStr_KEYCP1.Count > 0 Then
 
                 Do
@@ -3360,7 +3364,6 @@ Module modPublic015
                     If colHPACKCP.TryGetValue("TempSerial", tmpTxt) = True Then strTempSerial = RTrim(tmpTxt)
                     If colHPACKCP.TryGetValue("PartID", tmpTxt) = True Then strPartID = RTrim(tmpTxt)
 
-                    intKUnit = 0
                     intBunkatuJ = CInt(RTrim(strBunkatuJ))
 
                     If intKUnit < intBunkatuJ Then
@@ -3475,7 +3478,7 @@ Module modPublic015
                     Exit Try
                 End If
 
-                strCpKeyValue(20) = CStr(intKUnit).PadLeft(5, "0"c)
+                strCpKeyValue(20) = CStr(CInt(strctStock(intCount).Qty)).PadLeft(5, "0"c)
 
                 strInsert = "INSERT INTO PACKCP ("
                 For intCnt = 0 To 53
@@ -3504,7 +3507,7 @@ Module modPublic015
                 End If
 
                 gstrctPPDisp.fSetQty2(Mid(strCpKeyValue(14), 21, 5) & strctStock(intCount).Location _
-                                      & RTrim(strctStock(intCount).ItemCode), CStr(intKUnit).PadLeft(5, "0"c), 2)
+                                      & RTrim(strctStock(intCount).ItemCode), strCpKeyValue(20), 2)
 
             Next
 
