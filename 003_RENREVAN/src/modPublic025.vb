@@ -133,7 +133,7 @@ Module modPublic025
                 If "7" = RTrim(strZaikoStatus) And pintFlag <> 2 Then
                     fCheckStock = 1
                     Exit Function
-                ElseIf ("3" <> RTrim(strZaikoStatus) And "4" <> RTrim(strZaikoStatus) And "5" <> RTrim(strZaikoStatus)) _
+                ElseIf ("3" <> RTrim(strZaikoStatus) And "4" <> RTrim(strZaikoStatus) And "5" <> RTrim(strZaikoStatus) And "7" <> RTrim(strZaikoStatus)) _
                   Or ("7" = RTrim(strZaikoStatus) And pintFlag <> 2) Then
                     fCheckStock = 2
                     Exit Function
@@ -244,6 +244,7 @@ Module modPublic025
                 strBunkatuJ = ""
 
                 Dim i As Integer = 0
+                intCnt = 0
                 If tmpStr.Count > 0 Then
                     Do While FoundFlg = False
                         fieldStr = tmpStr(i)
@@ -923,7 +924,7 @@ Module modPublic025
                 For i As Integer = 0 To 53
                     sSQL = sSQL & uFldNam(i) & ","
                 Next i
-                sSQL = sSQL & " ) VALUES ("
+                sSQL = sSQL.TrimEnd(","c) & " ) VALUES ("
 
                 For i As Integer = 0 To 53
                     If i <> 53 Then
@@ -988,7 +989,7 @@ Module modPublic025
         strSerialNo = ""
 
         If pbTranSw Then
-            If pstrKey = "KEY03" Then
+            If pstrKey = "KEY03" OrElse pstrKey = "UPD_KEY03" Then
                 If tmpStrCJ.Count > 0 Then
                     dicStock = tmpStrCJ(0)
                     Dim o As String = Nothing
@@ -1201,7 +1202,7 @@ Module modPublic025
         Dim strSerialNo As String
 
         If tmpStrCP.Count > 0 Then
-            dicRtn = tmpStr(0)
+            dicRtn = If(pintFlag = 1, tmpStrCP(0), tmpStrSTOCK(0))
             Dim o As String = Nothing
             strPicsType = ""
             strCstmid = ""
@@ -1430,7 +1431,7 @@ Module modPublic025
         Dim strSerialNo As String
 
         If tmpStrCP.Count > 0 Then
-            dicRtn = tmpStr(0)
+            dicRtn = If(pintFlag = 1, tmpStrCP(0), tmpStrSTOCK(0))
             Dim o As String = Nothing
             strPicsType = ""
             strCstmid = ""
@@ -1628,7 +1629,7 @@ Module modPublic025
 
             End If
 
-            If pstrKey = "KEY03" Then
+            If pstrKey = "KEY03" OrElse pstrKey = "UPD_KEY03" Then
                 '出荷（カートン）
                 If tmpStrCJ.Count > 0 Then
                     '梱包指示
@@ -1838,7 +1839,7 @@ Module modPublic025
 
             If tmpStrCP.Count > 0 Then
 
-                dicRtn = tmpStr(0)
+                dicRtn = tmpStrCP(0)
                 Dim o As String = Nothing
 
                 '品目コード
@@ -1850,7 +1851,7 @@ Module modPublic025
                     strItemInCode = RTrim(o)
                 End If
                 '予定シリアルNo
-                If dicRtn.TryGetValue("sPlanSerial", o) Then
+                If dicRtn.TryGetValue("PlanSerial", o) Then
                     strPlanSerial = RTrim(o)
                 End If
 
@@ -1876,6 +1877,7 @@ Module modPublic025
             End If
 
             '梱包指示を読み込む(使用するレコードを処理データとして使用)
+            If intZeroFlg = 1 Then SearchValue(2) = Space(6)
             intRtn = fOpenPackCJ("PACKCJKEY06", "UPD_KEY03", SearchName, SearchValue)
             If intRtn <> 0 Then
                 Exit Try
@@ -1971,7 +1973,7 @@ Module modPublic025
                 i = 0
                 If tmpStrCJ.Count > 0 Then
                     Do While True
-                        dicRtn = tmpStr(i)
+                        dicRtn = tmpStrCJ(i)
                         Dim str As String = Nothing
                         '品目群コード
                         If dicRtn.TryGetValue("ItemGr", str) Then
@@ -1980,7 +1982,7 @@ Module modPublic025
 
                         If SearchValue(0) = RTrim(strItemGr) Then
                             '該当する荷造り作業ファイルのレコードを更新
-                            If fUpdatePackPlan2("UPD_PKPLN") <> 0 Then
+                            If fUpdatePackPlan2("UPD_PKPLN", dicRtn) <> 0 Then
                                 Exit Function
                             End If
                         Else
@@ -1988,7 +1990,7 @@ Module modPublic025
                         End If
 
                         i = i + 1
-                        If tmpStr.Count = i Then
+                        If tmpStrCJ.Count = i Then
                             Exit Do
                         End If
                     Loop
@@ -2008,7 +2010,7 @@ Module modPublic025
                         End If
 
                         If SearchValue(0) = RTrim(strItemGr) Then
-                            If fUpdatePackPlan2("UPD_PKPLN") <> 0 Then
+                            If fUpdatePackPlan2("UPD_PKPLN", dicRtn) <> 0 Then
                                 Exit Function
                             End If
                         Else
@@ -2016,7 +2018,7 @@ Module modPublic025
                         End If
 
                         i = i + 1
-                        If tmpStr.Count = i Then
+                        If tmpStrCP.Count = i Then
                             Exit Do
                         End If
                     Loop
@@ -2035,7 +2037,7 @@ Module modPublic025
     End Function
 
 
-    Public Function fUpdatePackPlan2(ByVal pstrKey As String) As Integer
+    Public Function fUpdatePackPlan2(ByVal pstrKey As String, ByVal pdicRow As Dictionary(Of String, String)) As Integer
         '----------------------------------------------------------------------
         '　機能：荷造り作業ファイル更新(梱包指示ファイルまたは梱包終了指示ファイル読込み時)
         '
@@ -2079,7 +2081,7 @@ Module modPublic025
             Dim strItemID As String = ""
 
             If tmpStrCP.Count > 0 Then
-                dicRtn = tmpStr(0)
+                dicRtn = pdicRow
                 Dim o As String = Nothing
 
                 '生産日
@@ -2602,7 +2604,9 @@ Module modPublic025
                         Exit Do
                     End If
                 Loop
+                fCheckDelivery = 0
             Else
+                fCheckDelivery = 0
                 Exit Try
             End If
 
