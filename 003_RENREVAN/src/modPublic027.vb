@@ -217,7 +217,7 @@ Module modPublic027
                             wDic = tmpStr(0)
                             wValue = Nothing
 
-                            If wDic.TryGetValue(astrFieldName(0), wValue) Then wValueW = RTrim(wValue)
+                            If wDic.TryGetValue("ZaikoStatus", wValue) Then wValueW = RTrim(wValue)
 
                             If "7" = wValueW Then
                                 strSQL = "UPDATE STOCK SET ZaikoStatus='3' " & _
@@ -369,6 +369,7 @@ Module modPublic027
         Dim ItemCode As String
         Dim ItemInID As String
         Dim ItemInCode As String
+        Dim wRows As List(Of Dictionary(Of String, String))
 
         Dim wRecCnt As Integer
 
@@ -405,10 +406,11 @@ Module modPublic027
             ItemInID = ""
 
             wRecCnt = 0
+            wRows = tmpStr
 
-            If tmpStr.Count > 0 Then
+            If wRows.Count > 0 Then
                 Do
-                    wDic = tmpStr(wRecCnt)
+                    wDic = wRows(wRecCnt)
                     wValue = Nothing
 
                     If wDic.TryGetValue("ItemCode", wValue) Then ItemCode = RTrim(wValue)
@@ -421,7 +423,7 @@ Module modPublic027
                         If RTrim(ItemInCode) = awstrData(1) Then
 
                             ' fNotPackForDelv works through tmpStr_KEYCP1, not this row, and may
-                            ' replace tmpStr while this loop is still walking it.
+                            ' replace tmpStr; this loop walks its own reference to the query result.
                             If fNotPackForDelv(pstrKey) = -1 Then   'To delivery lctn, to obtain a item for delivery at central.
                                 Exit Function
                             End If
@@ -436,7 +438,7 @@ Module modPublic027
 
                     wRecCnt = wRecCnt + 1
 
-                    If tmpStr.Count = wRecCnt Then
+                    If wRows.Count = wRecCnt Then
                         Exit Do
                     End If
 
@@ -849,7 +851,7 @@ Module modPublic027
         wstrStockLctn = ""
 
         If tmpStrCP.Count > 0 Then
-            strCPData = tmpStr(0)
+            strCPData = tmpStrCP(0)
 
             wstrValue = Nothing
             If strCPData.TryGetValue("ItemCode", wstrValue) Then wstrItemCode = wstrValue
@@ -1196,7 +1198,7 @@ Module modPublic027
                 If wDic.TryGetValue("OffDate", wsCPValue2) Then OffDate = RTrim(wsCPValue2)
                 If wDic.TryGetValue("OffTime", wsCPValue2) Then OffTime = RTrim(wsCPValue2)
                 If wDic.TryGetValue("S6030", wsCPValue2) Then S6030 = RTrim(wsCPValue2)
-                If wDic.TryGetValue("sartName", wsCPValue2) Then PartName = RTrim(wsCPValue2)
+                If wDic.TryGetValue("PartName", wsCPValue2) Then PartName = RTrim(wsCPValue2)
 
                 ' A missing BunkatuJ column leaves PackQtyJ as Nothing. PadLeft below then throws,
                 ' and the Catch turns that into -1.
@@ -1396,6 +1398,7 @@ Module modPublic027
         Dim wDic As Dictionary(Of String, String)
         Dim wRecCnt As Integer
         Dim wValue As String
+        Dim wRows As List(Of Dictionary(Of String, String))
 
         fUpdProc3 = -1
 
@@ -1427,10 +1430,13 @@ Module modPublic027
 
         wDic = New Dictionary(Of String, String)
         wRecCnt = 0
+        wRows = tmpStr
 
-        If tmpStr.Count > 0 Then
+        If wRows.Count > 0 Then
             Do
-                wDic = tmpStr(wRecCnt)
+                wDic = wRows(wRecCnt)
+                ' The stock steps below read the row being processed from tmpStrCP.
+                tmpStrCP = wRows.GetRange(wRecCnt, 1)
                 strItemcode = Nothing
                 strItemInCode = Nothing
                 wItemInCode = Nothing
@@ -1473,7 +1479,7 @@ Module modPublic027
                 End If
 
                 wRecCnt = wRecCnt + 1
-                If wRecCnt = tmpStr.Count Then
+                If wRecCnt = wRows.Count Then
                     Exit Do
                 End If
             Loop
@@ -1533,7 +1539,7 @@ Module modPublic027
 
         If tmpStrCP.Count > 0 Then
 
-            wDic = tmpStr(0)
+            wDic = tmpStrCP(0)
             wValue = Nothing
             strCenterCode = Nothing
             strBhk = Nothing
@@ -2256,7 +2262,8 @@ Module modPublic027
     ''' <summary>
     ''' For a P item, finds its STOCK row by the PACKCP fields and pstrSerial. When that row's
     ''' status is 5 or 3, it passes the row to fUpdStock with status 7. Returns -1 when no STOCK row
-    ''' matches, when fGetStockStatus fails, or on an exception. A non-P row returns 0 without any
+    ''' matches, when fGetStockStatus fails, when the status is neither 5 nor 3, when fUpdStock
+    ''' returns -1, or on an exception. A non-P row returns 0 without any
     ''' change.
     ''' </summary>
     Private Function fUpdateStock2(ByVal pstrKey As String, ByVal pstrSerial As String) As Integer
@@ -2367,6 +2374,9 @@ Module modPublic027
                             lngResult = fUpdStock(pstrKey, "7", 1)  'in LabelData
                         Else
                             lngResult = -1
+                        End If
+                        If lngResult = -1 Then
+                            Exit Function
                         End If
                     Else
                         Exit Function
