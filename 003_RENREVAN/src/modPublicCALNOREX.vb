@@ -363,6 +363,7 @@ Module modPublicCALNOREX
             If affected_rows = 0 Then
                 Exit Try
             End If
+            fDeletePackCJ = 0
         Catch ex As Exception
             sErrLog(gAppName, "fDeletePackCJ", ex.ToString)
         End Try
@@ -539,6 +540,8 @@ Module modPublicCALNOREX
                 End If
             Loop
 
+            fFreeZaikoStatus = 0
+
         Catch ex As Exception
             sErrLog(gAppName, "fFreeZaikoStatus", ex.ToString)
         End Try
@@ -604,6 +607,11 @@ Module modPublicCALNOREX
                     intCntr = intCntr + 1
                     KeyValues(1) = RTrim(strItemInCode)
                     KeyValues(2) = RTrim(strPlanSerial)
+
+                    strWhere = ""
+                    strWhere = Keys(0) & " = '" & fEscSql(KeyValues(0)) & "'"
+                    strWhere = strWhere & " and " & Keys(1) & " = '" & fEscSql(KeyValues(1)) & "'"
+                    strWhere = strWhere & " and " & Keys(2) & " = '" & fEscSql(KeyValues(2)) & "'"
 
                     strQuery = "UPDATE PACKCJ" + " SET PickFlag='5' WHERE " & strWhere
                     affected_rows = dbClient.Execute(strQuery)
