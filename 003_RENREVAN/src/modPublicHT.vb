@@ -280,7 +280,8 @@ Module modPublicHT
 
     Public Function fFTPUpload(ByVal pstrIPAddress As String, ByVal pstrFilePath As String) As Integer
 
-        Dim wFTP As clsFTP
+        Dim wFTP As clsFTP = Nothing
+        Dim wblnErr As Boolean = False
 
         fFTPUpload = -1
 
@@ -295,13 +296,14 @@ Module modPublicHT
 
         Catch ex As Exception
             sErrLog(gAppName, "TestFTP", ex.ToString)
+            wblnErr = True
 
         Finally
-            ' The result becomes 0 only when flag_bool is True here. The connection is closed in
+            ' The result becomes 0 only when flag_bool is True here and no error was raised. The connection is closed in
             ' Finally so it is released even when the upload throws.
-            If wFTP.flag_bool = True Then
+            If wFTP IsNot Nothing AndAlso wFTP.flag_bool = True Then
                 wFTP.CloseConnection()
-                fFTPUpload = 0
+                If Not wblnErr Then fFTPUpload = 0
             End If
 
         End Try
