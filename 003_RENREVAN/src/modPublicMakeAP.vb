@@ -463,6 +463,7 @@ Exception1:
             tmpcall = tmpcall & " and " & strSearch(7) & " = '" & fSqlStr(strSearchS(7)) & "'"
 
             tmpStr = dbClient.Query("SELECT * FROM SPM WHERE " & tmpcall)
+            tmpStr1 = Nothing
 
             Dim tmpDic As Dictionary(Of String, String) = New Dictionary(Of String, String)
             Dim val As String
@@ -661,6 +662,7 @@ Exception1:
                                     pstrctPackPlan(j).SectionID = "?"
                                     pstrctPackPlan(j).SectionCode = "????????"
                                 End If
+                                j = j + 1
 
                             Else
                                 GoTo Exception1
@@ -679,14 +681,12 @@ Exception1:
                     End If
                 Loop While (1 = 1)
 
-                j = j + 1
-
             End If
 
             '配列の最大値をセット2009/11/27
             tmpStr2 = ""
             ' This last check reads tmpStr1 as the previous SPM lookup left it.
-            If tmpStr1.Count > 0 Then
+            If tmpStr1 IsNot Nothing AndAlso tmpStr1.Count > 0 Then
                 tmpDic = tmpStr1(0)
                 val = Nothing
                 If tmpDic.TryGetValue("CartonFrom", val) Then CartonFrom = RTrim(val)
@@ -722,6 +722,9 @@ Exception1:
                     intRet = 0
                     GoTo Exception1
                 End If
+            Else
+                intRet = 0
+                GoTo Exception1
             End If
 
 
@@ -1537,7 +1540,7 @@ Exception1:
 
                                 For lngCHKP = lngLotStart To lngLotEnd
 
-                                    If intCHK <> -1 Then
+                                    If intCHK = -1 Then
                                         intCHK = -1
                                         ' LINKPACKプラン検索
                                         strCJData2(0) = Mid(pstrItemGr, 1, 20) & CStr(lngCHKP).PadLeft(5, CChar("0"))       '2010/10/18
