@@ -55,6 +55,11 @@ Partial Public Class frm3010
         Select Case e.KeyCode.ToString
             Case "F1"
             Case "F2"
+                If scanHandler Then
+                    RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+                    scanLib.Disable()
+                    scanHandler = False
+                End If
                 gintStatus = 4
                 Me.Close()
         End Select
@@ -456,8 +461,8 @@ Partial Public Class frm3010
             End If
 
         Else
-            ' An empty STOCK result returns -1, not -2, so it reaches the user as a DB error
-            ' rather than NOTITEM.
+            ' An empty STOCK result returns -2, so the caller shows NOTITEM.
+            l3010Rtn = -2
             Return l3010Rtn
         End If
 
