@@ -19,6 +19,7 @@ Public Class MessageForm
 
     Private mstrImgFile As String
     Private mintRtnCode As Integer
+    Private mimgWarp As System.Drawing.Image
     ''' <summary>
     ''' 1 accepts only gKEY_CR, 2 accepts gKEY_MO or gKEY_CR, 3 accepts only gKEY_BS; any other
     ''' value accepts none of them.
@@ -52,7 +53,8 @@ Public Class MessageForm
             If lngRetCode <> 0 Then Err.Raise(vbObjectError + 1, gAppName, "WarpError")
 
             '画像表示
-            WarpBox1.Image = System.Drawing.Image.FromHbitmap(New System.IntPtr(CType(mstrImgFile, Long)))
+            mimgWarp = System.Drawing.Image.FromHbitmap(New System.IntPtr(CType(mstrImgFile, Long)))
+            WarpBox1.Image = mimgWarp
 
             '遷移メニュー処理
             sMain()
@@ -68,6 +70,13 @@ Public Class MessageForm
             Return
         End Try
 
+    End Sub
+
+    Private Sub MessageForm_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If mimgWarp IsNot Nothing Then
+            mimgWarp.Dispose()
+            mimgWarp = Nothing
+        End If
     End Sub
 
     Sub sMain()
@@ -103,7 +112,7 @@ Public Class MessageForm
                         mintRtnCode = -1
                         Exit Do
                 End Select
-            Loop
+            Loop While False
 
         Catch objException As Exception
             sErrLog(gAppName, cstrSubName, objException.ToString)
