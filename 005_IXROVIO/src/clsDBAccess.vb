@@ -164,6 +164,7 @@ L0:
             mErrMsg = ex.ToString
             mErrFile = pstrTbl
             mBtriveStatus = ex.BtrieveStatus
+            If rec.IsOpen Then rec.Close()
             GoTo L0
         End Try
 L0:
@@ -222,6 +223,7 @@ L0:
             mErrMsg = ex.ToString
             mErrFile = pstrTbl
             mBtriveStatus = ex.BtrieveStatus
+            If rec.IsOpen Then rec.Close()
             GoTo L0
         End Try
 
@@ -786,6 +788,7 @@ L0:
                 ' A Collection is 1-based and reindexes on Remove, so removing from the highest
                 ' index down keeps every index valid. With 3 entries it removes 3, then 2, then 1.
                 Do While intcnt >= 1
+                    CType(mRecord(intcnt), BtLib.Record).Close()
                     mRecord.Remove(intcnt)          'キーを削除
                     intcnt = intcnt - 1
                 Loop
@@ -835,18 +838,18 @@ L0:
             intFuncCode = rec.Read(BtLib.Operation.GetFirst)     'Startの位置作成
 
 
-            ' On status 9 the return value stays -1 and rec.Close is skipped. An empty result here
+            ' On status 9 the record is closed and the return value stays -1. An empty result here
             ' therefore reads as -1, while fGetData returns 0 in the same case.
             If intFuncCode <> 9 Then                                'Error check.
 
-                ' GetNextExtended is repeated until it returns 9. The count returned is
-                ' ResultCount as it stands after the last call.
-                Do Until intFuncCode = 9
+                ' GetNextExtended is repeated until it returns a nonzero status. The count returned
+                ' is ResultCount as it stands after the last call.
+                Do
                     intFuncCode = extd.Read(BtLib.Operation.GetNextExtended) 'Read a record.
 
                     If extd.ResultCount > 0 Then                      'Successful.
                     End If
-                Loop
+                Loop While intFuncCode = 0
 
                 If extd.ResultCount = 0 Then
                     intFuncCode = 0
@@ -856,6 +859,8 @@ L0:
 
             Else
 
+                rec.Close()
+                rec = Nothing
                 GoTo L0
             End If
 
@@ -869,6 +874,7 @@ L0:
             mErrMsg = ex.ToString
             mErrFile = pstrTbl
             mBtriveStatus = ex.BtrieveStatus
+            If rec.IsOpen Then rec.Close()
             GoTo L0
 
         End Try
@@ -888,6 +894,7 @@ L0:
         Dim intKeyCol As Integer
 
         Dim table As DataTable
+        Dim blnTran As Boolean = False
 
         ds = pds
         fSetDataSet = -1
@@ -923,6 +930,7 @@ L0:
             ' -------------1.BOF-----------------
 
             BtLib.Transaction.Begin()
+            blnTran = True
 
             ' dsTmp must hold a table named pstrTbl whose column names match the record's field
             ' names. Every column value is written as text through ToString.
@@ -938,6 +946,7 @@ L0:
                         rec.Item(table.Columns(intCntCol).ColumnName.ToString()) = table.Rows(intCntRow)(intCntCol).ToString
                     Next
                     intFuncCode = rec.Write(BtLib.Operation.Insert)                        ' bof.Write 新規追加(Insert
+                    If intFuncCode <> 0 Then Exit For
 
                 Next intCntRow
             Else                                                    '更新データ対象
@@ -954,15 +963,27 @@ L0:
 
                     Next
                     intFuncCode = rec.Write(BtLib.Operation.Update)                        ' bof.Write 更新
+                    If intFuncCode <> 0 Then Exit For
 
                 Next intCntRow
 
             End If
 
-            ' All row writes fall between Transaction.Begin and Transaction.End. The return value
-            ' is 0 whenever no BtLib.Exception is raised, and per-row Read and Write statuses do
-            ' not change it.
+            ' All row writes fall between Transaction.Begin and Transaction.End. A nonzero Write
+            ' status aborts the transaction and returns -1 with the status in BtriveStatus.
+            ' Otherwise the return value is 0 whenever no BtLib.Exception is raised, and per-row
+            ' Read statuses do not change it.
+            If intFuncCode <> 0 Then
+                BtLib.Transaction.Abort()
+                blnTran = False
+                rec.Close()
+                rec = Nothing
+                mBtriveStatus = intFuncCode
+                mErrFile = pstrTbl
+                Exit Function
+            End If
             BtLib.Transaction.End()
+            blnTran = False
 
             rec.Close()
             rec = Nothing
@@ -975,6 +996,8 @@ L0:
             mErrMsg = ex.ToString
             mErrFile = pstrTbl
             mBtriveStatus = ex.BtrieveStatus
+            If blnTran Then BtLib.Transaction.Abort()
+            If rec.IsOpen Then rec.Close()
 
         End Try
 L0:
