@@ -170,6 +170,7 @@ Public Class frm2000
                     gstrctKDHT.strUserNo = EMPLCD
                     '後処理　レコードクローズ
                     gclsDB.fCloseRecord("HTCTRL1")
+                    BtLib.Transaction.[End]()
                     fGetCountry = 0
                     Exit Try
                 End If
@@ -195,6 +196,7 @@ Public Class frm2000
                 '該当するレコードが存在せず、ＤＢエラーの場合
                 '後処理　レコードクローズ
                 gclsDB.fCloseRecord("HTCTRL1")
+                BtLib.Transaction.Abort()
                 Exit Try
             End If
             '後処理　レコードクローズ
@@ -220,6 +222,7 @@ Public Class frm2000
                                        strValue) = -1 Then
                         '更新が失敗した場合ロールバック
                         BtLib.Transaction.Abort()
+                        Exit Try
                     End If
                 Case "1"
                     'レコードが無い場合登録する
@@ -229,6 +232,7 @@ Public Class frm2000
                     If gclsDB.fInsRecord("HTCTRL") = -1 Then
                         '登録が失敗した場合ロールバック
                         BtLib.Transaction.Abort()
+                        Exit Try
                     End If
             End Select
 
@@ -384,6 +388,7 @@ Public Class frm2000
                 '該当する処理区分のレコードがなかった場合
                 '後処理　レコードクローズ
                 gclsDB.fCloseRecord("TITLE1")
+                BtLib.Transaction.Abort()
                 ' Returning -2 tells frm2000_Load to show message E2E03 instead of the DB error
                 ' box.
                 fGetTitle = -2
@@ -393,6 +398,7 @@ Public Class frm2000
                 'ＤＢエラーの場合
                 '後処理　レコードクローズ
                 gclsDB.fCloseRecord("TITLE1")
+                BtLib.Transaction.Abort()
                 Exit Try
             End If
 
@@ -410,6 +416,7 @@ Public Class frm2000
                    strValHTCTRL) = -1 Then
                 '更新が失敗した場合ロールバック
                 BtLib.Transaction.Abort()
+                Exit Try
 
             End If
 
@@ -428,11 +435,11 @@ Public Class frm2000
 #End Region
 
     Private Sub frm2000_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
-        ' Keys are matched by the text name of the key code. Only "ENT" (continue) and F2 (end)
+        ' Keys are matched by the text name of the key code. Only Enter (continue) and F2 (end)
         ' change the status.
         Select Case e.KeyCode.ToString
 
-            Case "ENT"
+            Case System.Windows.Forms.Keys.Enter.ToString
                 gintStatus = Status.ActivationScan
             Case "F1"
             Case "F2"
