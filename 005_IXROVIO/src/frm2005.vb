@@ -209,6 +209,9 @@ Public Class frm2005
                        zHTValue) = -1 Then
                     '更新が失敗した場合ロールバック
                     BtLib.Transaction.Abort()
+                    '後処理　レコードクローズ
+                    Call gclsDB.fCloseRecord("USER1")
+                    Exit Try
                 End If
                 fProcInput = 0
                 mint2005status = M2005_STATUS.DONE
