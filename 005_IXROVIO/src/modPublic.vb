@@ -361,7 +361,7 @@ Module modPublic
 
         Try
             '******** PICSPARAM.INI パス指定 ********
-            gstrParamIniPath = fgetAppPath() & "PICSPARAM.INI"
+            gstrParamIniPath = fgetAppPath() & "\PICSPARAM.INI"
 
             '******** ProgramID設定 ********
             bolRtn = gclsReg.fPutIniValue(gstrParamIniPath, pstrAppID, "ProgramID", pstrPrgID)
@@ -369,7 +369,7 @@ Module modPublic
             ' Writing ProgramID "0" with an empty Key makes the next fGetIniParam start in initial
             ' mode.
             If pstrPrgID = "0" Then                   '初期実行時特殊処理
-                bolRtn = gclsReg.fPutIniValue(gstrParamIniPath, pstrAppID, "Key", "")
+                bolRtn = bolRtn And gclsReg.fPutIniValue(gstrParamIniPath, pstrAppID, "Key", "")
             Else
                 '******** キー設定 ********
                 strKey = ""
@@ -382,10 +382,10 @@ Module modPublic
                         strKey = strKey & "," & pstrKey(intLoop)
                     End If
                 Next
-                bolRtn = gclsReg.fPutIniValue(gstrParamIniPath, pstrAppID, "Key", strKey)
+                bolRtn = bolRtn And gclsReg.fPutIniValue(gstrParamIniPath, pstrAppID, "Key", strKey)
             End If
 
-            Return True
+            Return bolRtn
 
         Catch ex As Exception
             sErrLog(gAppName, "fPutIniParam", ex.ToString())
