@@ -123,7 +123,7 @@ Module modPublicHT
 		
 		fCheckCode = False
 		
-		If Len(pstrBarCode) = 0 Then
+		If Len(pstrBarCode) < 2 Then
 			Exit Function
 		End If
 		
@@ -223,6 +223,8 @@ Module modPublicHT
 			
             If wintUpDt = -1 Then
                 BtLib.Transaction.Abort()
+                fFnc_WrpMsg("S", G_CONST_MID_S0010, "001")
+                Exit Sub
             End If
 
             BtLib.Transaction.[End]()
@@ -249,7 +251,11 @@ Module modPublicHT
 			FileName = "C:\" & "E" & gstrctKDHT.strCountry & "-" & pMID & ".JPG"
 		End If
 
+        Dim oldImage As Image = pWarpBox.Image
         pWarpBox.Image() = New Bitmap(FileName)
+        If oldImage IsNot Nothing Then
+            oldImage.Dispose()
+        End If
 
     End Sub
 	
