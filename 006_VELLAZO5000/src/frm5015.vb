@@ -56,6 +56,8 @@ Public Class frm5015
             Case "F1"
             Case "F2"
                 'ShowDialog Version
+                RemoveHandler scanLib.OnScan, AddressOf Me.btScanLib_OnScan
+                scanLib.Disable()
                 gintStatus = 4
                 Me.Close()
             Case Else
