@@ -52,13 +52,13 @@ Public Class CartonDisplayForm
             If (ret = -1) Then
                 ' エラー
                 MessageBox.Show("    Push 1", "DB Error", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
-
+                Return
             ElseIf (ret = -2) Then
                 '結果が0
 
             End If
 
-            ' The counters are reset whatever fDemotePackCJ returned, including -1 and -2.
+            ' The counters are reset whatever else fDemotePackCJ returned, including -2.
             gstrctPPDisp.intNumOfPkg = intPackNum
             gstrctPPDisp.intNumOfScanned = 0
             gstrctPPDisp.sResetQty()
