@@ -57,10 +57,12 @@ Module Module1
 
 
             Dim strData As String
-            ' Fields are split on commas, not line breaks, and are not trimmed, so a line break or
-            ' space stays inside a field. For example, the text "host,3351,data" gives port 3351
+            ' Fields are split on commas, not line breaks, and are not trimmed, so a space, or a line
+            ' break before the end of the text, stays inside a field. Line breaks at the end of the
+            ' text are dropped. For example, the text "host,3351,data" gives port 3351
             ' and database "data".
-            strData = sr.ReadToEnd()
+            strData = sr.ReadToEnd().TrimEnd(ControlChars.Cr, ControlChars.Lf)
+            sr.Close()
 
             ' Only the first three fields are used. Any later fields are counted and ignored.
             For Each strField As String In strData.Split(","c)
