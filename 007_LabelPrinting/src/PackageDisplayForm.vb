@@ -125,6 +125,7 @@ Public Class PackageDisplayForm
                 gstrctCALNOREX.intIndex = 0
                 If fSearchPackCP(2) = -1 Then      'Get the data from DB 
                     MessageBox.Show("    Push 1", "DB Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+                    Exit Sub
                 End If
                 Select Case fCheckDelivery(1)
                     Case 0
