@@ -158,14 +158,14 @@ Public Class PickPackForm
 
                 Dim tmpVal As String = Nothing
 
-                ' The key is rebuilt from the row's StockLctn and untrimmed ItemInCode, not from
+                ' The key is rebuilt from the row's StockLctn and trimmed ItemInCode, not from
                 ' the displayed location.
                 If dicTmp.TryGetValue("StockLctn", tmpVal) Then strNewLctn = tmpVal
                 If dicTmp.TryGetValue("ItemInCode", tmpVal) Then ItemInCode = tmpVal
                 If dicTmp.TryGetValue("PackQtyJ", tmpVal) Then strPackQtyJ = tmpVal
 
-                strLctn = gstrctPPDisp.strCrtnNo & _
-                           strNewLctn & ItemInCode
+                strLctn = RTrim(gstrctPPDisp.strCrtnNo & _
+                           strNewLctn & RTrim(ItemInCode))
 
                 'qty picked here is CARTON qty: PackQtyJ
                 gstrctPPDisp.fSetQty(strLctn, strPackQtyJ, 1)
