@@ -126,6 +126,7 @@ Public Class PrintCountForm
                         ' terminal number and ".DAT".
                         strExportPath &= "\" & Mid(pstrInput, 3) & gstrctKDHT.strHdNo & ".DAT"
 
+                        Me.mint5050status = M5050_STATUS.INIT
                         If tmpInt2 = -1 Then
                             '万万が一フォルダが作成できないパターンがあるのだろうか・・
                             fFnc_WrpMsg("E", G_CONST_MID_E5E93, "ND", 1)
