@@ -257,4 +257,12 @@ Public Class Screen5040
         End If
     End Sub
 
+    Private Sub Screen5040_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
+        If scanHandler Then
+            RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+            btScanLib.Disable()
+            scanHandler = False
+        End If
+    End Sub
+
 End Class
