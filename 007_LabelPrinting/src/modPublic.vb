@@ -662,12 +662,12 @@ Err_chk:
     Public Function fchk_HanZenString(ByVal PIstrChkstr As String, _
                                       ByVal PIintChktype As Integer) As Integer
 
-        Dim strOldModeStr As System.Text.Encoding = System.Text.Encoding.GetEncoding("utf-8")
+        Dim strOldModeStr As System.Text.Encoding = System.Text.Encoding.GetEncoding("shift_jis")
         Dim intChkStrLen As Integer                         'チェックする文字数
         Dim intChkHanZenStrLen As Integer                   '半全角時の長さ
 
-        ' Type 0 passes when every character takes one UTF-8 byte, meaning all ASCII. Type 1
-        ' passes when the UTF-8 byte count is exactly twice the character count. The result is 0
+        ' Type 0 passes when every character takes one Shift_JIS byte, meaning all half-width. Type 1
+        ' passes when the Shift_JIS byte count is exactly twice the character count. The result is 0
         ' for pass and 1 for fail, and any other type returns 0.
         intChkStrLen = PIstrChkstr.Length
         intChkHanZenStrLen = strOldModeStr.GetByteCount(PIstrChkstr)
@@ -712,7 +712,7 @@ Err_chk:
                 blnRet = blnRet And InStr(pstrNum, "\") = 0     '\が含まれる場合（通貨表現）
                 blnRet = blnRet And InStr(pstrNum, ",") = 0     ',が含まれる場合
 
-                blnRet = True
+                blnRet = blnRet And InStr(pstrNum, "E") = 0
             End If
 
         Catch ex As Exception
@@ -1549,6 +1549,11 @@ Err_chk:
             Exit Function
         End If
 
+        ''PICSPARAM.INI の読み込み処理
+        If fGetIniParam(pstrPrgID) = False Then
+            Exit Function
+        End If
+
 
         ''キー設定数０の場合、モードは入力モード
         If gstrctParamIni.intKeyCount = 0 Then
@@ -2030,7 +2035,7 @@ Err_chk:
         Dim strPath As String
 
         strPath = pstrDir
-        If Microsoft.VisualBasic.Right(strPath, 1) <> "" Then
+        If strPath <> "" And Microsoft.VisualBasic.Right(strPath, 1) <> "\" Then
             strPath = strPath + "\"
         End If
 
@@ -2131,6 +2136,7 @@ Err_chk:
         Try
             For intCnt = 0 To UBound(pstrctIDCNV)
                 If pstrctIDCNV(intCnt).Code = pstrCode Then
+                    pintIndex = intCnt
                     fIDCNV_Serch = pstrctIDCNV(intCnt).Znc
                     Exit Function
                 End If
