@@ -489,9 +489,9 @@ Module modPublic000
                         ' argument only.
                         gstrctPPDisp.fSetQty(Mid(RTrim(_itemcode), 21, 5) & RTrim(_location) & RTrim(_itemincode), RTrim(_bunkatu), 0)
                         gstrctPPDisp.fSetPkg(Mid(RTrim(_itemcode), 21, 5) & RTrim(_location) & RTrim(_itemincode), 1, 0)
-                        ' Item codes go in here; the PACKCJ loop adds item-in codes to the same
+                        ' Item-in codes go in here; the PACKCJ loop adds item-in codes to the same
                         ' distinct set.
-                        udtItemInCode.ProcItem(RTrim(_itemcode))
+                        udtItemInCode.ProcItem(RTrim(_itemincode))
                         bFirstFlag = True
                     Else
                         ' Matching rows are taken as contiguous. The first mismatch after a match
