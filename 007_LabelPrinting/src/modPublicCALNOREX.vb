@@ -418,6 +418,8 @@ Module modPublicCALNOREX
                 Exit Function
             End If
 
+            fDeletePackCJ = 0
+
         Catch ex As Exception
             sErrLog(gAppName, "fDeletePackCJ", ex.ToString)
         End Try
@@ -640,6 +642,8 @@ Module modPublicCALNOREX
 
             Loop Until tmpStr.Count = wintCnt
 
+            fFreeZaikoStatus = 0
+
         Catch ex As Exception
             sErrLog(gAppName, "fFreeZaikoStatus", ex.ToString)
         End Try
@@ -728,6 +732,9 @@ ErrorInfo:
                     KeyValues(2) = RTrim(wstrPlanSerial)
 
                     '更新キー生成
+                    wstrKoumoku = Keys(0) + " = '" + fEscapeSql(KeyValues(0)) + "'"
+                    wstrKoumoku = wstrKoumoku + " and " + Keys(1) + " = '" + fEscapeSql(KeyValues(1)) + "'"
+                    wstrKoumoku = wstrKoumoku + " and " + Keys(2) + " = '" + fEscapeSql(KeyValues(2)) + "'"
                     Dim wstrUpdate As String = "UPDATE PACKCJ SET PickFlag='5' WHERE " & wstrKoumoku
 
                     affected_rows = dbClient.Execute(wstrUpdate)
