@@ -70,7 +70,7 @@ Module modPublicHT
         'Default value set
         fCheckCode = False
 
-        If Len(pstrBarCode) = 0 Then
+        If Len(pstrBarCode) < 2 Then
             Exit Function
         End If
 
