@@ -57,9 +57,9 @@ Partial Class StartupForm
         Me.AutoScroll = True
         Me.BackColor = System.Drawing.Color.White
         Me.ClientSize = New System.Drawing.Size(478, 615)
+        Me.Controls.Add(Me.wfName)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.PictureBox1)
-        Me.Controls.Add(Me.wfName)
         Me.Name = "StartupForm"
         Me.ResumeLayout(False)
 
