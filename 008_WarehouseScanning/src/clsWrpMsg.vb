@@ -51,6 +51,7 @@ Public Class clsWrpMsg
     Public Sub ShowMessage()
 
 
+        If frmMessage Is Nothing OrElse frmMessage.IsDisposed Then frmMessage = New frmWrpMsg
         frmMessage.pImgFile = mstrImgFile
         frmMessage.pSelection = mintSelection
         frmMessage.ShowDialog()
