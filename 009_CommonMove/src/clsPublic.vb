@@ -363,9 +363,9 @@ Public Class clsPublic
             Dim pstrTime As String
 
             ' Fixed widths of 12 and 30 line up the program and routine columns in the log.
-            pintPadCnt = 12 - Len(pstrPGName)
+            pintPadCnt = Math.Max(0, 12 - Len(pstrPGName))
             pstrPGID = Left(pstrPGName + Space(pintPadCnt), 12)
-            pintPadCnt = 30 - Len(pstrSubName)
+            pintPadCnt = Math.Max(0, 30 - Len(pstrSubName))
             pstrSubID = Left(pstrSubName + Space(pintPadCnt), 30)
             pstrTime = fgetDefaultTime(":")
             pstrDateNow = fgetDefaultDate("/")
@@ -374,10 +374,12 @@ Public Class clsPublic
             pintFileNumber = FreeFile()
             ' Path.Combine returns the INI value alone when it is an absolute path. A relative
             ' value is placed under fgetAppPath.
-            pstrPath = Trim(System.IO.Path.Combine(fgetAppPath(), gstrctTanaIni.strErrorLog_Path))
+            pstrPath = Trim(gstrctTanaIni.strErrorLog_Path)
 
             If pstrPath = "" Then
                 pstrPath = System.IO.Path.Combine(fgetAppPath(), "ERRLOG.LOG")
+            Else
+                pstrPath = System.IO.Path.Combine(fgetAppPath(), pstrPath)
             End If
 
             FileOpen(pintFileNumber, pstrPath, OpenMode.Append)
@@ -1011,7 +1013,7 @@ Public Class clsPublic
             End If
 
             '既定の文字数と入力文字列が同じ場合は入力を無視します
-            If cmb.Text.Length >= cmb.MaxLength AndAlso cmb.SelectionLength = 0 Then
+            If cmb.MaxLength > 0 AndAlso cmb.Text.Length >= cmb.MaxLength AndAlso cmb.SelectionLength = 0 Then
                 e.Handled = True
                 Exit Sub
             End If
@@ -1043,7 +1045,7 @@ Public Class clsPublic
     Public Function fParamSet(ByVal txt As String, ByVal IntegerLength As Integer, ByVal DecimalLength As Integer) As String
         Dim locDec As Decimal = Decimal.Zero
         ' Non-numeric or empty text is stored as zeros of the full width.
-        If IsNumeric(txt) Then locDec = Decimal.Parse(txt)
+        If IsNumeric(txt) Then Decimal.TryParse(txt, Globalization.NumberStyles.Any, Nothing, locDec)
         Dim work As String
         ' For "12.5" with 4 and 2 the pattern is "0000.00", giving "0012.50" and then "001250".
         ' Larger integer parts are not cut, so the result can be longer than IntegerLength +
