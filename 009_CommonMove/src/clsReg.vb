@@ -48,7 +48,7 @@ Public Class clsReg
     Public Function fPutIniValue(ByVal pProFile As String, ByVal pSection As String, ByVal pKey As String, ByVal pBuf As String) As Boolean
         Dim ret As UInt32
         ret = WritePrivateProfileString(pSection, pKey, pBuf, pProFile)
-        Return False
+        Return ret <> 0UI
     End Function
 #End Region
 
