@@ -44,10 +44,13 @@ Partial Public Class frmWrpMsg
     ''' </summary>
     Private Sub frmWrpMsg_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim clsPub As New clsPublic
+        Dim blnOpen As Boolean = False
         Try
             If WarpFrame1.Open() <> 0 Then
                 Err.Raise(vbObjectError + 1, gAppName, "WarpError")
             End If
+
+            blnOpen = True
 
             WarpBox1.SetImage(mstrImgFile)
 
@@ -56,6 +59,7 @@ Partial Public Class frmWrpMsg
             ''****************************************
             Call sMain()
 
+            blnOpen = False
             If WarpFrame1.Close() <> 0 Then
                 Err.Raise(vbObjectError + 1, gAppName, "WarpError")
             End If
@@ -66,6 +70,10 @@ Partial Public Class frmWrpMsg
 
         Catch ex As Exception
             clsPub.sErrLog(gAppName, "frmWrpMsg_Load", ex.ToString)
+            If blnOpen Then
+                WarpFrame1.Close()
+            End If
+            Me.Close()
 
         Finally
             clsPub = Nothing
