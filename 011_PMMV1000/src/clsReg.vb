@@ -65,16 +65,15 @@ Public Class clsReg
                     Continue Do
                 End If
 
-                ' The section test is a substring match on any line, and the flag is never
-                ' cleared, so a matching key on any later line is returned, even one in a
-                ' later section.
-                If lstrTmp.Contains(pSection) Then
-                    lblnFlg = True
+                ' Each section header line sets the flag only when it names the wanted
+                ' section, so keys are matched only inside that section.
+                If lstrTmp.TrimStart().StartsWith("[") Then
+                    lblnFlg = (lstrTmp.Trim() = "[" & pSection & "]" OrElse lstrTmp.Trim() = pSection)
                 End If
 
-                Param = lstrTmp.Split("=")
-                ' Lines with no '=' or with more than one are skipped; the key comparison is
-                ' exact and case-sensitive, with no trimming of spaces.
+                Param = lstrTmp.Split("=".ToCharArray(), 2)
+                ' Lines with no '=' are skipped; the value is everything after the first '='. The
+                ' key comparison is exact and case-sensitive, with no trimming of spaces.
                 If Param.Length <> 2 Then
                     Continue Do
                 End If
@@ -112,7 +111,7 @@ Public Class clsReg
         ProFile = pProFile
         r = WritePrivateProfileString(pSection, pKey, pBuf, ProFile)
 
-        Return (False)
+        Return (r <> 0)
 
     End Function
 End Class
