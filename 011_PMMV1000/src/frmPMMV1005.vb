@@ -327,8 +327,8 @@ Public Class frmPMMV1005
         '戻り値初期化（エラー）
         fCheckCode = False
 
-        '受け取ったデータが０なら処理を抜ける(この処理はいらないかも)
-        If Len(pstrBarCode) = 0 Then Exit Function
+        '受け取ったデータが２文字未満なら処理を抜ける
+        If Len(pstrBarCode) < 2 Then Exit Function
 
         'データセット（頭と末尾の*を除く）
         strSetData = Mid(pstrBarCode, 2, Len(pstrBarCode) - 2)
@@ -608,6 +608,10 @@ Public Class frmPMMV1005
     End Sub
 
     Private Sub frmPMMV1005_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+        If scanHandler = True Then
+            RemoveHandler btScanLib.OnScan, AddressOf Me.btScanLib_OnScan
+            scanHandler = False
+        End If
     End Sub
 
     Private Sub frmPMMV1005_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
