@@ -38,6 +38,8 @@ Public Class CartonScanForm
 
             Case "F2"  '戻る
                 gintStatus = 29
+                RemoveHandler btScanLib.OnScan, New BtScan2.ScanEventHandler(AddressOf btScanLib_OnScan)
+                btScanLib.Disable()
                 Me.Close()
             Case Else
 
@@ -118,6 +120,7 @@ Public Class CartonScanForm
 
         If fCheckCode(strInput) = False Then
             sBeepSound(BEEP_TYPE.A, BEEP_SELECTION.NG)
+            Exit Sub
         End If
 
         ' RTrim drops scanner padding so a padded "OCRESET" still matches.
