@@ -55,6 +55,8 @@ Public Class CaseInfoForm
             Case "F2"
 
                 ' [2]キー押下
+                RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                btScanLib.Disable()
                 gintStatus = 29         'メニューモード
                 Me.Close()
 
