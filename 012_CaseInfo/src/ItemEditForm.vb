@@ -30,6 +30,11 @@ Public Class ItemEditForm
             Case "F1"
             Case "F2"
                 '処理終了
+                If scanHandler = True Then
+                    RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                    btScanLib.Disable()
+                    scanHandler = False
+                End If
                 gintStatus = 29
                 Me.Close()
             Case Else
