@@ -39,6 +39,8 @@ Public Class LabelForm
             'F2キー
         ElseIf strKey = "F2" Then
             ' F2 closes with status 29, which differs from the 23 set after the reset scan.
+            RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+            scanLib.Disable()
             gintStatus = 29
             Me.Close()
 
