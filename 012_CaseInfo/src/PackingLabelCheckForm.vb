@@ -26,6 +26,10 @@ Public Class PackingLabelCheckForm
             Case "F2"
                 ' F2 leaves with status 29. Return, F1 and all other keys do nothing.
                 gintStatus = 29
+                If scanHandler Then
+                    RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                    Call btScanLib.Disable()
+                End If
                 Close()
             Case Else
         End Select
@@ -55,7 +59,7 @@ Public Class PackingLabelCheckForm
             Call sDisp1070()
             Call sMain()
         Catch ex As Exception
-
+            Call sErrLog(gAppName, "frm1070_Load", ex.ToString())
         End Try
     End Sub
 #End Region
@@ -69,7 +73,7 @@ Public Class PackingLabelCheckForm
         wfLine.Text = gstrctAlratraCase.Line
         wfLine2.Text = gstrctAlratraCase.KasoLine
         ' CInt drops leading zeros, so "007" shows as "7". A value that cannot be converted throws
-        ' into the empty Catch in Load, and sMain is then not called.
+        ' into the Catch in Load, and sMain is then not called.
         wfSeq.Text = CStr(CInt(gstrctAlratraCase.PackSeq))
         'Pallete、KD Card/Case Lbl、Part/Cartonのチェック状況表示
         Call sReversCheckedLBL(gstrctKDPL.intCheckFlag)
