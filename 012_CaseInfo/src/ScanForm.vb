@@ -221,6 +221,10 @@ Public Class ScanForm
         ElseIf "F1" = strKey Then
         ElseIf "F2" = strKey Then
 
+            If scanHandler Then
+                RemoveHandler scanner.OnScan, AddressOf scanner_OnScan
+                scanner.Disable()
+            End If
             modConstKDPL.gintStatus = 29
             Me.Close()
 
