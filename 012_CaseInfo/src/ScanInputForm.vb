@@ -29,6 +29,8 @@ Public Class ScanInputForm
             ' F2 is the only key that leaves this screen. Return and F1 do nothing.
             Case "F2"               '関数終了
                 gintStatus = 29     '障害メニュー
+                RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                btScanLib.Disable()
                 Me.Close()               '関数終了
             Case Else
         End Select
@@ -138,9 +140,10 @@ Public Class ScanInputForm
                             ' per code.
                             strFileName = dir & "\" & Mid(pstrInput, 3) & gstrctKDHT.strHdNo & ".DAT"
 
-                            ' If the folder cannot be made, 0 is returned with the status
-                            ' unchanged and no label data written.
+                            ' If the folder cannot be made, 0 is returned with the status INIT
+                            ' and no label data written.
                             If exFlg = -1 Then
+                                mint1050status = M1050_STATUS.INIT
                                 ret = 0
                                 GoTo FIN
                             End If
@@ -154,6 +157,8 @@ Public Class ScanInputForm
                                     GoTo FIN
                                 End If
                                 mint1050status = M1050_STATUS.DONE
+                            Else
+                                mint1050status = M1050_STATUS.INIT
                             End If
                             ret = 0
                             GoTo FIN
