@@ -60,6 +60,7 @@ Public Partial Class ScanInputForm2
                 ' F2 is the only key that leaves this screen; codes arrive through the scanner
                 ' event, not Enter.
                 gintStatus = 29
+                sReleaseScan()
                 Me.Close()
             Case Else
 
@@ -94,6 +95,7 @@ Public Partial Class ScanInputForm2
             ' A load failure leaves with the same status 29 as F2.
             gintStatus = 29
             sErrLog(gAppName, "frm1E50_Load", oExcept.ToString())
+            sReleaseScan()
             Me.Close()
             Exit Sub
         End Try
@@ -141,8 +143,7 @@ Public Partial Class ScanInputForm2
             Exit Sub
         End If
 
-        ' The status is not reset per scan, so a path that leaves it unset repeats the previous
-        ' outcome. INIT means nothing has been recorded yet.
+        ' INIT means nothing has been recorded yet.
         Select Case mint1E50status
 
             Case M1E50_STATUS.INIT
@@ -220,8 +221,9 @@ Public Partial Class ScanInputForm2
                             strFileName = strPath & "\" & Mid(pstrInput, 3) & gstrctKDHT.strHdNo & ".DAT"
 
                             ' If the folder cannot be made, no file is written and the status is
-                            ' left as it was, so the caller shows no error.
+                            ' set to NOTCD, so the caller gives the NG beep.
                             If intRtn = -1 Then
+                                mint1E50status = M1E50_STATUS.NOTCD
                                 fProcInput = 0
                                 GoTo ExitProc
 
@@ -232,10 +234,11 @@ Public Partial Class ScanInputForm2
                             intRtn = fMakeLabelData(strFileName, 1)
 
                             ' Only a successful label write marks DONE. On failure the status
-                            ' stays as before and the code can be scanned again.
+                            ' is set to NOTCD and the code can be scanned again.
                             If intRtn = 0 Then
                                 mint1E50status = M1E50_STATUS.DONE
                             Else
+                                mint1E50status = M1E50_STATUS.NOTCD
                             End If
 
 
@@ -264,6 +267,14 @@ Public Partial Class ScanInputForm2
 
 ExitProc:
     End Function
+
+    Private Sub sReleaseScan()
+        If scanHandler = True Then
+            RemoveHandler scanLib.OnScan, New ScanEventHandler(AddressOf btScanLib_OnScan)
+            scanLib.Disable()
+        End If
+        scanHandler = True
+    End Sub
 
     Private Sub frm1E50_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         'HT Hard KeyCode Read Using Class BarcodeReader 
