@@ -52,8 +52,10 @@ Public Class StartupForm
             userDBName = "demodata"
 
             If System.IO.File.Exists(strSettingParamPath) Then
-                Dim sr As System.IO.StreamReader = New System.IO.StreamReader(strSettingParamPath)
-                Dim stmp As String = sr.ReadToEnd
+                Dim stmp As String
+                Using sr As System.IO.StreamReader = New System.IO.StreamReader(strSettingParamPath)
+                    stmp = sr.ReadToEnd
+                End Using
                 Dim stmpAry() As String
                 ' Setting.ini fields are comma separated and read in order, with later fields
                 ' ignored. A non-numeric port keeps 11433, and a trailing line break stays in the
