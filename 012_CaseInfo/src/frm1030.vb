@@ -684,9 +684,9 @@ CLEAR_HT:
                 GoTo FIN
 
             ElseIf tmpErr = 0 Then
-                ' 0 means nothing was opened for update. An S1 part is then NOTFOUND. An S2 part
-                ' is a double scan if it was already recorded, and NOTFOUND otherwise.
-                If tmpScan = SCAN_TYPE.S1 Then
+                ' 0 means nothing was opened for update. An S1 part or a carton is then NOTFOUND.
+                ' An S2 part is a double scan if it was already recorded, and NOTFOUND otherwise.
+                If tmpScan = SCAN_TYPE.S1 OrElse tmpScan = -1 Then
                     mint1030status = M1030_STATUS.NOTFOUND      'QC001 追加対応
                     fProcInput = 0
                     GoTo FIN
@@ -827,6 +827,7 @@ FIN:
             sqlstr += " and " + arrScanData(7) + " = '" + arrWhereData(7).Replace("'", "''") + "'"
             sqlstr += " and " + arrScanData(8) + " = '" + arrWhereData(8).Replace("'", "''") + "'"
             tmpStr = MainModule.dbClient.Query("SELECT * FROM PACKAP WHERE " + sqlstr)
+            intRtn = 0
 
             Dim records As New Dictionary(Of String, String)
             Dim flg As String = ""
@@ -884,6 +885,7 @@ FIN:
                         End If
                     End While
                 Catch ex As Exception
+                    intRtn = -1
                     Exit Try
                 End Try
             End If
@@ -894,9 +896,9 @@ FIN:
             Exit Function
 
         Finally
-            ' Returns only 1 or 0. This Finally turns every other value into 0, including the -1
-            ' set in the Catch, and it runs even after Exit Function.
-            If fSearchSubSPM <> 1 Then
+            ' Returns 1, 0, or -1 when the query or an update fails. This Finally turns every other
+            ' value into 0, and it runs even after Exit Function.
+            If fSearchSubSPM <> 1 AndAlso intRtn <> -1 Then
                 fSearchSubSPM = 0
             End If
 
