@@ -91,6 +91,7 @@ Module modPublicPL000
             If (System.IO.File.Exists(strFullPath)) Then
                 Dim sr As System.IO.StreamReader = New System.IO.StreamReader(strFullPath)
                 Dim line As String = sr.ReadToEnd()
+                sr.Close()
                 For Each chunk As String In line.Split(","c)
                     If ix = 0 Then strServer = chunk
                     If ix = 1 Then
@@ -414,6 +415,7 @@ Module modPublicPL000
             strCond = strCond & " and " & strSPMKeyFld(8) & " = " & "'" & fSqlStr(strSPMKeyVal(8)) & "'"
             strCond = strCond & " and " & strSPMKeyFld(9) & " = " & "'" & fSqlStr(strSPMKeyVal(9)) & "'"
             strCond = strCond & " and " & strSPMKeyFld(10) & " = " & "'" & fSqlStr(strSPMKeyVal(10)) & "'"
+            strCond = strCond & " and " & strSPMKeyFld(11) & " = " & "'" & fSqlStr(strSPMKeyVal(11)) & "'"
             tmpStr = dbClient.Query("SELECT * FROM SPM WHERE " & strCond)
             Dim singleData As Dictionary(Of String, String) = New Dictionary(Of String, String)
             Dim CartonType As String = ""
