@@ -56,7 +56,9 @@ Public Class CartonLabelForm2
                     MessageBox.Show("    Push 1", "DB Error", _
                                         MessageBoxButtons.OK, MessageBoxIcon.Warning, _
                                         MessageBoxDefaultButton.Button1)
+                    Exit Sub
                 ElseIf intRetCod = -2 Then
+                    Exit Sub
                 End If
                 ' The package count from fDemotePackCJ replaces the stored one, and the counters
                 ' are reset, before the branch below reads it.
