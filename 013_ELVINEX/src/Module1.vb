@@ -70,6 +70,7 @@ Module Module1
         If IO.File.Exists(strPath) Then
             Dim r As New System.IO.StreamReader(strPath)
             Dim _text As String = r.ReadToEnd
+            r.Close()
             ' Fields are used exactly as split, so spaces or a line break next to a value stay
             ' part of it. For example, "host,1234,data" gives strIP "host", intPort 1234 and
             ' strDatabase "data".
