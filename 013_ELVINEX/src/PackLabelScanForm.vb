@@ -138,7 +138,9 @@ Public Class PackLabelScanForm
                                 Case 1
                                     intFncRtn = fSearchPackCP4Delv("", 0, 0)
                                     If intFncRtn = -1 Then
-
+                                        MessageBox.Show("    Push 1", "DB Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+                                        gstrctCALNOREX.intIndex -= 1
+                                        Exit Sub
                                     Else
                                         RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
                                         btScanLib.Disable()
@@ -232,22 +234,24 @@ Public Class PackLabelScanForm
                             ' the application path.
                             Dim strFilePath As String = strFPath & "\" & Mid(pstrInput, 2 + 1) & gstrctKDHT.strHdNo & ".DAT"
 
-                            ' Returns 0 with the status unchanged, so OnScan does not also show
+                            ' Returns 0 with the status set to INIT, so OnScan does not also show
                             ' the DB error box.
                             If intRtn = -1 Then
+                                mint2060status = M2060_STATUS.INIT
                                 fFnc_WrpMsg("E", G_CONST_MID_E2E93, "ND", 1)
                                 fProcInput = 0
                                 Exit Function
                             End If
 
 
-                            ' When writing fails, the status stays unchanged and 0 is returned, so
+                            ' When writing fails, the status is set to INIT and 0 is returned, so
                             ' only the E2E91 message is shown.
                             intRtnPrint = fMakeLabelData3(strFilePath)
                             If intRtnPrint = 0 Then
                                 'Change Status
                                 mint2060status = M2060_STATUS.DONE
                             Else
+                                mint2060status = M2060_STATUS.INIT
                                 fFnc_WrpMsg("E", G_CONST_MID_E2E91, "ND", 1)
                             End If
                             fProcInput = 0
