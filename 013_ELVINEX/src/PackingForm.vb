@@ -31,6 +31,11 @@ Public Class PackingForm
 
             Case "F2"
                 'Menu Back
+                If scanHandler Then
+                    RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+                    scanLib.Disable()
+                    scanHandler = False
+                End If
                 gintStatus = 24
 
                 Me.Close()
