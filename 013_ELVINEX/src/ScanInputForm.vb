@@ -81,12 +81,13 @@ Public Class ScanInputForm
 
         ' RTrim removes trailing padding so that the 14-character length check in fProcInput can
         ' match.
+        mint2E85status = M2E85_STATUS.INIT
         intRet = fProcInput(RTrim(strTemp))
 
         If intRet = 0 Then
 
-            ' mint2E85status is not reset between scans. A failure that leaves it alone repeats
-            ' the previous outcome, for example NOTCD beeping again.
+            ' mint2E85status is reset to INIT before each scan. A failure that leaves it alone
+            ' falls through the INIT case.
             Select Case mint2E85status
 
                 Case M2E85_STATUS.INIT
@@ -249,6 +250,15 @@ Public Class ScanInputForm
         Return intRet
 
     End Function
+
+    Private Sub frm2E85_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
+
+        If Me.scanHandler = True Then
+            RemoveHandler btScanLib.OnScan, AddressOf Me.btScanLib_OnScan
+            scanHandler = False
+        End If
+
+    End Sub
 
     Private Sub frm2E85_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
 
