@@ -45,7 +45,7 @@ Public Class frm2005
             Call sMain()
 
         Catch ex As Exception
-
+            Call sErrLog(gAppName, "frm2005_Load", ex.ToString)
         End Try
 
     End Sub
@@ -257,6 +257,11 @@ Public Class frm2005
         Select Case mstrKey
             Case "F1"                 'F1                    なし
             Case "F2"                 'F2                    CALNOREX-終了処理	 へ
+                If scanHandler Then
+                    RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                    btScanLib.Disable()
+                    scanHandler = False
+                End If
                 gintStatus = 24       'CALNOREX-終了処理	
                 Me.Close()
         End Select
