@@ -441,6 +441,10 @@ Partial Public Class frm2025
                 'keyOCMTLINFO
             ElseIf (pstrInput = "OCMTLINFO") Then
 
+                mint2025status = frm2025.M2025_STATUS.INIT
+                fProcInput = 0
+                Exit Function
+
                 'KEYZEROOK
             ElseIf (pstrInput = CONST_ZEROOK) Then
 
