@@ -80,8 +80,10 @@ Public Class LabelPrintForm
             End If
 
         Catch ex As Exception
-            ' Errors end here without setting status 16 or closing the form.
+            ' Errors set status 16 and close the form.
+            gintStatus = 16
             sErrLog(gAppName, "sMain", ex.ToString)
+            Me.Close()
         End Try
 
     End Sub
