@@ -64,14 +64,14 @@ Module Module1
             strArr = strLine.Split(",")
             For Each s As String In strArr
                 If idx = 0 Then
-                    strIP = s
+                    strIP = s.Trim()
                 ElseIf idx = 1 Then
                     ' A port that is not numeric keeps the default 11433.
                     If IsNumeric(s) Then
                         intPort = Convert.ToInt32(s)
                     End If
                 ElseIf idx = 2 Then
-                    strDatabase = s
+                    strDatabase = s.Trim()
                 End If
                 idx += 1
             Next
