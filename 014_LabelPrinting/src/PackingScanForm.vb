@@ -224,7 +224,9 @@ Public Class PackingScanForm
                     ' leading A/B, not the rebuilt strSendData.
                     If fSaveGHyou(strDplFile, gstrctOMData.strTagData & pstrInput.Substring(1)) = -1 Then
                         MessageBox.Show("    Push 1", "DB Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+                        gstrctOMData.intNumOfTagScanned = gstrctOMData.intNumOfTagScanned - 1
                         mint7027status = M7027_STATUS.GHSCAN
+                        fProcInput = 0
                         Exit Function
                     End If
                     mint7027status = M7027_STATUS.DONE
