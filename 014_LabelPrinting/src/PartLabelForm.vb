@@ -187,7 +187,7 @@ Public Class PartLabelForm
 
                     ' This key must be built from the same parts, in the same order, as the one
                     ' used for the screen quantities in sDisp7E65.
-                    strItemInCrtnNo = gstrctPPDisp.strCrtnNo & strStockLctn & strItemInCode
+                    strItemInCrtnNo = RTrim(gstrctPPDisp.strCrtnNo & RTrim(strStockLctn) & RTrim(strItemInCode))
                     gstrctPPDisp.fSetQty(strItemInCrtnNo, strChangeQty, 1)
                     gstrctPPDisp.fSetPkg(strItemInCrtnNo, 1, 1)
                     ' The scanned count only grows when the pack row was read and the quantities
