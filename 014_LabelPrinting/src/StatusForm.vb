@@ -50,6 +50,9 @@ Public Class StatusForm
             Case "F1"
             Case "F2"
                 ' F2 closes with status 16, the same value the shutdown code sets.
+                RemoveHandler Me.btScanLib.OnScan, AddressOf btScanLib_OnScan
+                '' スキャンライブラリーの終了
+                Me.btScanLib.Disable()
                 gintStatus = 16
                 Me.Close()
             Case Else
