@@ -248,6 +248,8 @@ Public Class UserLoginForm
 
             Case "F2"
                 'メニューへ
+                RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+                scanLib.Disable()
                 gintStatus = 16       'キーチェック押下中
                 Me.Close()
             Case Else
