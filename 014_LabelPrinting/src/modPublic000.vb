@@ -53,7 +53,7 @@ Module modPublic000
     Private tmpStr As List(Of Dictionary(Of String, String))
     Private affected_rows As Integer
     ''' <summary>
-    ''' PACKCP rows read by fMakeRecovery4Deliv. fGetKasoLine and fGetCartonType read a first row
+    ''' PACKCP rows read by the recovery functions. fGetKasoLine and fGetCartonType read a first row
     ''' only when this list is non-empty.
     ''' </summary>
     Public tmpStr_PKCPRE1 As List(Of Dictionary(Of String, String))
@@ -366,6 +366,7 @@ Module modPublic000
             sSQL = sSQL & " and " & strAry1(6) & " = '" & fSqlStr(strAry2(6)) & "'"
 
             tmpStr = dbClient.Query("SELECT * FROM PACKCP WHERE " & sSQL)
+            tmpStr_PKCPRE1 = tmpStr
 
             Dim aRowTmp As New Dictionary(Of String, String)
             Dim strItemGr As String = ""
@@ -465,6 +466,7 @@ Module modPublic000
                             If retCode = 0 Then
                                 retCode = fGetCartonType("PKCPRE1", strKasoLine)
                             End If
+                            tmpStr = tmpStr_PKCPRE1
                             If retCode = 0 Then
                                 gstrctPPDisp.strCrtnType = strKasoLine
 
@@ -692,6 +694,7 @@ Module modPublic000
             sSQL = sSQL & " and " & strAry1(2) & " = '" & fSqlStr(strAry2(2)) & "'"
 
             tmpStr = dbClient.Query("SELECT * FROM PACKCP WHERE " & sSQL)
+            tmpStr_PKCPRE1 = tmpStr
 
             Dim aRowTmp As New Dictionary(Of String, String)
             Dim strItemCode As String = ""
@@ -718,7 +721,7 @@ Module modPublic000
                         strItemGr = RTrim(rValue)
                     End If
                     If aRowTmp.TryGetValue("PackNo", rValue) Then
-                        ssPackNo = RTrim(rValue)
+                        wstrPackNo = RTrim(rValue)
                     End If
                     If aRowTmp.TryGetValue("CenterCode", rValue) Then
                         strCenterCode = RTrim(rValue)
@@ -767,6 +770,7 @@ Module modPublic000
                             If retCode = 0 Then
                                 retCode = fGetCartonType("PKCPRE1", strKasoLine)
                             End If
+                            tmpStr = tmpStr_PKCPRE1
 
                             If retCode = 0 Then
                                 gstrctPPDisp.strCrtnType = strKasoLine
@@ -987,6 +991,7 @@ Module modPublic000
                             ' Only the line is looked up in this mode. The carton type is not
                             ' read.
                             If fGetKasoLine(strKeyCP1, strKasoLine) = 0 Then
+                                tmpStr = tmpStr_PKCPRE1
                                 gstrctPPDisp.strLine = strKasoLine
                             Else
                                 Exit Function
@@ -1221,7 +1226,7 @@ Module modPublic000
             strItemCode = ""
 
             If tmpStr_PKCPRE1.Count > 0 Then
-                aRowTmp = tmpStr(0)
+                aRowTmp = tmpStr_PKCPRE1(0)
 
                 Dim rValue As String = Nothing
                 If aRowTmp.TryGetValue("PicsType", rValue) Then
