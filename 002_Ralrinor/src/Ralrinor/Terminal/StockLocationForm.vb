@@ -47,6 +47,10 @@ Public Class StockLocationForm
             Case "F1"
 
             Case "F2"
+                If scanHandler = True Then
+                    RemoveHandler barcodeScanner.OnScan, (AddressOf btScanLib_OnScan)
+                    barcodeScanner.Disable()
+                End If
                 gintStatus = 5
                 Me.Close()
 
