@@ -443,9 +443,9 @@ Jump_fInsRecord:
             '入力したキーを読み込む
             mIntStatusLast = mRecord.Read(Operation.GetEqual)
 
-            ' Only status 9 skips the write; the result then comes from the Open status still held
-            ' in mIntStatus.
-            If mIntStatusLast <> 9 Then
+            ' Status 9 or 4 (not found) skips the write; the result then comes from the Open status
+            ' still held in mIntStatus.
+            If mIntStatusLast <> 9 AndAlso mIntStatusLast <> 4 Then
 
                 ' Only the one record found by GetEqual is changed; there is no loop over further
                 ' matches.
@@ -532,7 +532,7 @@ Jump_fUpdRecords:
             '入力したキーを読み込む
             mIntStatusLast = mRecord.Read(Operation.GetEqual)
 
-            If mIntStatusLast <> 9 Then
+            If mIntStatusLast <> 9 AndAlso mIntStatusLast <> 4 Then
 
                 ' Names and values pair by position; UpdSetData must be at least as long as
                 ' UpdSetClmn.
@@ -639,8 +639,8 @@ Jump_fUpdRecords:
             mIntStatusLast = mRecord.Read(Operation.GetEqual)
 
             'レコードを削除する
-            If mIntStatusLast <> 9 Then mIntStatus = mRecord.Delete
-            ' If the read returned 9, mIntStatus still holds the Open status and nothing is
+            If mIntStatusLast <> 9 AndAlso mIntStatusLast <> 4 Then mIntStatus = mRecord.Delete
+            ' If the read returned 9 or 4, mIntStatus still holds the Open status and nothing is
             ' deleted.
             mBtriveStatus = mIntStatus
 
