@@ -186,6 +186,7 @@ JUMP_fOpenDB:
 
         Dim mRecord2 As BtLib.Record
         Dim mIntStatus As Integer
+        Dim blnOpen As Boolean = False
 
         fOpenRecord = clsDBStatus.DB_STATUS.DB_ERROR
 
@@ -198,6 +199,7 @@ JUMP_fOpenDB:
 
             ' This status is overwritten by the Read below; only the read status is returned.
             mIntStatus = mRecord2.Open
+            blnOpen = True
 
             mRecord2.Index = pstrIndex
             mExtended2 = mRecord2.GetExtended
@@ -225,6 +227,7 @@ JUMP_fOpenDB:
             mErrMsg = ex.Message
             mErrFile = pstrTbl
             mBtriveStatus = ex.BtrieveStatus
+            If blnOpen Then mRecord2.Close()
         End Try
 
 Jump_fOpenRecord:
@@ -240,6 +243,7 @@ Jump_fOpenRecord:
 
         Dim mRecord2 As BtLib.Record
         Dim mIntStatus As Integer
+        Dim blnOpen As Boolean = False
         Dim I As Integer
 
         fOpenRecord = clsDBStatus.DB_STATUS.DB_ERROR
@@ -249,6 +253,7 @@ Jump_fOpenRecord:
         Try
             mRecord2 = mDDF.GetRecord(pstrTbl)
             mIntStatus = mRecord2.Open
+            blnOpen = True
 
             mRecord2.Index = pstrIndex
             ' pstrCondValue must be at least as long as pstrCondKey; a shorter array throws
@@ -278,6 +283,7 @@ Jump_fOpenRecord:
             mErrMsg = ex.Message
             mErrFile = pstrTbl
             mBtriveStatus = ex.BtrieveStatus
+            If blnOpen Then mRecord2.Close()
         End Try
 
 Jump_fOpenRecord:
