@@ -88,13 +88,13 @@ Public Class ScanStatusForm
                 Dim cvs As String() = ls.Split(","c)
                 For Each strtmp In cvs
                     If flag = 0 Then
-                        strServer = strtmp
+                        strServer = strtmp.Trim()
                     ElseIf flag = 1 Then
                         If IsNumeric(strtmp) Then
                             lngPort = Convert.ToInt32(strtmp)
                         End If
                     ElseIf flag = 2 Then
-                        strDB = strtmp
+                        strDB = strtmp.Trim()
                     End If
                     flag += 1
                 Next
