@@ -90,7 +90,7 @@ Public Class PartLabelForm
 
             '入力処理
             Do
-                ' Only gKEY_CR and -1 leave the loop; gKEY_MO and gKEY_BS match but loop again.
+                ' The body runs once, whatever shtKey holds; only -1 shows a message.
                 Select Case shtKey
                     Case gKEY_MO
                     Case gKEY_CR
@@ -103,7 +103,7 @@ Public Class PartLabelForm
                         _startupForm.Show()
                         Exit Do        '終了
                 End Select
-            Loop
+            Loop While False
         Catch objException As Exception
             sErrLog(gAppName, cstrSubName, objException.ToString)
         End Try
