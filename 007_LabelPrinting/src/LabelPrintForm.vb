@@ -176,6 +176,7 @@ Public Class LabelPrintForm
 
                         strOutputPath = fgetAppPath() + "\FTP"
                         intRet = fMakeFolder(strOutputPath, 0)
+                        mint5E80status = M5E80_STATUS.INIT
 
                         ' The file name uses the undotted digits plus strHdNo, e.g. "192168001010"
                         ' & strHdNo & ".DAT" in the FTP folder. When the folder could not be made,
@@ -201,7 +202,7 @@ Public Class LabelPrintForm
                         '
                         If intRet = 0 Then
                             ' Only a successful write sets DONE. A failed write shows a message
-                            ' and returns 0 with the status unchanged, so OnScan does not close
+                            ' and returns 0 with the status INIT, so OnScan does not close
                             ' the form.
                             mint5E80status = M5E80_STATUS.DONE
                         Else
