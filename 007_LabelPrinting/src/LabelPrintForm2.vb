@@ -106,8 +106,6 @@ Public Class LabelPrintForm2
         Select Case intRet
 
             Case 0
-                ' mint5E85status is not reset per scan, so when a branch below leaves it unset,
-                ' the previous scan's status is acted on again.
                 Select Case mint5E85status
                     Case M5E85_STATUS.INIT
 
@@ -202,11 +200,12 @@ Public Class LabelPrintForm2
                                 & "\FTP"
 
                         intFolderRet = fMakeFolder(strPath, 0)
+                        mint5E85status = M5E85_STATUS.INIT
                         ' Mid from position 3 drops "OP", leaving 12 characters. For example,
                         ' "OP123456789012" with strHdNo "07" gives FTP\12345678901207.DAT.
                         strFile = strPath & "\" & Mid(pstrInput, 3) & gstrctKDHT.strHdNo & ".DAT"
 
-                        ' Status stays unchanged here, so the caller does not close the form and
+                        ' Status stays INIT here, so the caller does not close the form and
                         ' the same code can be scanned again.
                         If intFolderRet = -1 Then
                             'エラーメッセージ(フォルダの作成に失敗しました - 電源オフの後、再起動してください)
