@@ -312,13 +312,13 @@ Public Class PackLabelForm
 
                         'フォルダーが無ければ作成する
                         intCnt = fMakeFolder(strFilePath, 0)
+                        mint5060status = M5060_STATUS.INIT
 
                         ' For example, with Mid = "123456789012" and strHdNo = "07", the path is
                         ' fgetAppPath() & "\FTP\12345678901207.DAT".
                         strFilePath = strFilePath & "\" & Mid(pstrInput, 3) & gstrctKDHT.strHdNo & ".DAT"
 
-                        ' On this return and on the print failure below, mint5060status keeps the
-                        ' value the previous scan left.
+                        ' On this return and on the print failure below, mint5060status stays INIT.
                         If intCnt = -1 Then
 
                             'メッセージ表示
