@@ -1276,10 +1276,7 @@ Module modPublicE
                     strPackQtyJ = tmp
                 End If
 
-                ' These fields are used untrimmed here, while the other key builders use trimmed
-                ' or struct values. Any trailing padding in StockLctn or ItemInCode therefore
-                ' becomes part of the display key.
-                strKey = gstrctPPDisp.strCrtnNo & strLocation & strCpItemInCode
+                strKey = gstrctPPDisp.strCrtnNo & RTrim(strLocation) & RTrim(strCpItemInCode)
                 gstrctPPDisp.fSetQty(strKey, strPackQtyJ, 1)
                 gstrctPPDisp.fSetPkg(strKey, 1, 1)
                 ' Counts one scan per successful call; an early exit leaves the count unchanged.
