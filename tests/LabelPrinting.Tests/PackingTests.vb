@@ -49,6 +49,15 @@ Public Class PackingTests
         Assert.Equal(2, LabelFile(mstrDir).Length)
     End Sub
 
+    ''' <summary>A resume counts the group's parts (its item-in codes), not its cartons.</summary>
+    <Fact>
+    Public Sub ResumeCountsTheGroupsParts()
+        Group.InProcess()
+        gstrctCALNOREX.strSectionID = "1" : gstrctCALNOREX.strSection = "SEC00001"
+        Assert.Equal(0, fMakeRecovery(Gr))
+        Assert.Equal(3, gstrctPPDisp.intNumOfItem)
+    End Sub
+
     ''' <summary>The carton's plan rows get a location and serial; only one of two equal stock rows is reserved.</summary>
     <Fact>
     Public Sub CartonScanReservesOneStockRowPerPlanRow()
