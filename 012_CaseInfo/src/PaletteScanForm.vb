@@ -50,6 +50,8 @@ Public Class PaletteScanForm
 
             Case "F2"
                 ' Uses the same return code as a SHUTDOWN scan.
+                RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                btScanLib.Disable()
                 gintStatus = 29
                 Me.Close()
 

@@ -357,6 +357,8 @@ Public Class SectionEntryForm
             Case "F1"
             Case "F2"
                 '処理終了
+                RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                btScanLib.Disable()
                 gintStatus = 29
                 Me.Close()
             Case Else
