@@ -78,6 +78,15 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub UnknownCartonOfTheCaseIsNotFound()
+        Reset("3")
+        Cartons()
+        Assert.Equal(0, Run("CaseInfo.exe", "HT01", Badge, Sect, Label, Carton("00009"), Scan("OCRESET"), MenuBack, Shutdown))
+        Assert.Contains("CANNOT_PALETTE", Commands())
+        Assert.Equal("0", Value("SELECT COUNT(*) FROM PACKAJ"))
+    End Sub
+
+    <Fact>
     Public Sub WrongLabelInTheCheckWaitsForReset()
         Reset("4")
         Exec("INSERT INTO PACKAJ (Flag, PaletteID, ItemGr, ItemID, ItemCode, ItemInID, ItemInCode, SerialNo) VALUES ('7', 'A', @p0, 'C', @p1, 'P', '900000000101A', '000001')",
