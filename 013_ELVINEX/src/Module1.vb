@@ -71,22 +71,21 @@ Module Module1
             Dim r As New System.IO.StreamReader(strPath)
             Dim _text As String = r.ReadToEnd
             r.Close()
-            ' Fields are used exactly as split, so spaces or a line break next to a value stay
-            ' part of it. For example, "host,1234,data" gives strIP "host", intPort 1234 and
-            ' strDatabase "data".
+            ' Spaces or a line break next to the host or database are trimmed. For example,
+            ' "host,1234,data" gives strIP "host", intPort 1234 and strDatabase "data".
             Dim tmps As String() = _text.Split(",")
 
             Dim s As String
             For Each s In tmps
                 If h = 0 Then
-                    strIP = s
+                    strIP = s.Trim()
                 ElseIf h = 1 Then
                     ' A non-numeric second field leaves the default port in place.
                     If IsNumeric(s) Then
                         intPort = Convert.ToInt32(s)
                     End If
                 ElseIf h = 2 Then
-                    strDatabase = s
+                    strDatabase = s.Trim()
                 End If
 
                 h = h + 1
