@@ -50,6 +50,11 @@ Public Class frm2010
             ' F1 does nothing. F2 closes the form with shutdown status.
             Case "F1"
             Case "F2"
+                If scanHandler Then
+                    RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                    btScanLib.Disable()
+                    scanHandler = False
+                End If
                 gintStatus = modConstCALNOREX.m_status.SHUTDOWN
                 Me.Close()
         End Select
