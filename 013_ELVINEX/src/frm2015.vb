@@ -227,6 +227,11 @@ Public Class frm2015
             Case "F2"   'F2ボタン
 
                 'オールクリア処理
+                If scanHandler Then
+                    RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                    btScanLib.Disable()
+                    scanHandler = False
+                End If
                 gintStatus = KD_PP0000_STS.KD_MSC_ERR
                 Me.Close()
 
