@@ -266,6 +266,8 @@ Public Class PackCartonScanForm
                 mint7025status = M7025_STATUS.ALLCANCEL         '7025E17-4
                 Return 0
             ElseIf pstrInput = "OCMTLINFO" Then
+                mint7025status = M7025_STATUS.INIT
+                Return 0
 
                 '   *****  Ａ台帳用大番票7027  *****
             Else
