@@ -214,6 +214,7 @@ Public Class PackingScanForm
                         MessageBox.Show("    Push 1", "DB Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
                         ' Status GHSCAN has no case in the scan handler, so after this message the
                         ' form stays open.
+                        gstrctOMData.intNumOfTagScanned = gstrctOMData.intNumOfTagScanned - 1
                         mint7027status = M7027_STATUS.GHSCAN
                         fProcInput = 0
                         Exit Function
