@@ -32,6 +32,8 @@ Public Class PackingScreenForm
             Case "F1"
             Case "F2"
                 ' F2 leaves with status 16; Return and F1 are ignored.
+                RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                btScanLib.Disable()
                 gintStatus = 16
                 Me.Close()
             Case Else
