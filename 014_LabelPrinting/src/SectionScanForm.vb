@@ -35,6 +35,8 @@ Public Class SectionScanForm
 
             Case "F2"
                 'メニューへ
+                RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+                scanLib.Disable()
                 gintStatus = 16       'キーチェック押下中
                 Me.Close()
             Case Else
