@@ -56,6 +56,14 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub MaterialInfoCodeIsTakenWithoutADbError()
+        InProcess()
+        Using f As New frm2025
+            Expect(f, "OCMTLINFO", frm2025.M2025_STATUS.INIT)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FunctionKeysSortThePartsAgain()
         Part("9000000001AB1", "B0101", "S00001", pair:="A0201")
         Part("9000000002AB1", "A0102", "S00002", pair:="B0202")
