@@ -76,6 +76,14 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub MaterialInfoCodeIsTakenWithoutADbError()
+        StartCarton()
+        Using f As New PackCartonScanForm
+            Expect(f, "OCMTLINFO", PackCartonScanForm.M7025_STATUS.INIT)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PackingTagMustBeThePartAndNotOverTheQuantity()
         StartCarton()
         Using f As New PackingScanForm
