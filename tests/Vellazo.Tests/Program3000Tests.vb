@@ -43,11 +43,11 @@ Public Class Program3000Tests
             Assert.Equal(2L, gstrctS3000.lngCntItem)
             Assert.Equal({"000001", "000002", "000003"}, gstrctS3000.strSerial)
             For Each c In {New With {.s = "XA01L0001", .st = frm3010.M3010_STATUS.NOTCODE}, New With {.s = "TA01L00", .st = frm3010.M3010_STATUS.NOTCODE},
-                           New With {.s = "TB01L0001", .st = frm3010.M3010_STATUS.NOTEXIST}, New With {.s = "TA01L0003", .st = frm3010.M3010_STATUS.NOTITEM}}
+                           New With {.s = "TB01L0001", .st = frm3010.M3010_STATUS.NOTEXIST}, New With {.s = "TA01L0002", .st = frm3010.M3010_STATUS.NOTITEM},
+                           New With {.s = "TA01L0003", .st = frm3010.M3010_STATUS.NOTITEM}}
                 Assert.Equal(0, Input(f, c.s))
                 Assert.Equal(CInt(c.st), State(f))
             Next
-            Assert.Equal(-1, Input(f, "TA01L0002"))
         End Using
     End Sub
 
