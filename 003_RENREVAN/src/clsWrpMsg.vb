@@ -38,12 +38,12 @@ Public Class clsWrpMsg
     '   メッセージデータの表示
     '-----------------------------------------------------------------------
     Public Sub ShowMessageBox()
+        If frmMessage Is Nothing OrElse frmMessage.IsDisposed Then frmMessage = New frmWrpMsg
         frmMessage.pImgFile = mstrImgFile
         frmMessage.pSelection = mintSelection
         frmMessage.ShowDialog()
         mintRtnCode = frmMessage.pRtnCode
-        ' The form is created with this instance and disposed here, so each instance displays its
-        ' message once.
+        ' The form is disposed here; the next call makes a new one.
         frmMessage.Dispose()
     End Sub
 
