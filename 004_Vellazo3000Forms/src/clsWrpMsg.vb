@@ -46,13 +46,13 @@ Public Class clsWrpMsg
 
     Public Sub sMsgBox()
 
+        If frmMessage Is Nothing OrElse frmMessage.IsDisposed Then frmMessage = New frmWrpMsg
         frmMessage.pImgFile = mstrImgFile
         frmMessage.pSelection = mintSelection
         frmMessage.ShowDialog()
         ' CInt throws if the form's return code is not numeric.
         mintRtnCode = CInt(frmMessage.pRtnCode)
-        ' The form is created with this wrapper and disposed here, so each instance supports one
-        ' sMsgBox call.
+        ' The form is disposed here; the next call makes a new one.
         frmMessage.Dispose()
 
     End Sub
