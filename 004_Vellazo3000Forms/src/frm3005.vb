@@ -247,6 +247,8 @@ Public Class frm3005
 			Case "F1"
 
 			Case "F2"
+				RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+				btScanLib.Disable()
 				gintStatus = 4
 				Me.Close()
 
