@@ -43,6 +43,8 @@ Public Class LocationScanForm
             Case "F1"
             Case "F2"
                 ' Leaving with F2 uses the same result code as a load failure.
+                RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+                scanLib.Disable()
                 gintStatus = M0000_STATUS.CLOSE
                 Me.Close()
             Case Else
