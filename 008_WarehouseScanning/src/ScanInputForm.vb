@@ -311,6 +311,8 @@ Public Class ScanInputForm
             Case Keys.F1.ToString
 
             Case Keys.F2.ToString
+                RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+                scanLib.Disable()
                 gintStatus = M0000_STATUS.CLOSE
                 Me.Close()
 
