@@ -44,6 +44,8 @@ Partial Public Class frm1010
             Case "F2"
                 ' Only F2 acts; it closes the form with the CLOSE status. The other keys are
                 ' ignored.
+                RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+                scanLib.Disable()
                 gintStatus = M0000_STATUS.CLOSE
                 '２）処理を終了する
                 Me.Close()
