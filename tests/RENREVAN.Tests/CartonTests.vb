@@ -19,6 +19,12 @@ Public Class CartonTests
     End Sub
 
     <Fact>
+    Public Sub F2GoesBackToTheBadgeScreen()
+        Assert.Equal(0, Run("RENREVAN.exe", "HT01", Scan("J012345"), "{F2}", Scan("OCMENUBACK")))
+        Assert.Equal("", Value("SELECT ExeName FROM HTCTRL WHERE HTNumber = @p0", "HT01"))
+    End Sub
+
+    <Fact>
     Public Sub LabelIsSplitAndUnderSixPackagesGoToTheList()
         Carton.InProcess()
         Parts(5)
