@@ -220,8 +220,9 @@ Module modPublicHT
     Function fFTPUpload(ByVal pstrIPAddress As String, ByVal pstrFilePath As String) As Integer
 
         Dim WclsFTP As clsFTP = Nothing
-        ' Stays -1 unless flag_bool is True when the Finally block runs.
+        ' Stays -1 unless flag_bool is True when the Finally block runs and no error was raised.
         Dim w_intRtn As Integer = -1
+        Dim w_blnErr As Boolean = False
 
         Try
             ' Logs in anonymously on port 21 into /PICS2004/.
@@ -236,13 +237,14 @@ Module modPublicHT
         Catch ex As Exception
 
             Call sErrLog(gAppName, "TestFTP", ex.ToString())
+            w_blnErr = True
 
         Finally
-            ' The connection is closed and 0 returned only when clsFTP reports flag_bool True.
-            If WclsFTP.flag_bool = True Then
+            ' The connection is closed when clsFTP reports flag_bool True, and 0 returned when no error was raised.
+            If WclsFTP IsNot Nothing AndAlso WclsFTP.flag_bool = True Then
                 WclsFTP.CloseConnection()
 
-                w_intRtn = 0
+                If Not w_blnErr Then w_intRtn = 0
 
             End If
 
