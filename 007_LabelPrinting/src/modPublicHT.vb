@@ -210,6 +210,7 @@ Module modPublicHT
     Public Function fFTPUpload(ByVal pstrIPAddress As String, ByVal pstrFilePath As String) As Integer
         Dim objUlFTP As clsFTP = Nothing
         Dim intRet As Integer = -1
+        Dim blnErr As Boolean = False
 
         Try
             objUlFTP = New clsFTP(pstrIPAddress, "/PICS2004/", "anonymous", "", 21)
@@ -219,10 +220,11 @@ Module modPublicHT
         Catch ex As Exception
             ' Errors here are logged under the name "TestFTP".
             sErrLog(gAppName, "TestFTP", ex.ToString)
+            blnErr = True
         Finally
-            If objUlFTP.flag_bool = True Then
+            If objUlFTP IsNot Nothing AndAlso objUlFTP.flag_bool = True Then
                 objUlFTP.CloseConnection()
-                intRet = 0
+                If Not blnErr Then intRet = 0
             End If
         End Try
         Return intRet
