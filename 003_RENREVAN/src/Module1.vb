@@ -51,6 +51,7 @@ Module Module1
         If File.Exists(strPFile) Then
             sr = New StreamReader(strPFile)
             strBagData = sr.ReadToEnd
+            sr.Close()
             ' The file is one comma-separated record: field 0 is the address, field 1 the port,
             ' field 2 the database name.
             Words = strBagData.Trim().Split(","c)
