@@ -475,6 +475,7 @@ Module modPublic027
         Dim ItemCode As String
         Dim ItemInID As String
 
+        Dim wRows As List(Of Dictionary(Of String, String))
         Dim wRecCnt As Integer
 
         lngResult = -1
@@ -521,10 +522,11 @@ Module modPublic027
             ItemInID = ""
 
             wRecCnt = 0
+            wRows = tmpStr
 
-            If tmpStr.Count > 0 Then
+            If wRows.Count > 0 Then
                 Do
-                    wDic = tmpStr(wRecCnt)
+                    wDic = wRows(wRecCnt)
                     wValue = Nothing
 
                     If wDic.TryGetValue("ItemCode", wValue) Then ItemCode = RTrim(wValue)
@@ -545,7 +547,7 @@ Module modPublic027
 
                     wRecCnt = wRecCnt + 1
 
-                    If tmpStr.Count = wRecCnt Then
+                    If wRows.Count = wRecCnt Then
                         Exit Do
                     End If
 
