@@ -2154,7 +2154,7 @@ Module modPublic027
             'Get a values of each fields(characters) from obtained records.
 
             If tmpStrCP.Count > 0 Then
-                wDic = tmpStr(0)
+                wDic = tmpStrCP(0)
                 wValue = Nothing
 
                 PicsType = Nothing
@@ -2306,7 +2306,7 @@ Module modPublic027
             'Get a values of each fields(characters) from obtained records.
 
             If tmpStrCP.Count > 0 Then
-                wDic = tmpStr(0)
+                wDic = tmpStrCP(0)
                 wValue = Nothing
 
                 PicsType = ""
