@@ -30,6 +30,8 @@ Public Class CartonScanForm
             Case "F1"
             Case "F2"
                 ' F2 closes with status 20, the same value set for the shutdown code.
+                RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                btScanLib.Disable()
                 gintStatus = G_STATUS_END
                 Me.Close()
                 Exit Sub
@@ -96,6 +98,8 @@ Public Class CartonScanForm
                     gintStatus = 1
                     Me.Close()
                 Case M5010_STATUS.SHUTDOWN ' * シャットダウン
+                    RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                    btScanLib.Disable()
                     sFinishApp()
                     gintStatus = G_STATUS_END
                     Me.Close()

@@ -24,6 +24,8 @@ Public Class CartonScanForm2
 
             Case "F1"
             Case "F2"
+                RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                btScanLib.Disable()
                 gintStatus = G_STATUS_END
                 Me.Close()
         End Select

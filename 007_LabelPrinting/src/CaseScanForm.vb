@@ -47,6 +47,8 @@ Public Class CaseScanForm
         Select Case e.KeyCode.ToString
             Case "F1"
             Case "F2"
+                RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+                scanLib.Disable()
                 gintStatus = G_STATUS_END
                 Me.Close()
         End Select

@@ -44,6 +44,8 @@ Public Class LabelPrintForm
             Case "F2"
 
                 ' F2 leaves with status 20, the same value a failed load sets.
+                RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+                scanLib.Disable()
                 gintStatus = G_STATUS_END
                 Me.Close()
 

@@ -37,6 +37,8 @@ Public Class LabelPrintForm2
 
             Case "F2"
                 'MENU
+                RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                btScanLib.Disable()
                 gintStatus = G_STATUS_END
                 Me.Close()
 

@@ -64,6 +64,8 @@ Public Class PackLabelForm
         Select Case e.KeyCode.ToString
             Case "F1"
             Case "F2" '初期画面へ
+                RemoveHandler objScanLib.OnScan, AddressOf Me.btScanLib_OnScan
+                Call objScanLib.Disable()
                 gintStatus = G_STATUS_END
                 Close()
         End Select

@@ -26,6 +26,8 @@ Public Class PrintCountForm
         Select Case e.KeyCode.ToString
             Case "F1"
             Case "F2"
+                RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                btScanLib.Disable()
                 gintStatus = G_STATUS_END
                 Call Me.Close()
                 Exit Sub

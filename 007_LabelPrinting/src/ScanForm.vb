@@ -110,6 +110,10 @@ Public Class ScanForm
 
                 Case M5005_STATUS.MENUBACK
 
+                    ''スキャン読込処理を中断する
+                    RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+                    scanLib.Disable()
+
                     ''パワーオフする
                     sFinishApp()
 
@@ -313,6 +317,8 @@ Proc_EXIT:
 
             Case "F2"
 
+                RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+                scanLib.Disable()
                 gintStatus = G_STATUS_END
                 Me.Close()
 
