@@ -37,6 +37,8 @@ Public Class frmPMMV2010
             Case "F1"
                 'OK
             Case "F2"
+                RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                btScanLib.Disable()
                 gintStatus = G_ENUM_STATUS.QUIT
                 Me.Close()
             Case Else
