@@ -60,6 +60,8 @@ Public Class frmPMMV1020
             Case "F1"
             Case "F2"
                 'プログラム終了
+                RemoveHandler mobjScanLib.OnScan, AddressOf btScanLib_OnScan
+                mobjScanLib.Disable()
                 gintStatus = G_ENUM_STATUS.QUIT
                 ' QUIT is set before Close so the caller ends the program. Return and F1 do
                 ' nothing.
