@@ -219,8 +219,9 @@ Public Class PackLabelForm
 
 
                                     Select Case intReturn
-                                        ' On -1 the form stays open with no message.
                                         Case -1
+                                            System.Windows.Forms.MessageBox.Show("    Push 1", "DB Error", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation, System.Windows.Forms.MessageBoxDefaultButton.Button1)
+                                            gstrctCALNOREX.intIndex -= 1
 
                                         Case Else
                                             'スキャンライブラリ停止
