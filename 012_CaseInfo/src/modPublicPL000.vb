@@ -86,18 +86,18 @@ Module modPublicPL000
             Dim strDataFile As String = "demodata"
             ' Setting.ini holds one comma-separated line of server, port and data file.
             ' Missing fields keep the defaults above, a non-numeric port keeps the default
-            ' port, and extra fields are ignored. ReadToEnd keeps any trailing line break
-            ' inside the last field.
+            ' port, and extra fields are ignored. Spaces or a line break next to the server or
+            ' data file are trimmed.
             If (System.IO.File.Exists(strFullPath)) Then
                 Dim sr As System.IO.StreamReader = New System.IO.StreamReader(strFullPath)
                 Dim line As String = sr.ReadToEnd()
                 sr.Close()
                 For Each chunk As String In line.Split(","c)
-                    If ix = 0 Then strServer = chunk
+                    If ix = 0 Then strServer = chunk.Trim()
                     If ix = 1 Then
                         If IsNumeric(chunk) Then iPort = Convert.ToInt32(chunk)
                     End If
-                    If ix = 2 Then strDataFile = chunk
+                    If ix = 2 Then strDataFile = chunk.Trim()
                     ix += 1
                 Next
             End If
