@@ -370,6 +370,8 @@ Public Class PackingForm
             End If
 
             If pstrInput = "OCMTLINFO" Then
+                mint5027status = M5027_STATUS.INIT
+                fProcInput = 0
                 Exit Function
             End If
 
