@@ -335,6 +335,8 @@ Public Class CartonPackForm
 
             ElseIf pstrInput = "OCMTLINFO" Then
                 'DO NOTHING
+                mint5025status = M5025_STATUS.INIT
+                fProcInput = 0
                 Exit Function
             ElseIf pstrInput = CONST_ZEROOK Then
                 mint5025status = M5025_STATUS.ZEROOK
