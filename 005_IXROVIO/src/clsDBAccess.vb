@@ -556,9 +556,9 @@ L0:
             Next
 
             intRtc = rec.Read(BtLib.Operation.GetEqual)
-            ' When GetEqual returns 9 nothing is written, and the status from rec.Open is returned
+            ' When GetEqual returns 9 or 4 nothing is written, and the status from rec.Open is returned
             ' instead. A missing record therefore gives no failure code by itself.
-            If intRtc <> 9 Then          ' Is record found?
+            If intRtc <> 9 AndAlso intRtc <> 4 Then          ' Is record found?
                 For inti = 0 To (strCol.Length - 1)
                     rec.Item(strCol(inti)) = strData(inti)
                 Next
@@ -612,8 +612,8 @@ L0:
             Next
 
             intRtc = rec.Read(BtLib.Operation.GetEqual)
-            ' When GetEqual returns 9 nothing is written, and the rec.Open status is returned.
-            If intRtc <> 9 Then          ' Is record found?
+            ' When GetEqual returns 9 or 4 nothing is written, and the rec.Open status is returned.
+            If intRtc <> 9 AndAlso intRtc <> 4 Then          ' Is record found?
                 For inti = 0 To (UpdSetClmn.Length - 1)
                     rec.Item(UpdSetClmn(inti)) = UpdSetData(inti)
                 Next
@@ -696,7 +696,7 @@ L0:
             Next
 
             intRtc = rec.Read(BtLib.Operation.GetEqual)
-            If intRtc <> 9 Then                    ' Is record found?
+            If intRtc <> 9 AndAlso intRtc <> 4 Then                    ' Is record found?
                 intFuncCode = rec.Delete()                                   'delete
             End If
 
