@@ -49,9 +49,9 @@ Public Class LogWriter
                 Dim temp As String = "["
                 Dim first As Boolean = True
                 For Each line As String In arry
-                    ' "\n" is two literal characters here, so {"a","b"} gives ["a"\n,"b"\n], and
-                    ' an empty array gives [].
-                    temp &= String.Format("{0}""{1}""\n", If(first, "", ","), line)
+                    ' Each element is quoted and followed by a line break, so {"a","b"} gives
+                    ' ["a"<newline>,"b"<newline>], and an empty array gives [].
+                    temp &= String.Format("{0}""{1}""{2}", If(first, "", ","), line, Environment.NewLine)
                     first = False
                 Next
                 temp &= "]"
