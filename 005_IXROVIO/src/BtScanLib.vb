@@ -202,9 +202,9 @@ Public Class BtScanLib
                 retStr = "btScanEnable error ret[" & retEnable & "]"
             End If
         Catch ex As System.MissingMethodException
+            logger.Log("ScanData_once error:" & ex.Message)
         Catch ex As Exception
-
-
+            logger.Log("ScanData_once error:" & ex.Message)
         End Try
     End Sub
 
