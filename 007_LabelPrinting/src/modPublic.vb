@@ -2497,12 +2497,12 @@ Err_chk:
             Select Case intLen
                 Case 9, 8
 
-                    strYear = Mid(pstrDate, 1, 4)
-                    strMonth = Mid(pstrDate, 5, 2)
-                    strDay = Mid(pstrDate, 7, 2)
+                    strYear = Mid(strDate, 1, 4)
+                    strMonth = Mid(strDate, 5, 2)
+                    strDay = Mid(strDate, 7, 2)
                     ' An eight-character entry has no ninth character, so strSign is "" and the
                     ' result is -2. The comparison is case-sensitive, so "d" and "n" also give -2.
-                    strSign = Mid(pstrDate, 9, 1)
+                    strSign = Mid(strDate, 9, 1)
 
                     strDateBuf = strYear & "/" & strMonth & "/" & strDay
 
