@@ -1621,7 +1621,7 @@ ExitRoutine:
 
         strRet = pstrDir
         ' An empty directory gives the bare file name.
-        If Right(strRet, 1) <> "" Then
+        If strRet <> "" And Right(strRet, 1) <> "\" Then
             strRet = strRet & "\"
         End If
         fMakeFilePath = strRet & pstrFile
@@ -1700,9 +1700,6 @@ ExitRoutine:
         fLN2LN_Serch = strRet
     End Function
 
-    ''' <summary>
-    ''' Unlike the other searches, pintIndex is never set here.
-    ''' </summary>
     Public Function fIDCNV_Serch(ByVal pstrCode As String, ByVal pstrctIDCNV() As IDCNV_STR, ByRef pintIndex As Integer) As String
         Dim strRet As String
         Dim lngIdx As Long
@@ -1712,6 +1709,7 @@ ExitRoutine:
             For lngIdx = 0 To UBound(pstrctIDCNV)
 
                 If pstrctIDCNV(lngIdx).Code = pstrCode Then
+                    pintIndex = lngIdx
                     strRet = pstrctIDCNV(lngIdx).Znc
                     Exit For
                 End If
