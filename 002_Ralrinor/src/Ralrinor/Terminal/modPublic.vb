@@ -374,7 +374,7 @@ ExitRoutine:
             bilChk = gclsReg.fPutIniValue(gstrParamIniPath, pstrAppID, "ProgramID", pstrPrgID)                            '（プログラム使用可能状態）
 
             If pstrPrgID = "0" Then
-                bilChk = gclsReg.fPutIniValue(gstrParamIniPath, pstrAppID, "Key", "")
+                bilChk = bilChk And gclsReg.fPutIniValue(gstrParamIniPath, pstrAppID, "Key", "")
             Else
                 strWork = ""
                 ' An empty ParamArray has UBound -1, so the loop does not run and Key is written
@@ -386,10 +386,10 @@ ExitRoutine:
                         strWork = strWork & "," & pstrKey(i)
                     End If
                 Next i
-                bilChk = gclsReg.fPutIniValue(gstrParamIniPath, pstrAppID, "Key", strWork)
+                bilChk = bilChk And gclsReg.fPutIniValue(gstrParamIniPath, pstrAppID, "Key", strWork)
             End If
 
-            bilRet = True
+            bilRet = bilChk
         Catch ex As Exception
             sErrLog(gAppName, "fPutIniParam", ex.ToString)
             bilRet = False
