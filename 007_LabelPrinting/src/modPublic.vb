@@ -350,7 +350,7 @@ Module modPublic
             ' keys joined by commas. A key that itself contains a comma reads back as several
             ' keys.
             If pstrPrgID = "0" Then
-                Ret = gclsReg.fPutIniValue(gstrParamIniPath, pstrAppID, "Key", "")
+                Ret = Ret And gclsReg.fPutIniValue(gstrParamIniPath, pstrAppID, "Key", "")
             Else
                 strIniValue = ""
 
@@ -364,10 +364,10 @@ Module modPublic
                     End If
                 Next intCnt
 
-                Ret = gclsReg.fPutIniValue(gstrParamIniPath, pstrAppID, "Key", strIniValue)
+                Ret = Ret And gclsReg.fPutIniValue(gstrParamIniPath, pstrAppID, "Key", strIniValue)
             End If
 
-            fPutIniParam = True
+            fPutIniParam = Ret
         Catch ex As Exception
             sErrLog(gAppName, "fPutIniParam", ex.ToString)
             fPutIniParam = False
