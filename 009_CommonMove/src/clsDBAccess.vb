@@ -724,13 +724,13 @@ Jump_fDleRecords:
                 ' Collection indices start at 1; removing from the end keeps the remaining indices
                 ' valid.
                 For mIntCount = mExtended.Count To 1 Step -1
-                    ' Entries are removed without calling Close on the records.
                     mExtended.Remove(mIntCount)
                 Next
             End If
 
             If mRecord.Count >= 1 Then
                 For mIntCount = mRecord.Count To 1 Step -1
+                    CType(mRecord(mIntCount), BtLib.Record).Close()
                     mRecord.Remove(mIntCount)
                 Next
             End If
