@@ -783,9 +783,11 @@ L0:
 
             If mRecord.Count >= 1 Then
                 For i = mRecord.Count To 1 Step -1
+                    Call mRecord.Item(i).Close()
                     Call mRecord.Remove(i)
                 Next
             End If
+            fCloseRecordAll = True
             Exit Function
         Catch objException As BtLib.Exception
             mErrNo = 126
