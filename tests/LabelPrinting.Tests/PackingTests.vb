@@ -98,6 +98,17 @@ Public Class PackingTests
     End Sub
 
     <Fact>
+    Public Sub MaterialInfoCodeIsTakenWithoutADbError()
+        Group.InProcess()
+        Using f As New CartonPackForm
+            Expect(f, "OCMTLINFO", CartonPackForm.M5025_STATUS.INIT)
+        End Using
+        Using f As New PackingForm
+            Expect(f, "OCMTLINFO", PackingForm.M5027_STATUS.INIT)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub F1ToF4ResortTheCarton()
         Group.InProcess()
         ScanCarton1()
