@@ -400,6 +400,8 @@ SHOW_MESSAGE:
                 Exit Function
             ElseIf pstrInput = "OCMTLINFO" Then    '#ELVINEX-02a 詳細情報
                 '未取置一覧表示
+                mint2027status = M2027_STATUS.INIT
+                fProcInput = 0
                 Exit Function
             ElseIf gstrctPPDispPart.strLocation = "?????" Then
                 mint2027status = M2027_STATUS.INIT
