@@ -506,19 +506,17 @@ Partial Module modPublic015
                         If (affected_rows <> 0) Then
 
 
-                            ' The function waits one second after each updated row and leaves the
-                            ' loop only after the last row. N matching rows therefore take at
-                            ' least N seconds.
+                            ' The function waits one second after each updated row.
                             Thread.Sleep(1000)
-                            intCnt = intCnt + 1
-                            If tmpStr.Count = intCnt Then
-                                Exit Do
-                            End If
 
                         Else
                             '更新データがなかったため処理を抜ける。
                             Exit Function
                         End If
+                    End If
+                    intCnt = intCnt + 1
+                    If tmpStr.Count = intCnt Then
+                        Exit Do
                     End If
                 Loop
             Else
@@ -3708,6 +3706,7 @@ fExit:
             Dim wkTempSerial As String = ""
 
             intCount = 0
+            count = 0
             If tmpStr_KEYCP1.Count > 0 Then
                 Do
                     tmpStr_item = tmpStr_KEYCP1.Item(intCount)
@@ -3739,14 +3738,11 @@ fExit:
                         wkPartID = RTrim(str)
                     End If
 
-                    ' count restarts at zero for every row, so after the loop it holds only the
-                    ' stock quantity found for the last row. Every record inserted below is
-                    ' written with that one value.
-                    count = 0
                     qty = CInt(RTrim(wkBunkatsu))
-                    ' With count just reset to 0, this exits when BunkatuJ is zero or negative.
-                    ' Entries already gathered for earlier rows are still inserted. A non-numeric
-                    ' BunkatuJ makes CInt throw, which ends in the Catch with -1.
+                    ' count adds up the stock found so far; once it reaches this row's BunkatuJ
+                    ' no more stock is gathered. Entries already gathered for earlier rows are
+                    ' still inserted. A non-numeric BunkatuJ makes CInt throw, which ends in the
+                    ' Catch with -1.
                     If count >= qty Then
                         Exit Do
                     Else
@@ -3854,9 +3850,9 @@ fExit:
                 If fSetPackCpValue(cpFiledData, cpFiled, stocks(intCount), pstrKey) = -1 Then
                     GoTo fExit
                 Else
-                    ' This replaces the "00000" placeholder set by fSetPackCpValue. PadLeft only
-                    ' widens: count 42 gives "00042", while 123456 stays six digits.
-                    cpFiledData(20) = CStr(count).PadLeft(5, "0"c)
+                    ' This replaces the "00000" placeholder set by fSetPackCpValue with the
+                    ' quantity of this record's own stock.
+                    cpFiledData(20) = CStr(CInt(stocks(intCount).Qty)).PadLeft(5, "0"c)
                     '２）納品データを作成する
                     strWKKey = "INSERT INTO PACKCP ("
                     For ii As Integer = 0 To 53
@@ -3881,7 +3877,7 @@ fExit:
                         GoTo fExit
                     End If
                     'DispKQty(ii帳).フィールド　之出荷Ｐロケ先頭8桁and品番　と　最大出荷Ｐ数量　を条件に取得した出力情報リストのロケで出力リストに既にあればそこに出荷Ｊ数を追加。無ければ出力情報リストに追加する。
-                    gstrctPPDisp.fSetQty2(Mid(cpFiledData(14), 21, 5) & stocks(intCount).Location & RTrim(stocks(intCount).ItemCode), CStr(count).PadLeft(5, "0"c), 2)
+                    gstrctPPDisp.fSetQty2(Mid(cpFiledData(14), 21, 5) & stocks(intCount).Location & RTrim(stocks(intCount).ItemCode), cpFiledData(20), 2)
 
                 End If
             Next
