@@ -171,20 +171,17 @@ Module modPublic025
                                     If RTrim(strFieldValue(6)) = RTrim(strItemCode) Then
                                         If RTrim(strFieldValue(7)) = RTrim(strSerialNo) Then
                                             ' Status 7 returns 1 at once unless pintFlag is 2.
-                                            ' With pintFlag = 2 the record is judged by the next
-                                            ' test instead, and there it yields 2.
+                                            ' With pintFlag = 2 the record goes on to the
+                                            ' location check.
                                             If "7" = RTrim(strZaikoStatus) And pintFlag <> 2 Then
                                                 fCheckStock = 1
                                                 Exit Function
                                             End If
                                             ' In Visual Basic And binds tighter than Or, so this
-                                            ' reads (status is not 3, 4 or 5) Or (status is 7 and
-                                            ' pintFlag <> 2). A status of 7 with pintFlag = 2
-                                            ' still returns 2 through the first part. So only
-                                            ' statuses 3, 4 and 5 go on to the location check
-                                            ' below, whatever the flag.
+                                            ' reads (status is not 3, 4, 5 or 7) Or (status is 7
+                                            ' and pintFlag <> 2).
                                             If Not ("3" = RTrim(strZaikoStatus)) And Not ("4" = RTrim(strZaikoStatus)) _
-                                                And Not ("5" = RTrim(strZaikoStatus)) Or ("7" = RTrim(strZaikoStatus)) And pintFlag <> 2 Then
+                                                And Not ("5" = RTrim(strZaikoStatus)) And Not ("7" = RTrim(strZaikoStatus)) Or ("7" = RTrim(strZaikoStatus)) And pintFlag <> 2 Then
                                                 fCheckStock = 2
                                                 Exit Function
                                             End If
@@ -324,6 +321,7 @@ Module modPublic025
                 strPlanSerial = ""
                 strBunkatuJ = ""
                 intCntKey = 0
+                intIndex = 0
 
                 ' An empty result for the current carton goes on to the next carton or the
                 ' group-wide search, as a row of another carton does.
