@@ -428,6 +428,7 @@ Proc_InsertErr:
         Dim ntmpStockFlag As Integer
         Dim strKeyName2(5) As String
         Dim strKeyValue2(5) As String
+        Dim tmpRows As List(Of Dictionary(Of String, String))
 
         ntmpStockFlag = -1
 
@@ -456,6 +457,8 @@ Proc_InsertErr:
         strKeyName = strKeyName & " and " & strKeyName2(5) & " = '" & fSqlLiteral(strKeyValue2(5)) & "'"
         Try
             tmpStr = dbClient.Query("SELECT * FROM PACKCP WHERE " & strKeyName)
+            ' fNotPackForDelv replaces tmpStr; this loop walks its own reference to the PACKCP rows.
+            tmpRows = tmpStr
 
             Dim tmpDic As New Dictionary(Of String, String)
             Dim tmpValue As String
@@ -464,9 +467,9 @@ Proc_InsertErr:
             Dim tmpItemInID As String = ""
 
             i = 0
-            If tmpStr.Count > 0 Then
+            If tmpRows.Count > 0 Then
                 Do
-                    tmpDic = tmpStr.Item(i)
+                    tmpDic = tmpRows.Item(i)
                     tmpValue = Nothing
                     If tmpDic.TryGetValue("ItemCode", tmpValue) Then tmpItemCode = RTrim(tmpValue)
                     If tmpDic.TryGetValue("ItemInID", tmpValue) Then tmpItemInID = RTrim(tmpValue)
@@ -487,7 +490,7 @@ Proc_InsertErr:
                     End If
 
                     i = i + 1
-                Loop Until tmpStr.Count = i
+                Loop Until tmpRows.Count = i
             End If
 
         Catch ex As Exception
