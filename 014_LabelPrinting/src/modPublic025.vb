@@ -87,7 +87,8 @@ Module modPublic025
                     Exit Try
                 ElseIf "3" <> RTrim(strZaikoStatus) And _
                        "4" <> RTrim(strZaikoStatus) And _
-                       "5" <> RTrim(strZaikoStatus) Or _
+                       "5" <> RTrim(strZaikoStatus) And _
+                       "7" <> RTrim(strZaikoStatus) Or _
                        "7" = RTrim(strZaikoStatus) And Not pintFlag = 2 Then
                     intRtn = 2  '在庫ステータスエラー
                     Exit Try
@@ -237,6 +238,7 @@ Module modPublic025
                 Dim wk_PlanSerial As String = ""
                 Dim wk_BunkatuJ As String = ""
                 Dim rc As Integer = 0
+                intCount = 0
                 If tmpStr.Count > 0 Then
                     Do While Not blFound
                         dt1 = tmpStr(rc)                   'PACKCPテーブルの読込データを格納
@@ -715,7 +717,7 @@ Module modPublic025
         strSerialNo = ""
 
         If pbTranSw = True Then
-            If pstrKey = "KEY03" Then
+            If pstrKey = "KEY03" OrElse pstrKey = "UPD_KEY03" Then
                 If tmpStrCJ.Count > 0 Then
                     dt_PACKCx = tmpStrCJ(0)
                     Dim strWk As String = Nothing
@@ -1076,7 +1078,7 @@ Module modPublic025
                 strField2(3) = "Product"
                 strSearch2(3) = Space(6)
             End If
-            If pstrKey = "KEY03" Then
+            If pstrKey = "KEY03" OrElse pstrKey = "UPD_KEY03" Then
                 If tmpStrCJ.Count > 0 Then
                     dt_LOCATION = tmpStrCJ(0)
                     Dim wk As String = Nothing
@@ -1425,12 +1427,12 @@ Module modPublic025
                 If tmpStrCJ.Count > 0 Then
                     Do
 
-                        refdt2 = tmpStr(intCount)                   '読込データを格納
+                        refdt2 = tmpStrCJ(intCount)                   '読込データを格納
                         Dim wk2 As String = Nothing
                         If refdt2.TryGetValue("ItemGr", wk2) = True Then strghaisoGs = RTrim(wk2)
                         If strReadSearch(0) = RTrim(strghaisoGs) Then
                             '展開商品群の検索は作業内容なしで検索　資材準備完了を含める　7 5 3 0
-                            If fUpdatePackPlan2("UPD_PKPLN") <> 0 Then
+                            If fUpdatePackPlan2("UPD_PKPLN", refdt2) <> 0 Then
                                 Exit Try
                             End If
 
@@ -1439,7 +1441,7 @@ Module modPublic025
                         End If
                         intCount = intCount + 1
 
-                    Loop While tmpStr.Count <> intCount
+                    Loop While tmpStrCJ.Count <> intCount
                 End If
 
                 refdt2 = New Dictionary(Of String, String)
@@ -1453,14 +1455,14 @@ Module modPublic025
 
                         If strReadSearch(0) = RTrim(strghaisoGs) Then
                             '展開商品群の検索は作業内容なしで検索　資材準備完了を含める　引数７５３０
-                            If fUpdatePackPlan2("UPD_PKPLN") <> 0 Then
+                            If fUpdatePackPlan2("UPD_PKPLN", refdt2) <> 0 Then
                                 Exit Try
                             End If
                         Else
                             Exit Do
                         End If
                         intCount = intCount + 1
-                    Loop While tmpStr.Count <> intCount
+                    Loop While tmpStrCP.Count <> intCount
                 End If
             End If
 
@@ -1476,7 +1478,7 @@ Module modPublic025
     '戻値: 0           =  正常
     '      -1          =  異常
     '***************************************************************
-    Public Function fUpdatePackPlan2(ByVal pstrKey As String) As Integer
+    Public Function fUpdatePackPlan2(ByVal pstrKey As String, ByVal pdicRow As Dictionary(Of String, String)) As Integer
         Dim intRtn As Integer
         Dim strReadField(12) As String     'フィールド名を格納する配列
         Dim strReadSearch(12) As String    'フィールド検索値を格納する配列
@@ -1511,7 +1513,7 @@ Module modPublic025
             strSerialNo = ""
             strItemID = ""
             If tmpStrCP.Count > 0 Then
-                dt1 = tmpStr(0)
+                dt1 = pdicRow
                 Dim wk2 As String = Nothing
                 If dt1.TryGetValue("ProductDate", wk2) = True Then strProduct_Date = RTrim(wk2)
                 If dt1.TryGetValue("Shift", wk2) = True Then strShift = RTrim(wk2)
@@ -2316,9 +2318,8 @@ Module modPublic025
                     End If
                     intCount = intCount + 1
                 Loop While tmpStr.Count <> intCount
-            Else
-                Exit Try
             End If
+            fCheckDelivery = 0
 
         Catch ex As Exception
             fCheckDelivery = -1
