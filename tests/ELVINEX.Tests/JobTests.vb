@@ -35,6 +35,15 @@ Public Class JobTests
         Assert.Equal(Group, Value("SELECT SearchKey FROM HTCTRL"))
     End Sub
 
+    ''' <summary>A section left locked (SECTION.Access L): the pack instruction is built all the same and unlocks it at its end.</summary>
+    <Fact>
+    Public Sub LockedSectionIsPackedAndUnlocked()
+        Plan()
+        Exec("UPDATE SECTION SET Access = 'L'")
+        Assert.Equal(0, Run("ELVINEX.exe", "HT01", Scan(Badge), Scan(Sect), "{Return}", "{Return}", Scan("OCALLCAN"), "{Return}", Scan("OCSHUTDOWN")))
+        Assert.Equal("F", Value("SELECT Access FROM SECTION"))
+    End Sub
+
     <Fact>
     Public Sub CartonShowsItsFirstPart()
         Parts() : InProcess()
