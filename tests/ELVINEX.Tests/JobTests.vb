@@ -96,6 +96,20 @@ Public Class JobTests
         Assert.Equal("000011", Value("SELECT Qty FROM LOCATION WHERE Location = 'D0101'"))
     End Sub
 
+    ''' <summary>A carton of a part moved by delivery (its D lot of 10) and a plain part: the pack instruction adds the D row and keeps both parts' lots.</summary>
+    <Fact>
+    Public Sub DeliveryPartBesideAPlainPartGetsItsDRow()
+        Plan()
+        Exec("UPDATE PARTM SET LabelKB = 'D' WHERE ItemCode = '9000000001AB1'")
+        Exec("INSERT INTO STOCK (PicsType, Cstmid, CstmCode, CenterCode, Bhk, Location, SerialNo, Itemid, ItemCode, Qty, ZaikoStatus) " &
+             "VALUES ('P1', 'C', 'CST01', 'C0001', 'B01', 'D0101', 'D00001', 'D', '9000000001AB1', '00010', '3')")
+        InProcess()
+        Using f As New frm2015
+            Press(f, Keys.Return)
+        End Using
+        Assert.Equal("D0101D00010,A0101P00010,A0102P00010", Value("SELECT GROUP_CONCAT(StockLctn, ItemInID, PackQtyP ORDER BY ItemInID, ItemInCode) FROM PACKCP"))
+    End Sub
+
     <Fact>
     Public Sub HoldFreesTheDeliveryLotAndGoesToLabels()
         Delivery()
