@@ -2604,11 +2604,8 @@ Module modPublic025
                         Exit Do
                     End If
                 Loop
-                fCheckDelivery = 0
-            Else
-                fCheckDelivery = 0
-                Exit Try
             End If
+            fCheckDelivery = 0
 
         Catch ex As Exception
             fCheckDelivery = -1
