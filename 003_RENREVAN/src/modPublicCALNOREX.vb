@@ -608,7 +608,6 @@ Module modPublicCALNOREX
                     KeyValues(1) = RTrim(strItemInCode)
                     KeyValues(2) = RTrim(strPlanSerial)
 
-                    strWhere = ""
                     strWhere = Keys(0) & " = '" & fEscSql(KeyValues(0)) & "'"
                     strWhere = strWhere & " and " & Keys(1) & " = '" & fEscSql(KeyValues(1)) & "'"
                     strWhere = strWhere & " and " & Keys(2) & " = '" & fEscSql(KeyValues(2)) & "'"
