@@ -201,8 +201,8 @@ Partial Public Class frm1010
 
     Private Function fProcInput(ByVal pstrInput As String) As Integer
         Dim i As Integer
-        ' Stays -1 only if an exception is caught here or the label writer reports -1. OnScan
-        ' shows the DB Error box for any nonzero result.
+        ' Stays -1 only if an exception is caught here or the data or transfer file cannot be
+        ' written. OnScan shows the DB Error box for any nonzero result.
         fProcInput = -1
         Dim lngChk As Integer
         Dim lngRtn As Integer
@@ -272,8 +272,9 @@ Partial Public Class frm1010
                     ' STOCK_ALLST.DAT is written, and then the counts are cleared.
                     If pstrInput = "OP999999999999" Then
                     Else
-                        If sOutputHT(fgetAppPath() + "FTP\" + Mid(pstrInput, 3) + gstrctKDHT.strHdNo + ".DAT") Then
-
+                        ' A transfer file that cannot be written keeps the counts for a retry.
+                        If Not sOutputHT(fgetAppPath() + "FTP\" + Mid(pstrInput, 3) + gstrctKDHT.strHdNo + ".DAT") Then
+                            Exit Function
                         End If
                     End If
                     ' Clearing the counts is what lets a later OCMENUBACK scan return to the
@@ -334,11 +335,11 @@ Partial Public Class frm1010
 
             End Using
 
+            sOutputLavel = 0
         Catch ex As Exception
             MessageBox.Show("An error occurred while writing to the HTERRLOG.TXT file: " & ex.Message)
         End Try
 
-        sOutputLavel = 0
     End Function
 
     'ファイル出力処理

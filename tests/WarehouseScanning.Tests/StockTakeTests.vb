@@ -51,6 +51,20 @@ Public Class StockTakeTests
     End Sub
 
     <Fact>
+    Public Sub UploadThatCannotBeWrittenKeepsTheCounts()
+        Directory.CreateDirectory("FTP/192168001010HT81.DAT")
+        Assert.Equal(0, Run(Exe, "HT81", Scan("J012345"), Rack, P25, Rack, Scan("OP192168001010"), "{Return}", "{Return}",
+                            Scan("OP192168001011"), Scan("OCSHUTDOWN")))
+        Assert.Equal(1, Lines("FTP/192168001011HT81.DAT").Length)
+        Directory.Delete("FTP", True)
+        Directory.Delete("DATA", True)
+        Directory.CreateDirectory("DATA/STOCK_ALLST.DAT")
+        Assert.Equal(0, Run(Exe, "HT81", Scan("J012345"), Rack, P25, Rack, Scan("OP192168001010"), "{Return}", "{Return}",
+                            Scan("OCSHUTDOWN")))
+        Assert.False(IO.File.Exists("FTP/192168001010HT81.DAT"))
+    End Sub
+
+    <Fact>
     Public Sub LocationCountsItemsRefusesDuplicatesAndClosesOnItsTag()
         Assert.Equal(0, Run(Exe, "HT81", Scan("J012345"), Rack, P25, P25, "{F1}", Scan("P12345"), "{F1}", Z19,
                             Scan("T00199999"), "{F1}", Rack, Scan("OP999999999999"), Scan("OCSHUTDOWN")))
