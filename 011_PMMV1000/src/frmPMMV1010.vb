@@ -39,6 +39,8 @@ Public Class frmPMMV1010
             Case "F1"
             Case "F2"
                 '終了
+                RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                btScanLib.Disable()
                 gintStatus = G_ENUM_STATUS.QUIT
                 Me.Close()
             Case Else
