@@ -101,6 +101,8 @@ Public Class SectionScanForm
                 Case M3010_STATUS.SHUTDOWN      '"OCSHUTDOWN"
                     'ＨＴ終了処理
                     Call sFinishApp()
+                    RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+                    scanLib.Disable()
                     gintStatus = 18
                     Me.Close()
 
