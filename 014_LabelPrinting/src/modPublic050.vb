@@ -265,7 +265,7 @@ Module modPublic050
             For lngCnt = lngtmpFrom To lngtmpTo
                 ' With intSisyoFlg = 1, only the carton equal to strCrtnNo is processed. Other
                 ' values than 0 and 1 process no carton.
-                If intSisyoFlg = 0 Or (intSisyoFlg = 1 And lngCnt = CLng(gstrctPPDisp.strCrtnNo)) Then
+                If intSisyoFlg = 0 OrElse (intSisyoFlg = 1 AndAlso lngCnt = CLng(gstrctPPDisp.strCrtnNo)) Then
                     'Search PACKCP
                     l_strItemCode = Mid(gstrctCALNOREX.strItemGr, 1, 20) & CStr(lngtmpFrom + lngtmpCnt).PadLeft(5, "0"c)
                     intPkgMax = fSearchPackCP2(l_strItemCode, strKey1, tmpStrCP2)
@@ -457,7 +457,7 @@ Module modPublic050
 
             lngtmpCnt = 0
             For lngCnt = lngtmpFrom To lngtmpTo
-                If intSisyoFlg = 0 Or (intSisyoFlg = 1 And lngCnt = CLng(gstrctPPDisp.strCrtnNo)) Then
+                If intSisyoFlg = 0 OrElse (intSisyoFlg = 1 AndAlso lngCnt = CLng(gstrctPPDisp.strCrtnNo)) Then
                     Dim prtContents() As String = Nothing
 
                     l_strItemCode = Mid(gstrctCALNOREX.strItemGr, 1, 20) & CStr(lngtmpFrom + lngtmpCnt).PadLeft(5, "0"c)
