@@ -78,6 +78,8 @@ Public Class frmPMMV1015
             Case "F1"                               'F1キー(仮)
             Case "F2"                               '中止ボタン(仮)
                 ' F2 ends the whole run with QUIT. Return and F1 are caught but do nothing.
+                RemoveHandler btScanLib.OnScan, AddressOf btScanLib_OnScan
+                btScanLib.Disable()
                 gintStatus = G_ENUM_STATUS.QUIT     '終了
                 Me.Close()                          '閉じる
             Case Else
