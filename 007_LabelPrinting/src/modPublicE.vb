@@ -963,6 +963,9 @@ Module modPublicE
                                     strWHERE = strWHERE & " and " & strFieldStock0(7) & " = '" & fSqlLiteral(strFieldStock0Value(7)) & "'"
                                     strQuery = "UPDATE STOCK SET ZaikoStatus='3' WHERE " & strWHERE
                                     affected_rows = dbClient.Execute(strQuery)
+                                    If affected_rows = 0 Then
+                                        Exit Function
+                                    End If
                                 ElseIf strZaikoStatus = "7" Then
                                     intRet = fFreeZaikoStatus("STOCK1", 0) '-1:Error, -2:None
                                     If intRet = -1 Then
