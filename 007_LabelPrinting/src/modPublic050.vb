@@ -312,7 +312,7 @@ fEditIPAddress_err:
                     ' the carton equal to strCrtnNo is handled. Or evaluates both sides, so
                     ' strCrtnNo must convert to Long even in default mode, or the Catch ends the
                     ' run.
-                    If intSisyoFlg = gLABEL_FLAG_DEFAULT Or (intSisyoFlg = gLABEL_FLAG_ONE And lngRec = CLng(gstrctPPDisp.strCrtnNo)) Then
+                    If intSisyoFlg = gLABEL_FLAG_DEFAULT OrElse (intSisyoFlg = gLABEL_FLAG_ONE AndAlso lngRec = CLng(gstrctPPDisp.strCrtnNo)) Then
                         ''##### 品番の設定  #####
                         strItemCode = Mid(gstrctCALNOREX.strItemGr, 1, 20) & _
                                       CStr(lngCrtnNOFROM + intCnt).PadLeft(5, "0")
@@ -553,7 +553,7 @@ fEditIPAddress_err:
             For lngRec = lngCrtnNOFROM To lngCrtnNOTO
                 ' Both sides of Or are evaluated, so strCrtnNo must convert to Long even in
                 ' default mode.
-                If intSisyoFlg = gLABEL_FLAG_DEFAULT Or (intSisyoFlg = gLABEL_FLAG_ONE And lngRec = CLng(gstrctPPDisp.strCrtnNo)) Then
+                If intSisyoFlg = gLABEL_FLAG_DEFAULT OrElse (intSisyoFlg = gLABEL_FLAG_ONE AndAlso lngRec = CLng(gstrctPPDisp.strCrtnNo)) Then
                     Dim intRetPrintProcess As Integer ''印刷種類設定
                     Dim tmpStr_PrintData() As String = Nothing '' 印刷データ
 
