@@ -309,9 +309,7 @@ fEditIPAddress_err:
                 intCntPrint = 0
                 For lngRec = lngCrtnNOFROM To lngCrtnNOTO
                     ' In default mode every carton in the range is handled. In single mode only
-                    ' the carton equal to strCrtnNo is handled. Or evaluates both sides, so
-                    ' strCrtnNo must convert to Long even in default mode, or the Catch ends the
-                    ' run.
+                    ' the carton equal to strCrtnNo is handled.
                     If intSisyoFlg = gLABEL_FLAG_DEFAULT OrElse (intSisyoFlg = gLABEL_FLAG_ONE AndAlso lngRec = CLng(gstrctPPDisp.strCrtnNo)) Then
                         ''##### 品番の設定  #####
                         strItemCode = Mid(gstrctCALNOREX.strItemGr, 1, 20) & _
@@ -551,8 +549,6 @@ fEditIPAddress_err:
             intCnt = 0
 
             For lngRec = lngCrtnNOFROM To lngCrtnNOTO
-                ' Both sides of Or are evaluated, so strCrtnNo must convert to Long even in
-                ' default mode.
                 If intSisyoFlg = gLABEL_FLAG_DEFAULT OrElse (intSisyoFlg = gLABEL_FLAG_ONE AndAlso lngRec = CLng(gstrctPPDisp.strCrtnNo)) Then
                     Dim intRetPrintProcess As Integer ''印刷種類設定
                     Dim tmpStr_PrintData() As String = Nothing '' 印刷データ
