@@ -122,8 +122,7 @@ Public Class PaletteCancelForm
         intRecNo = 0
 
         If tmpStr.Count > 0 Then
-            ' An exception inside the loop ends the deletes silently, and processing continues
-            ' with the next table.
+            ' An exception inside the loop is logged and returns -1.
             Try
                 Do
                     oneRecord = tmpStr(intRecNo)
@@ -137,9 +136,9 @@ Public Class PaletteCancelForm
                     ' Deletion stops at the first row whose ItemGr differs from the key. RTrim on
                     ' both sides makes the two trailing pad spaces of the key irrelevant.
                     If RTrim(wkStrValues(1)) = RTrim(strItemGr) Then
-                        ' The delete result in j is overwritten later, so only the plan reset
-                        ' decides the return value.
+                        ' A failed delete returns -1 before PACKAJ or the plan are touched.
                         j = fDeletePackAP(fRowKey(oneRecord))
+                        If j <> 0 Then Exit Function
                     Else
                         Exit Do
                     End If
@@ -155,7 +154,8 @@ Public Class PaletteCancelForm
                 Loop
 
             Catch ex As Exception
-
+                Call sErrLog(gAppName, "fCancelPallete", ex.ToString)
+                Exit Function
             End Try
         Else
             ' With no PACKAP rows the function returns -1 before PACKAJ or the plan are touched.
@@ -184,6 +184,7 @@ Public Class PaletteCancelForm
 
                     If RTrim(wkStrValues(1)) = RTrim(strItemGr2) Then
                         j = fDeletePackAJ(fRowKey(oneRecord))
+                        If j <> 0 Then Exit Function
                     Else
 
                         Exit Do
@@ -199,7 +200,8 @@ Public Class PaletteCancelForm
                 Loop
 
             Catch ex As Exception
-
+                Call sErrLog(gAppName, "fCancelPallete", ex.ToString)
+                Exit Function
             End Try
         End If
 

@@ -343,9 +343,10 @@ Module modPublicKDPL
 
                         lstr_where = ""
 
-                        lstr_where = sKey2(0) + " = " + "'" + fSqlText(sValue2(0)) + "'"
+                        ' A parameter names this row alone, even when its terminal number is blank.
+                        lstr_where = sKey2(0) + " = @p0"
 
-                        affected_rows = dbClient.Execute("UPDATE HTCTRL SET SearchKey='" & Space(50) & "' WHERE " & lstr_where)
+                        affected_rows = dbClient.Execute("UPDATE HTCTRL SET SearchKey='" & Space(50) & "' WHERE " & lstr_where, sValue2(0))
 
                         ' A zero-row update returns -1, but rows cleared before it stay cleared.
                         If affected_rows = 0 Then

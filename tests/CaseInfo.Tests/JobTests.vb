@@ -126,10 +126,23 @@ Public Class JobTests
     Public Sub CancelClearsThePallet()
         Reset("3")
         Cartons()
+        Exec("INSERT INTO HTCTRL (HTNumber, SearchKey) VALUES ('', 'MSC0001P01T01L01G10120260101L1'), ('HT02', 'OTHER')")
         Assert.Equal(0, Run("CaseInfo.exe", "HT01", Badge, Sect, Label, Carton("00001"), Scan("OCCANCEL"), "{Return}", Shutdown))
         Assert.Equal("0", Value("SELECT (SELECT COUNT(*) FROM PACKAP) + (SELECT COUNT(*) FROM PACKAJ)"))
         Assert.Equal("00000", Value("SELECT CONCAT(Flag, CheckQty) FROM PLAN"))
         Assert.Contains("CANCEL_PALETTE", Commands())
+        Assert.Equal("OTHER", Value("SELECT SearchKey FROM HTCTRL WHERE HTNumber = 'HT02'"))
+        ' A delete that fails keeps the pallet's plan: the DB error shows and the cancel screen opens again.
+        Reset("3")
+        Cartons()
+        Exec("CREATE TRIGGER KeepAJ BEFORE DELETE ON PACKAJ FOR EACH ROW SIGNAL SQLSTATE '45000'")
+        Try
+            Assert.Equal(0, Run("CaseInfo.exe", "HT01", Badge, Sect, Label, Carton("00001"), Scan("OCCANCEL"), "{Return}", "{Return}", "{F2}"))
+        Finally
+            Exec("DROP TRIGGER KeepAJ")
+        End Try
+        Assert.NotEqual("00000", Value("SELECT CONCAT(Flag, CheckQty) FROM PLAN"))
+        Assert.DoesNotContain("CANCEL_PALETTE", Commands())
     End Sub
 
 End Class
