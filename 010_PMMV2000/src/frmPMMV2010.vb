@@ -484,6 +484,8 @@ Public Class frmPMMV2010
         Try
 
             structHTSUb.Initialize()
+            ' Each slip starts a new list, so no item of an earlier slip is updated with it.
+            gstructHtData.ITEM_COUNT = 0
 
             Dim dic As New Dictionary(Of String, String)
             Dim item, item1, item2 As String

@@ -47,6 +47,7 @@ Public Class MoveEndTests
         gstructHtData.Employer = "012345"
         Screen(G_ENUM_STATUS.MOVE_FROM, "K" & M1)
         Assert.Equal(G_ENUM_STATUS.MOVE_END, gintStatus)
+        Exec("UPDATE MOVEJ SET MoveStat = '30' WHERE ItemCode = @p0", M1 & "C")
         Screen(G_ENUM_STATUS.MOVE_END, "X" & M2, "K" & M1, "K" & M2)
         Assert.Equal(G_ENUM_STATUS.MOVE_END, gintStatus)
         Assert.Equal(2, gstructHtData.TotalScan)
