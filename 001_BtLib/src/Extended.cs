@@ -217,8 +217,7 @@ namespace BtLib
 		}
 
 		/// <summary>
-		/// Returns false both past the end and when landing on the last record, so a caller loop
-		/// exits after the last record is built.
+		/// Returns false past the end; landing on the last record builds it and returns true.
 		/// </summary>
 		unsafe public bool MoveNext()
 		{
@@ -241,8 +240,6 @@ namespace BtLib
 			// move to the next record
 			
 			buildCollection( dataBuf + 6 );
-			if( m_nCurrentIndex == m_sResultCount-1 )
-				return false;	// EOF
 			return true;
 		}
 
@@ -266,8 +263,6 @@ namespace BtLib
 			
 			buildCollection( dataBuf + 6 );
 			m_nCurrentIndex = index;
-			if( m_nCurrentIndex == m_sResultCount-1 )
-				return false;	// EOF
 			return true;
 		}
 

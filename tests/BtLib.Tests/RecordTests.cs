@@ -82,6 +82,9 @@ public class RecordTests
         Assert.Equal(9, ext.Read(Operation.GetNextExtended));
         Assert.Equal(2, ext.ResultCount);
         Assert.Equal("HT01", ext["HTNumber"]);
+        Assert.True(ext.MoveNext());
+        Assert.Equal("HT03", ext["HTNumber"]);
+        Assert.False(ext.MoveNext());
         ext.MoveLast();
         Assert.Equal("HT03", ext["HTNumber"]);
         ext.SearchCond = "@Country = '003'";
