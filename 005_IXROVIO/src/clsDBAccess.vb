@@ -848,6 +848,7 @@ L0:
                     intFuncCode = extd.Read(BtLib.Operation.GetNextExtended) 'Read a record.
 
                     If extd.ResultCount > 0 Then                      'Successful.
+                        extd.Fill(pds)
                     End If
                 Loop While intFuncCode = 0
 
