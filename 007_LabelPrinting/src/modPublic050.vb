@@ -129,9 +129,8 @@ fEditIPAddress_err:
 
             i = 0
 
-            ' Scanning always starts at index 0 and stops at the first record whose ItemCode
-            ' differs. Only a leading run of matching records is counted, so the target's records
-            ' must come first in the list.
+            ' Scanning starts at index 0, passes the records of earlier cartons and stops at the
+            ' first record after the target's run whose ItemCode differs.
             If tmpStrPACKCP.Count > 0 Then
                 Do
                     tmpDic = tmpStrPACKCP.Item(i)
@@ -152,11 +151,11 @@ fEditIPAddress_err:
                         ElseIf RTrim(strPickFlag) = "3" Then
                             intRecCountPick += 1   ''ピッキング済
                         End If
-                        i += 1
-                        If tmpStr.Count = i Then Exit Do '◆20201119
-                    Else
+                    ElseIf intRecCount > 0 Then
                         Exit Do
                     End If
+                    i += 1
+                    If tmpStrPACKCP.Count = i Then Exit Do '◆20201119
                 Loop
                 ''すべてのカートンがピッキング未だったらカートンラベルは印刷しない e.g:ABKDD2127 カートンD
                 If intRecCountNoPick > 0 Then
@@ -166,9 +165,9 @@ fEditIPAddress_err:
                 Else
                     ''すべてのカートンがピッキングも出来てないしピッキングされてない、つまり部品コードはもともと在庫不足ということならラベルを印刷しない
                     If intRecCount = intRecCountPick Then
-                        ' Also reached when the first record does not match: both counts are 0, so
-                        ' the result is 0 (print). Any flag other than "0" or "3" makes the counts
-                        ' differ and leaves the abnormal result.
+                        ' Also reached when no record matches: both counts are 0, so the result is
+                        ' 0 (print). Any flag other than "0" or "3" makes the counts differ and
+                        ' leaves the abnormal result.
                         fGetPrintKind = 0
                         Exit Function
                     End If

@@ -95,9 +95,9 @@ Module modPublic050
             End If
 
             Dim tmp As String
-            ' The scan starts at row 0 and stops at the first row whose ItemCode differs, so only
-            ' matching rows at the head of the list are counted. itemcode and pickflag are not
-            ' reset per row, so a row missing a field keeps the previous row's value.
+            ' The scan starts at row 0, passes the rows of earlier cartons and stops at the first
+            ' row after the matching run. itemcode and pickflag are not reset per row, so a row
+            ' missing a field keeps the previous row's value.
             While (True)
                 tmpDic = tmpStrPACKCP.Item(i)
                 If tmpDic.TryGetValue("ItemCode", tmp) Then
@@ -114,13 +114,11 @@ Module modPublic050
                     ElseIf RTrim(pickflag) = "3" Then
                         tmpPick3 += 1
                     End If
-                Else
+                ElseIf tmpCount > 0 Then
                     Exit While
                 End If
                 i = i + 1
-                ' The loop bound comes from tmpStr, not tmpStrPACKCP; fMakeLabelData2 points both
-                ' at the same list before calling, so their counts agree there.
-                If tmpStr.Count = i Then
+                If tmpStrPACKCP.Count = i Then
                     Exit While
                 End If
             End While
@@ -129,7 +127,7 @@ Module modPublic050
                 fGetPrintKind = -2
                 Exit Function
             End If
-            ' If row 0 does not match, both counts are 0 and the result is 0. Examples: flags
+            ' If no row matches, both counts are 0 and the result is 0. Examples: flags
             ' "3","3" give 0; "3","0" give -2; "3","1" give -1.
             If tmpCount = tmpPick3 Then
                 fGetPrintKind = 0

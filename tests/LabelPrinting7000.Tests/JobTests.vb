@@ -153,6 +153,14 @@ Public Class JobTests
         Assert.Equal({"3", "3"}, {Stock("S00001"), Stock("S00002")})
         Assert.Equal({"C1MSC0001PNTTRM001010100001     PACKCP"},
                      File.ReadAllLines(Path.Combine(Dir, "FTP", "192168001010HT14.DAT")).Select(Function(l) RTrim(l)))
+        ' Carton 00002 of the group, whose packed carton 00001 comes first in PACKCP.
+        Reset()
+        Plan("911111111111A", "T00003", "00001", "S00003", "A0103")
+        Exec("UPDATE PACKCP SET ItemGr = @p0, ItemCode = IF(ItemInCode = '911111111111A', @p1, @p2), PickFlag = IF(ItemInCode = '911111111111A', '3', '0')",
+             Left(Gr, 25) & "00002", Code, Left(Code, 20) & "00002")
+        Assert.Equal(0, Run(Exe, "HT14", Scan("J012345"), Scan("OP192168001010"), Scan("I" & Left(Code, 20) & "00002"), "{Return}", Scan("OCNOTPACK"), "{Return}", Scan("OCSHUTDOWN")))
+        Assert.Equal({"C1MSC0001PNTTRM001010100002     PACKCP"},
+                     File.ReadAllLines(Path.Combine(Dir, "FTP", "192168001010HT14.DAT")).Select(Function(l) RTrim(l)))
     End Sub
 
 End Class
