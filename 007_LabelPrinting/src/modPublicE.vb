@@ -1065,9 +1065,10 @@ Module modPublicE
                     If strFieldValue(0) = RTrim(strItemGr) Then
 
 
-                        ' Each matching row calls fDeletePackCP with the same group-wide WHERE.
-                        ' intRet is not tested, so a delete result never changes the return value.
+                        ' Each matching row calls fDeletePackCP with the same group-wide WHERE. A
+                        ' failed delete returns -1 before PACKCJ is touched.
                         intRet = fDeletePackCP("DEL01", strWHERE)
+                        If intRet <> 0 Then Exit Function
 
                     Else
                         '該当しない場合は抜ける
@@ -1101,6 +1102,9 @@ Module modPublicE
 
 
                         intRet = fDeletePackCJ("DEL02", strWHERE)
+                        ' The first call deletes the whole group, so only its -1 is a failure: later
+                        ' calls find no row.
+                        If intRet <> 0 AndAlso i = 0 Then Exit Function
 
                     Else
                         '該当しない場合は抜ける
@@ -1112,8 +1116,8 @@ Module modPublicE
 
             End If
 
-            ' Reached whenever no exception is thrown, including when neither table held rows for
-            ' the group.
+            ' Reached when no delete failed, including when neither table held rows for the
+            ' group.
             fPicsAllCancel = 0
 
         Catch ex As Exception

@@ -122,6 +122,7 @@ Public Class CancelPackForm
                     If marrColumnsData(0) = RTrim(strRowItemGr) Then
                         ' Each call gets the whole strWhere, not a key for this row.
                         retInt = modPublicCALNOREX.fDeletePackCP("DEL01", strWhere)
+                        If retInt <> 0 Then Exit Function
                     Else
                         Exit Do
                     End If
@@ -158,6 +159,9 @@ Public Class CancelPackForm
 
                     If marrColumnsData(0) = RTrim(strRowItemGr) Then
                         retInt = modPublicCALNOREX.fDeletePackCJ("DEL02", strWhere)
+                        ' The first call deletes the whole group, so only its -1 is a failure: later
+                        ' calls find no row.
+                        If retInt <> 0 AndAlso i1 = 0 Then Exit Function
                     Else
                         Exit Do
                     End If

@@ -136,6 +136,14 @@ Public Class LabelTests
         Using f As New CartonPackForm
             Expect(f, Part1, CartonPackForm.M5025_STATUS.DONE)
         End Using
+        Dim rows = Value("SELECT COUNT(*) FROM PACKCJ")
+        Exec("CREATE TRIGGER KeepCP BEFORE DELETE ON PACKCP FOR EACH ROW SIGNAL SQLSTATE '45000'")
+        Try
+            Assert.Equal(-1, CInt(fPicsAllCancel()))
+        Finally
+            Exec("DROP TRIGGER KeepCP")
+        End Try
+        Assert.Equal(rows, Value("SELECT COUNT(*) FROM PACKCJ"))
         Using f As New MainForm
             Press(f, Keys.Return)
         End Using

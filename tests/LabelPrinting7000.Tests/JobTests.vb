@@ -97,6 +97,17 @@ Public Class JobTests
         Assert.Equal(0, Run(Exe, "HT14", Scan("J012345"), Scan("OP192168001010"), Scan("I" & Code), "{Return}",
                             Scan("OCALLCAN"), "{Return}", Scan("OCSHUTDOWN")))
         Assert.Equal("0", Value("SELECT COUNT(*) FROM PACKCP"))
+        Reset()
+        InProcess()
+        StartCarton()
+        Exec("CREATE TRIGGER KeepCP BEFORE DELETE ON PACKCP FOR EACH ROW SIGNAL SQLSTATE '45000'")
+        Try
+            Using f As New CancelPackForm
+                Assert.Equal(-1, CInt(Invoke(f, "fPicsAllCancel")))
+            End Using
+        Finally
+            Exec("DROP TRIGGER KeepCP")
+        End Try
     End Sub
 
     <Fact>
