@@ -97,6 +97,8 @@ Public Class ScanInputForm
                 Case M1005_STATUS.MENUBACK
                     ' The menu-back code closes this screen with status 4 after sFinishApp.
                     sFinishApp()
+                    RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+                    scanLib.Disable()
                     gintStatus = M0000_STATUS.CLOSE
                     Me.Close()
 

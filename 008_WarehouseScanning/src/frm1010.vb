@@ -130,6 +130,8 @@ Partial Public Class frm1010
                     '   １）他のステータスを終了
                     '   ２）アプリケーションを終了する
                     sFinishApp()
+                    RemoveHandler scanLib.OnScan, AddressOf btScanLib_OnScan
+                    scanLib.Disable()
                     gintStatus = M0000_STATUS.CLOSE
                     Me.Close()
                     Exit Sub
