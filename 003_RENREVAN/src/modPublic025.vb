@@ -1886,11 +1886,13 @@ Module modPublic025
             '在庫データ更新
             If intZeroFlg <> 3 Then
                 intRtn = fUpdateStock("UPD_KEY03", pstrKey2, intZeroFlg)
+                If intRtn <> 0 Then Exit Try
             End If
 
             'ロケーションデータ更新
             If intZeroFlg <> 1 And intZeroFlg <> 3 Then
                 intRtn = fUpdateLocation("UPD_KEY03", pstrKey2, 1)
+                If intRtn <> 0 Then Exit Try
             End If
 
             fUpdProc = 0

@@ -1874,6 +1874,7 @@ Exit_ErrEnd:
             Else
                 '在庫データの更新
                 tmpInt = CType(fUpdateStock("KEY03", pstrKey2, intZeroFlg), Integer)
+                If tmpInt Then GoTo Exit_ErrEnd
             End If
 
             'ロケーションデータの使用済み数量の更新処理
@@ -1882,9 +1883,8 @@ Exit_ErrEnd:
                 ' Modes 1 and 3 record zero quantity, so location quantities change only in the
                 ' other modes. Each call moves exactly one unit.
                 tmpInt = fUpdateLocation("KEY03", pstrKey2, 1)
+                If tmpInt Then GoTo Exit_ErrEnd
             End If
-            ' The results of the stock and location updates are not tested. fUpdProc returns 0
-            ' once the pack-result table has been reopened.
             fUpdProc = 0
             Exit Function
 

@@ -160,6 +160,17 @@ Public Class LabelTests
         Assert.Equal({"7", "00000", "?????"}, {Value("SELECT PickFlag FROM PACKCJ"), Value("SELECT PackQtyJ FROM PACKCJ"),
                                               Value("SELECT StockLctn FROM PACKCJ")})
         Assert.Equal("3", Status("000123"))
+        ' A stock update that fails makes the zero pick fail.
+        Group.Reset() : Group.InProcess() : ScanCarton1()
+        gstrctCALNOREX.intIndex = 0 : fSearchPackCP(2)
+        Exec("CREATE TRIGGER KeepStock BEFORE UPDATE ON STOCK FOR EACH ROW SIGNAL SQLSTATE '45000'")
+        Try
+            Using f As New PickPackForm
+                Assert.Equal(-1, CInt(Invoke(f, "fZeroPicked")))
+            End Using
+        Finally
+            Exec("DROP TRIGGER KeepStock")
+        End Try
     End Sub
 
     ''' <summary>Parts label "10" and, where there is a delivery location, the delivery label "20".</summary>

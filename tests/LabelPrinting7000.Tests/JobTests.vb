@@ -120,6 +120,18 @@ Public Class JobTests
         Assert.Equal(6, gintStatus)
         Assert.Equal({"7", "00000", "?????"}, {Value("SELECT PickFlag FROM PACKCJ"), Value("SELECT PackQtyJ FROM PACKCJ"), Value("SELECT StockLctn FROM PACKCJ")})
         Assert.Equal({Nothing, "3"}, {Row("PickFlag", "912345678901A"), Stock("S00001")})
+        ' A stock update that fails makes the zero pick fail.
+        Reset()
+        InProcess()
+        StartCarton()
+        Exec("CREATE TRIGGER KeepStock BEFORE UPDATE ON STOCK FOR EACH ROW SIGNAL SQLSTATE '45000'")
+        Try
+            Using f As New PartLabelForm
+                Assert.Equal(-1, CInt(Invoke(f, "fZeroPicked")))
+            End Using
+        Finally
+            Exec("DROP TRIGGER KeepStock")
+        End Try
     End Sub
 
     ''' <summary>Zero pick of the last part of carton 00001 (its group goes on to carton 00002): the carton's label follows.</summary>
