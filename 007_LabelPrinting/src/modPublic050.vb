@@ -588,9 +588,9 @@ fEditIPAddress_err:
                     If intRetPrintProcess = gFNC_NORMAL Then ''カートンラベル印刷
                         ' Kind 0 prints the contents list, and kind -2 prints the not-packed
                         ' label.
-                        Call fPrintProc(PRINT_TYPE.ContentsList, tmpStr_PrintData, pstrFilePath)
+                        If fPrintProc(PRINT_TYPE.ContentsList, tmpStr_PrintData, pstrFilePath) <> gFNC_NORMAL Then Exit Function
                     ElseIf intRetPrintProcess = -2 Then ''カートンラベル印刷無し
-                        Call fPrintProc(PRINT_TYPE.NotPackLabel, tmpStr_PrintData, pstrFilePath)
+                        If fPrintProc(PRINT_TYPE.NotPackLabel, tmpStr_PrintData, pstrFilePath) <> gFNC_NORMAL Then Exit Function
                     End If
                 End If
                 intCnt = intCnt + 1

@@ -477,9 +477,9 @@ Module modPublic050
                     ' Each carton gets its own print call with a single record. A -1 from
                     ' fGetPrintKind never reaches this point, so only 0 and -2 are handled.
                     If intIsPK0 = 0 Then
-                        fPrintProc(PRINT_TYPE.ContentsList, prtContents, pstrFilePath)
+                        If fPrintProc(PRINT_TYPE.ContentsList, prtContents, pstrFilePath) <> 0 Then Exit Function
                     ElseIf intIsPK0 = -2 Then
-                        fPrintProc(PRINT_TYPE.NotPackLabel, prtContents, pstrFilePath)
+                        If fPrintProc(PRINT_TYPE.NotPackLabel, prtContents, pstrFilePath) <> 0 Then Exit Function
                     End If
                 End If
                 lngtmpCnt = lngtmpCnt + 1
@@ -552,6 +552,7 @@ Module modPublic050
 
             '3.Initialize arryOfChkItemCode
             If intSisyoFlg = 1 Then  'Print Š¢Å
+                lngFrom = gstrctPPDisp.strCrtnNo : lngTo = lngFrom ' only the carton on screen
                 pItemCode.intMaxCount = 1 '1qŹ┼Ź─
             Else
                 ' If lngTo < lngFrom, the count is 0 or negative and the loop below does not run.
@@ -559,8 +560,7 @@ Module modPublic050
                 pItemCode.intMaxCount = CInt(lngTo - lngFrom + 1)
             End If
             pItemCode.intCount = pItemCode.intMaxCount
-            ' The array is filled for the whole range even when intSisyoFlg = 1 and intMaxCount is
-            ' 1. Example: From 3 To 5 gives three entries ending "00003", "00004" and "00005".
+            ' Example: From 3 To 5 gives three entries ending "00003", "00004" and "00005".
             For lngCnt = lngFrom To lngTo
                 idx = lngCnt - lngFrom 'ö{É╗ē║é­╝æĢö
                 ' The array grows by one element per carton, so index idx always exists before it

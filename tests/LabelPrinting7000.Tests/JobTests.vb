@@ -90,6 +90,12 @@ Public Class JobTests
         Assert.Equal({"C0MSC0001PNTTRM001010100001     PACKCP"},
                      File.ReadAllLines(Path.Combine(Dir, "FTP", "192168001010HT14.DAT")).Select(Function(l) RTrim(l)))
         Assert.Equal("", Value("SELECT SearchKey FROM HTCTRL"))
+        ' A label that cannot be written (its file's name is taken by a folder): the screen stays, and F2 leaves the carton's key held.
+        Reset()
+        Directory.CreateDirectory(Path.Combine(Dir, "FTP", "192168001010HT14.DAT"))
+        Run(Exe, "HT14", Scan("J012345"), Scan("OP192168001010"), Scan("I" & Code), "{Return}", Scan(Part1),
+            Scan("A123459123456789"), "{Return}", Scan(Part2), Scan("A123459876543210"), "{Return}", "{Return}", "{F2}")
+        Assert.Equal(Code, Value("SELECT SearchKey FROM HTCTRL"))
     End Sub
 
     <Fact>
