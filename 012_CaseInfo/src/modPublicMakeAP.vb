@@ -1546,8 +1546,9 @@ Module modPublicMakeAP
                 McType = "" : ItemGr = ""
 
                 intCnt = 0
+                fSearchPackAP = 0
 
-                While 1 = 1
+                While tmpStr.Count > 0
                     workDictAp = tmpStr.Item(intCnt)
 
                     If workDictAp.TryGetValue("PaletteID", ValueAp) Then

@@ -798,9 +798,9 @@ Module modPublicPL070
                                                                              "WHERE " & strSQL
                                                                 Else
                                                                     '補充済みの場合
-                                                                    strUpdSQL = "UPDATE PACKPLAN SET PickDate='" & scanDateKEY & "' , " & _
-                                                                             "PickTime='" & scanTimeKEY & "' , " & _
-                                                                             "PickEmp='" & userKEY & "' , " & _
+                                                                    strUpdSQL = "UPDATE PACKPLAN SET PalDate='" & scanDateKEY & "' , " & _
+                                                                             "PalTime='" & scanTimeKEY & "' , " & _
+                                                                             "PalEmp='" & userKEY & "' , " & _
                                                                              "SectionIDPal='" & carryOutSectionId & "' , " & _
                                                                              "SectionCodePal='" & carryOutSection & "' " & _
                                                                              "WHERE " & strSQL
@@ -818,7 +818,8 @@ Module modPublicPL070
 
                                                                 '一致キー数１を減らす
                                                                 strSQL = ""
-                                                                strSQL = strCJKey(0) & " = '" & pstrCJKeyValue(1) & "'"
+                                                                strSQL = strCJKey(0) & " = '" & pstrCJKeyValue(0) & "'"
+                                                                strSQL = strSQL & " and " & strCJKey(1) & " = '" & pstrCJKeyValue(1) & "'"
                                                                 strSQL = strSQL & " and " & strCJKey(2) & " = '" & pstrCJKeyValue(2) & "'"
                                                                 affected_rows = dbClient.Execute("DELETE FROM PACKCJ WHERE " & strSQL)
                                                                 If affected_rows = 0 Then
@@ -838,7 +839,8 @@ Module modPublicPL070
                     End If
 
                     i = i + 1
-                    If tmpStr.Count = i Then
+                    cnt = cnt + 1
+                    If tmpStr.Count = cnt OrElse pintRecCount = i Then
                         Exit Do
                     End If
                 Loop
@@ -851,6 +853,7 @@ Module modPublicPL070
                 fSearchPackPlan = 1
             End If
         Catch ex As Exception
+            Call sErrLog(gAppName, "fSearchPackPlan", ex.ToString)
         End Try
     End Function
 #End Region
