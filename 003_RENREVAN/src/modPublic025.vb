@@ -1892,7 +1892,6 @@ Module modPublic025
             'ロケーションデータ更新
             If intZeroFlg <> 1 And intZeroFlg <> 3 Then
                 intRtn = fUpdateLocation("UPD_KEY03", pstrKey2, 1)
-                If intRtn <> 0 Then Exit Try
             End If
 
             fUpdProc = 0

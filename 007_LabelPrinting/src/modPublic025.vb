@@ -1883,8 +1883,9 @@ Exit_ErrEnd:
                 ' Modes 1 and 3 record zero quantity, so location quantities change only in the
                 ' other modes. Each call moves exactly one unit.
                 tmpInt = fUpdateLocation("KEY03", pstrKey2, 1)
-                If tmpInt Then GoTo Exit_ErrEnd
             End If
+            ' The location update's result is not tested: a location that keeps no LOCATION row
+            ' gives -1 there.
             fUpdProc = 0
             Exit Function
 

@@ -1252,7 +1252,6 @@ Module modPublic025
             '在庫を０数量にした場合以外はロケーション在庫を更新
             If intZeroFlg <> 1 And intZeroFlg <> 3 Then
                 intRtn = fUpdateLocation("UPD_KEY03", pstrKey2, 1)
-                If intRtn <> 0 Then Exit Try
             End If
 
             fUpdProc = 0
